@@ -29,10 +29,10 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
             _lineStyle.LabelMode = 2
         End If
         ' The limits of -1E100 and 1E100 leave the values effectively unbounded. A non-empty
-        ' _footerText after the call means parsing failed, and the message gets a prefix.
-        SpecParser.ParseDistributionSpec(CStr(_sectionItems(77).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _lineStyle.SpecCount, _lineStyle.SpecValues, _footerText)
-        If Len(_footerText) > 0 Then
-            _footerText = StringTable.GetString(1249035) & _footerText
+        ' _errorMessage after the call means parsing failed, and the message gets a prefix.
+        SpecParser.ParseDistributionSpec(CStr(_sectionItems(77).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _lineStyle.SpecCount, _lineStyle.SpecValues, _errorMessage)
+        If Len(_errorMessage) > 0 Then
+            _errorMessage = StringTable.GetString(1249035) & _errorMessage
             GoTo ShowMessage
         End If
 
@@ -59,59 +59,59 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         _lineStyle.Option157 = CInt(_sectionItems(157).Values(0))
 
         'Confidence levels
-        ReadBoundedValue(_sectionItems(71).Values(0), 0, 1, 0, 100, _lineStyle.Alpha, _pageMargin)
+        ReadBoundedValue(_sectionItems(71).Values(0), 0, 1, 0, 100, _lineStyle.Alpha, _confidenceReadErrors)
         ' The panel value is a confidence percentage and is turned into a two-sided alpha. For
         ' example, 95 becomes (100 - 95) / 100 = 0.05.
         _lineStyle.Alpha = (100 - _lineStyle.Alpha) / 100
-        ReadBoundedValue(_sectionItems(72).Values(0), 0, 1, 0, 0.5, _lineStyle.TestAlpha, _footerLines)
-        ' _pageMargin and _footerLines serve as error counts for the two reads, so a positive sum
+        ReadBoundedValue(_sectionItems(72).Values(0), 0, 1, 0, 0.5, _lineStyle.TestAlpha, _readErrors)
+        ' _confidenceReadErrors and _readErrors serve as error counts for the two reads, so a positive sum
         ' means either value was out of range.
-        If _pageMargin + _footerLines > 0 Then
-            _footerText = StringTable.GetString(1247886)
+        If _confidenceReadErrors + _readErrors > 0 Then
+            _errorMessage = StringTable.GetString(1247886)
             GoTo ShowMessage
         End If
-        ReadBoundedValue(_sectionItems(76).Values(0), 0, 1, 0, 1, _lineStyle.LimitA.UpBound, _footerLines)
-        If _footerLines > 0 Then
-            _footerText = StringTable.GetString(1009452)
+        ReadBoundedValue(_sectionItems(76).Values(0), 0, 1, 0, 1, _lineStyle.LimitA.UpBound, _readErrors)
+        If _readErrors > 0 Then
+            _errorMessage = StringTable.GetString(1009452)
             GoTo ShowMessage
         End If
         If _lineStyle.Option151 <> 0 Then
-            ReadBoundedValue(_sectionItems(76).Values(0), 0, 0, -1, 0, _lineStyle.LimitB.LowBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278714)
+            ReadBoundedValue(_sectionItems(76).Values(0), 0, 0, -1, 0, _lineStyle.LimitB.LowBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278714)
                 GoTo ShowMessage
             End If
-            ReadBoundedValue(_sectionItems(161).Values(0), 0, 0, 0, 1, _lineStyle.LimitB.UpBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278813)
+            ReadBoundedValue(_sectionItems(161).Values(0), 0, 0, 0, 1, _lineStyle.LimitB.UpBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278813)
                 GoTo ShowMessage
             End If
         End If
         If _lineStyle.Option152 <> 0 Then
-            ReadBoundedValue(_sectionItems(158).Values(0), 0, 0, -1, 1, _lineStyle.LimitC.UpBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278910)
+            ReadBoundedValue(_sectionItems(158).Values(0), 0, 0, -1, 1, _lineStyle.LimitC.UpBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278910)
                 GoTo ShowMessage
             End If
             ' LimitC is symmetric about zero. An upper bound of 0.2 gives -0.2 to 0.2.
             _lineStyle.LimitC.LowBound = -_lineStyle.LimitC.UpBound
         End If
         If _lineStyle.Option156 <> 0 Then
-            ReadBoundedValue(_sectionItems(159).Values(0), 0, 0, -1, 0, _lineStyle.LimitD.LowBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278714)
+            ReadBoundedValue(_sectionItems(159).Values(0), 0, 0, -1, 0, _lineStyle.LimitD.LowBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278714)
                 GoTo ShowMessage
             End If
-            ReadBoundedValue(_sectionItems(162).Values(0), 0, 0, 0, 1, _lineStyle.LimitD.UpBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278813)
+            ReadBoundedValue(_sectionItems(162).Values(0), 0, 0, 0, 1, _lineStyle.LimitD.UpBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278813)
                 GoTo ShowMessage
             End If
         End If
         If _lineStyle.Option157 <> 0 Then
-            ReadBoundedValue(_sectionItems(160).Values(0), 0, 1, -1, 1, _lineStyle.LimitE.UpBound, _footerLines)
-            If _footerLines > 0 Then
-                _footerText = StringTable.GetString(1278910)
+            ReadBoundedValue(_sectionItems(160).Values(0), 0, 1, -1, 1, _lineStyle.LimitE.UpBound, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1278910)
                 GoTo ShowMessage
             End If
             ' Same symmetric rule as LimitC.
@@ -142,16 +142,16 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         _lineStyle.LimitE.Z = Math.Abs(NormalDistribution.ComputeNormalQuantile(_lineStyle.TestAlpha))
 
         'Probability range
-        ReadBoundedValue(_sectionItems(84).Values(0), 1, 1, 0, 1, _lineStyle.LowerProb, _pageMargin)
-        ReadBoundedValue(_sectionItems(85).Values(0), 1, 1, 0, 1, _lineStyle.UpperProb, _footerLines)
-        If _pageMargin + _footerLines > 0 Then
-            _footerText = StringTable.GetString(1248011)
+        ReadBoundedValue(_sectionItems(84).Values(0), 1, 1, 0, 1, _lineStyle.LowerProb, _confidenceReadErrors)
+        ReadBoundedValue(_sectionItems(85).Values(0), 1, 1, 0, 1, _lineStyle.UpperProb, _readErrors)
+        If _confidenceReadErrors + _readErrors > 0 Then
+            _errorMessage = StringTable.GetString(1248011)
             GoTo ShowMessage
         End If
         ' Equal probabilities are rejected as well, so ProbRange is always positive past this
         ' check.
         If _lineStyle.LowerProb >= _lineStyle.UpperProb Then
-            _footerText = StringTable.GetString(1248090)
+            _errorMessage = StringTable.GetString(1248090)
             GoTo ShowMessage
         End If
         ' The normal quantile at 0 or 1 is unbounded, so the endpoints are clamped to -7 and 7
@@ -184,36 +184,36 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         _lineStyle.Subtitle = _linePlotParams.ReportSubTitle
         _linePlotParams.PlotSubtitle = ""
         _lineStyle.SurvivorCount = _linePlotParams.NumSurvivors + 1
-        ReadBoundedValue(_sectionItems(9).Values(0), 0, 1, 0, 1, _lineStyle.Plot.Scale, _footerLines)
-        If _footerLines > 0 Then
-            _footerText = StringTable.GetString(1248207)
+        ReadBoundedValue(_sectionItems(9).Values(0), 0, 1, 0, 1, _lineStyle.Plot.Scale, _readErrors)
+        If _readErrors > 0 Then
+            _errorMessage = StringTable.GetString(1248207)
             GoTo ShowMessage
         End If
 
         'Section options
-        _shadowOffset = SpecParser.ReadFirstValue(0, _sectionItems(67).Values(0))
-        _outlineWidth = SpecParser.ReadFirstValue(0, _sectionItems(68).Values(0))
-        _repeatCount = SpecParser.ReadFirstValue(0, _sectionItems(41).Values(0))
-        _stepCount = SpecParser.ReadFirstValue(0, _sectionItems(59).Values(0))
-        _endIndex = SpecParser.ReadFirstValue(0, _sectionItems(60).Values(0))
-        _hatchMode = SpecParser.ReadFirstValue(0, _sectionItems(61).Values(0))
-        _printMode = SpecParser.ReadFirstValue(0, _sectionItems(62).Values(0))
-        _exportFormat = SpecParser.ReadFirstValue(0, _sectionItems(63).Values(0))
-        _gridMode = SpecParser.ReadFirstValue(0, _sectionItems(64).Values(0))
-        _tickLength = SpecParser.ReadFirstValue(0, _sectionItems(65).Values(0))
-        _minorTickCount = SpecParser.ReadFirstValue(0, _sectionItems(66).Values(0))
-        _majorTickCount = SpecParser.ReadFirstValue(0, _sectionItems(141).Values(0))
-        _labelAngle = SpecParser.ReadFirstValue(0, _sectionItems(142).Values(0))
-        _decimalPlaces = SpecParser.ReadFirstValue(0, _sectionItems(143).Values(0))
-        _fontStyle = SpecParser.ReadFirstValue(0, _sectionItems(144).Values(0))
-        _borderStyle = SpecParser.ReadFirstValue(0, _sectionItems(145).Values(0))
+        _sectionOption67 = SpecParser.ReadFirstValue(0, _sectionItems(67).Values(0))
+        _sectionOption68 = SpecParser.ReadFirstValue(0, _sectionItems(68).Values(0))
+        _sectionOption41 = SpecParser.ReadFirstValue(0, _sectionItems(41).Values(0))
+        _sectionOption59 = SpecParser.ReadFirstValue(0, _sectionItems(59).Values(0))
+        _sectionOption60 = SpecParser.ReadFirstValue(0, _sectionItems(60).Values(0))
+        _sectionOption61 = SpecParser.ReadFirstValue(0, _sectionItems(61).Values(0))
+        _sectionOption62 = SpecParser.ReadFirstValue(0, _sectionItems(62).Values(0))
+        _sectionOption63 = SpecParser.ReadFirstValue(0, _sectionItems(63).Values(0))
+        _sectionOption64 = SpecParser.ReadFirstValue(0, _sectionItems(64).Values(0))
+        _sectionOption65 = SpecParser.ReadFirstValue(0, _sectionItems(65).Values(0))
+        _sectionOption66 = SpecParser.ReadFirstValue(0, _sectionItems(66).Values(0))
+        _sectionOption141 = SpecParser.ReadFirstValue(0, _sectionItems(141).Values(0))
+        _sectionOption142 = SpecParser.ReadFirstValue(0, _sectionItems(142).Values(0))
+        _sectionOption143 = SpecParser.ReadFirstValue(0, _sectionItems(143).Values(0))
+        _sectionOption144 = SpecParser.ReadFirstValue(0, _sectionItems(144).Values(0))
+        _sectionOption145 = SpecParser.ReadFirstValue(0, _sectionItems(145).Values(0))
         ' The sum is positive when any of these section options is set. Only then is the value
         ' list from item 78 parsed. Otherwise ValueCount and ValueList are left as they were.
-        _sectionCount = _outlineWidth + _repeatCount + _stepCount + _endIndex + _hatchMode + _shadowOffset + _exportFormat + _gridMode + _printMode + _tickLength + _minorTickCount + _majorTickCount + _labelAngle + _decimalPlaces + _fontStyle + _borderStyle
-        If _sectionCount > 0 Then
-            SpecParser.ParseDistributionSpec(CStr(_sectionItems(78).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _lineStyle.ValueCount, _lineStyle.ValueList, _footerText)
-            If Len(_footerText) > 0 Then
-                _footerText = StringTable.GetString(1248298) & _footerText
+        _chosenSectionCount = _sectionOption68 + _sectionOption41 + _sectionOption59 + _sectionOption60 + _sectionOption61 + _sectionOption67 + _sectionOption63 + _sectionOption64 + _sectionOption62 + _sectionOption65 + _sectionOption66 + _sectionOption141 + _sectionOption142 + _sectionOption143 + _sectionOption144 + _sectionOption145
+        If _chosenSectionCount > 0 Then
+            SpecParser.ParseDistributionSpec(CStr(_sectionItems(78).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _lineStyle.ValueCount, _lineStyle.ValueList, _errorMessage)
+            If Len(_errorMessage) > 0 Then
+                _errorMessage = StringTable.GetString(1248298) & _errorMessage
                 GoTo ShowMessage
             End If
         End If
@@ -249,36 +249,36 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
 
         If _lineStyle.Option117 <> 0 Then
             _lineStyle.Plot.ShowMeans = 1
-            ReadBoundedValue(_sectionItems(9).Values(0), 0, 1, 0, 1, _lineStyle.Plot.MeanSize, _footerLines)
+            ReadBoundedValue(_sectionItems(9).Values(0), 0, 1, 0, 1, _lineStyle.Plot.MeanSize, _readErrors)
         Else
             _lineStyle.Plot.ShowMeans = 0
         End If
         If _lineStyle.Option123 <> 0 Then
             _lineStyle.Plot.ShowBands = 1
-            ReadBoundedValue(_sectionItems(135).Values(0), 0, 1, 0, 1, _lineStyle.Plot.BandSize, _footerLines)
+            ReadBoundedValue(_sectionItems(135).Values(0), 0, 1, 0, 1, _lineStyle.Plot.BandSize, _readErrors)
         Else
             _lineStyle.Plot.ShowBands = 0
         End If
         If _lineStyle.Option124 <> 0 Then
             _lineStyle.Plot.ShowLines = 1
-            ReadBoundedValue(_sectionItems(125).Values(0), 0, 1, 0, 1, _lineStyle.Plot.LineSize, _footerLines)
+            ReadBoundedValue(_sectionItems(125).Values(0), 0, 1, 0, 1, _lineStyle.Plot.LineSize, _readErrors)
             _lineStyle.Option118 = CInt(_sectionItems(118).Values(0))
             ' Option118 selects the source. Zero reads four separate bounded values, and any other
             ' value parses a list from item 11.
             If _lineStyle.Option118 = 0 Then
-                ReadBoundedValue(_sectionItems(126).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value126, _footerLines)
-                ReadBoundedValue(_sectionItems(127).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value127, _footerLines)
-                ReadBoundedValue(_sectionItems(128).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value128, _footerLines)
-                ReadBoundedValue(_sectionItems(129).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value129, _footerLines)
+                ReadBoundedValue(_sectionItems(126).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value126, _readErrors)
+                ReadBoundedValue(_sectionItems(127).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value127, _readErrors)
+                ReadBoundedValue(_sectionItems(128).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value128, _readErrors)
+                ReadBoundedValue(_sectionItems(129).Values(0), 0, 1, 0, 1.0E+100, _lineStyle.Value129, _readErrors)
                 ' Values closer than 1E-8 are taken as equal and stop the run.
                 If Math.Abs(_lineStyle.Value129 - _lineStyle.Value126) < 0.00000001 Then
-                    _footerText = StringTable.GetString(1249096)
+                    _errorMessage = StringTable.GetString(1249096)
                     GoTo ShowMessage
                 End If
             Else
-                SpecParser.ParseDistributionSpec(CStr(_sectionItems(11).Values(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, _lineStyle.ListCount, _lineStyle.ListValues, _footerText)
-                If Len(_footerText) > 0 Then
-                    _footerText = StringTable.GetString(1247837) & _footerText
+                SpecParser.ParseDistributionSpec(CStr(_sectionItems(11).Values(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, _lineStyle.ListCount, _lineStyle.ListValues, _errorMessage)
+                If Len(_errorMessage) > 0 Then
+                    _errorMessage = StringTable.GetString(1247837) & _errorMessage
                     GoTo ShowMessage
                 End If
             End If
@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         End If
         ' The bitwise Or of the two integers is nonzero when either option is nonzero.
         If (_lineStyle.ReportOption19 Or _lineStyle.Option131) <> 0 Then
-            ReadBoundedValue(_sectionItems(139).Values(0), 0, 1, 0, 1, _lineStyle.Value139, _footerLines)
+            ReadBoundedValue(_sectionItems(139).Values(0), 0, 1, 0, 1, _lineStyle.Value139, _readErrors)
         End If
 
         'Set up the variables.
@@ -296,14 +296,14 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         CellWriter.ReadVariables(_sectionItems(1).Values(0), 0, 0, _lineStyle.XCount, _lineStyle.XFactors)
         ' Exactly one X variable is accepted.
         If _lineStyle.XCount <> 1 Then
-            _footerText = StringTable.GetString(1249155)
+            _errorMessage = StringTable.GetString(1249155)
             GoTo ShowMessage
         End If
         _lineStyle.XFactors(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
         CellWriter.ReadVariables(_sectionItems(3).Values(0), 0, 0, _lineStyle.GroupCount, _lineStyle.GroupFactors)
         ' Exactly one group variable is accepted.
         If _lineStyle.GroupCount <> 1 Then
-            _footerText = StringTable.GetString(1279007)
+            _errorMessage = StringTable.GetString(1279007)
             GoTo ShowMessage
         End If
         If _lineStyle.GroupCount = 1 Then
@@ -320,7 +320,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         CellWriter.ReadVariables(_sectionItems(6).Values(0), 0, 0, _lineStyle.LabelCount, _lineStyle.LabelFactors)
         ' Zero label variables or one is accepted.
         If _lineStyle.LabelCount > 1 Then
-            _footerText = StringTable.GetString(1249347)
+            _errorMessage = StringTable.GetString(1249347)
             GoTo ShowMessage
         End If
         ' The first sum is only used to size AllFactors. FactorCount is then reused as a running
@@ -356,27 +356,27 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         ReDim _values(_lineStyle.FactorCount)
 
         'Set the maximum variable number to read.
-        _dashStyle = 0
+        _maxVarNo = 0
         For _precision = 1 To _lineStyle.FactorCount
             _rowHeaders(_precision) = ColumnWriter.FormatFactor(_lineStyle.AllFactors(_precision), _lineStyle.Option14, 0)
             _values(_precision) = CType(_lineStyle.AllFactors(_precision).Var.Clone(), DataTypes.ValueType)
-            If _dashStyle < _lineStyle.AllFactors(_precision).Var.VarNo Then
-                _dashStyle = _lineStyle.AllFactors(_precision).Var.VarNo
+            If _maxVarNo < _lineStyle.AllFactors(_precision).Var.VarNo Then
+                _maxVarNo = _lineStyle.AllFactors(_precision).Var.VarNo
             End If
         Next
 
         ' Zeroed before the tables are built. The settings block below is written only if it is
         ' positive afterwards.
-        _colorIndex = 0
+        _pictureCount = 0
         ReportPrinter.ResetDocument(_heSettings)
         InitializeTables()
         _lineStyle.Plot.Alpha = _lineStyle.Alpha
         _lineStyle.RowCount = CellWriter.GetCount()
-        ReDim _cachedObjects(_dashStyle)
+        ReDim _cachedObjects(_maxVarNo)
         ComputeTables()
-        ' ComputeTables reports failure through _footerText, which stops the run before any
+        ' ComputeTables reports failure through _errorMessage, which stops the run before any
         ' section is written.
-        If Len(_footerText) > 0 Then
+        If Len(_errorMessage) > 0 Then
             GoTo ShowMessage
         End If
 
@@ -471,10 +471,10 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         If _lineStyle.Option16 <> 0 Then
             DrawPlots()
         End If
-        If _colorIndex > 0 Then
+        If _pictureCount > 0 Then
             _heSettings.PictureSizeFlag = 1
             _heSettings.FirstSectionTitle = 1
-            ReportPrinter.WritePictureSection(_colorIndex, StringTable.GetString(842708), 11, 11, 3, _columnHeaders, _markerStyle, _labels, _rulers, _sectionLists, _heSettings)
+            ReportPrinter.WritePictureSection(_pictureCount, StringTable.GetString(842708), 11, 11, 3, _columnHeaders, _markerStyle, _labels, _rulers, _sectionLists, _heSettings)
             If _lineStyle.Option74 <> 0 Then
                 ReportPrinter.WriteCells(StringTable.GetString(1249446), 0, _heSettings)
                 ReportPrinter.WriteCells(StringTable.GetString(1249668), 0, _heSettings)
@@ -497,7 +497,7 @@ ErrorHandler:
 ' RefreshPageDisplay is not called.
 ShowMessage:
         Cursor.Current = Cursors.Default
-        MsgBox(_footerText, MsgBoxStyle.OkOnly, Nothing)
+        MsgBox(_errorMessage, MsgBoxStyle.OkOnly, Nothing)
     End Sub
 End Class
 End Namespace

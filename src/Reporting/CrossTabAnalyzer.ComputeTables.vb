@@ -26,41 +26,41 @@ Namespace Reporting
             ReDim _lineStyle.GroupLabels(_lineStyle.RowCount)
 
             REM * Read the rows *
-            For _lineWidth = 1 To _lineStyle.RowCount
+            For _rowIndex = 1 To _lineStyle.RowCount
 
-                If _lineWidth Mod 50 = 0 Then
+                If _rowIndex Mod 50 = 0 Then
                     ProgressReporter.DoEvents()
                 End If
 
-                If FilterEngine.IsRowAllowed(_lineWidth) Then
+                If FilterEngine.IsRowAllowed(_rowIndex) Then
 
-                    CellWriter.ReadRecord(_lineWidth, _lineStyle.VarCount, _values, _cachedObjects, _seriesIndex)
+                    CellWriter.ReadRecord(_rowIndex, _lineStyle.VarCount, _values, _cachedObjects, _missingCount)
 
-                    ' _initialColumn is the reject flag for this row. It starts at 0, the checks
+                    ' _rejectRow is the reject flag for this row. It starts at 0, the checks
                     ' below only ever set it to 1, and a row is stored only if it is still 0 at
                     ' the end.
-                    _initialColumn = 0
+                    _rejectRow = 0
 
                     REM * Frequency variable *
                     If _lineStyle.FreqVarIndex > 0 Then
                         ' A row whose frequency is missing or below 1 is rejected, so every stored
                         ' Frequency is at least 1.
                         If _values(_lineStyle.FreqVarIndex).IsMissing Then
-                            _initialColumn = 1
+                            _rejectRow = 1
                         Else
-                            _maxValue = CDbl(_cachedObjects(_values(_lineStyle.FreqVarIndex).VarNo))
-                            If _maxValue < 1 Then
-                                _initialColumn = 1
+                            _frequency = CDbl(_cachedObjects(_values(_lineStyle.FreqVarIndex).VarNo))
+                            If _frequency < 1 Then
+                                _rejectRow = 1
                             End If
                         End If
                     Else
                         ' Without a frequency variable every row weighs 1.
-                        _maxValue = 1
+                        _frequency = 1
                     End If
 
                     REM * Group variable *
-                    If _values(_lineStyle.GroupVarIndex).IsMissing Or _initialColumn = 1 Then
-                        _initialColumn = 1
+                    If _values(_lineStyle.GroupVarIndex).IsMissing Or _rejectRow = 1 Then
+                        _rejectRow = 1
                     Else
                         Dim groupVarNo As Integer = _values(_lineStyle.GroupVarIndex).VarNo
                         Dim lateArgs As Object() = New Object() {_cachedObjects(groupVarNo)}
@@ -76,68 +76,68 @@ Namespace Reporting
                         ' Every other non-missing value goes to group 0 (the X side), so only two
                         ' groups ever exist.
                         If groupValue = _headerText Then
-                            _minValue = 1
+                            _rowGroup = 1
                         Else
-                            _minValue = 0
+                            _rowGroup = 0
                         End If
                     End If
 
                     REM * Response variables *
-                    If _initialColumn = 0 Then
-                        ' _weights holds this row's response values, not frequencies.
-                        ReDim _weights(_lineStyle.ResponseCount)
-                        _legendPosition = 0
+                    If _rejectRow = 0 Then
+                        ' _responseValues holds this row's response values, not frequencies.
+                        ReDim _responseValues(_lineStyle.ResponseCount)
+                        _missingResponseCount = 0
                         For _precision = 1 To _lineStyle.ResponseCount
-                            _tickCount = _lineStyle.FirstResponse + _precision - 1
+                            _responseColumn = _lineStyle.FirstResponse + _precision - 1
                             ' Counts the responses equal to -1.7E+308. If all of them match, the
                             ' row is rejected.
-                            If _cachedObjects(_values(_tickCount).VarNo) = -1.7E+308 Then
-                                _legendPosition = _legendPosition + 1
+                            If _cachedObjects(_values(_responseColumn).VarNo) = -1.7E+308 Then
+                                _missingResponseCount = _missingResponseCount + 1
                             End If
-                            _weights(_precision) = CDbl(_cachedObjects(_values(_tickCount).VarNo))
+                            _responseValues(_precision) = CDbl(_cachedObjects(_values(_responseColumn).VarNo))
                         Next
-                        If _legendPosition = _lineStyle.ResponseCount Then
-                            _initialColumn = 1
+                        If _missingResponseCount = _lineStyle.ResponseCount Then
+                            _rejectRow = 1
                         End If
                         ' Without a break variable and with several responses, any matching
                         ' response rejects the row, so all responses share the same rows. With a
                         ' break variable, partial rows are kept and pairs are screened at the
                         ' weight step.
-                        If _lineStyle.BreakVarIndex = 0 And _lineStyle.ResponseCount > 1 AndAlso _legendPosition > 0 Then
-                            _initialColumn = 1
+                        If _lineStyle.BreakVarIndex = 0 And _lineStyle.ResponseCount > 1 AndAlso _missingResponseCount > 0 Then
+                            _rejectRow = 1
                         End If
                     End If
 
                     REM * Break variable *
-                    If _initialColumn = 0 And _lineStyle.BreakVarIndex > 0 Then
+                    If _rejectRow = 0 And _lineStyle.BreakVarIndex > 0 Then
                         ' A blank break value rejects the row.
-                        _fileName = Trim(CStr(_cachedObjects(_values(_lineStyle.BreakVarIndex).VarNo)))
-                        If Len(_fileName) = 0 Then
-                            _initialColumn = 1
+                        _breakLabel = Trim(CStr(_cachedObjects(_values(_lineStyle.BreakVarIndex).VarNo)))
+                        If Len(_breakLabel) = 0 Then
+                            _rejectRow = 1
                         Else
-                            _labelFontSize = 0
-                            For _pixelHeight = 1 To _lineStyle.GroupCount
+                            _matchedLabel = 0
+                            For _labelIndex = 1 To _lineStyle.GroupCount
                                 ' Labels match without regard to case, and the first spelling seen
                                 ' is the one kept. GroupLabels was sized by RowCount, so a new
                                 ' label per row always fits.
-                                If UCase(_fileName) = UCase(_lineStyle.GroupLabels(_pixelHeight)) Then
-                                    _labelFontSize = _pixelHeight
+                                If UCase(_breakLabel) = UCase(_lineStyle.GroupLabels(_labelIndex)) Then
+                                    _matchedLabel = _labelIndex
                                     Exit For
                                 End If
                             Next
-                            If _labelFontSize = 0 Then
+                            If _matchedLabel = 0 Then
                                 _lineStyle.GroupCount = _lineStyle.GroupCount + 1
-                                _lineStyle.GroupLabels(_lineStyle.GroupCount) = _fileName
+                                _lineStyle.GroupLabels(_lineStyle.GroupCount) = _breakLabel
                             End If
                         End If
                     Else
                         ' Without a break variable the label is empty and every row later falls
                         ' into group 1.
-                        _fileName = ""
+                        _breakLabel = ""
                     End If
 
                     REM * Store the row *
-                    If _initialColumn = 0 Then
+                    If _rejectRow = 0 Then
                         _lineStyle.ValidRowCount = _lineStyle.ValidRowCount + 1
                         With _cellItems(_lineStyle.ValidRowCount)
                             ' Sized ResponseCount + 1 to match the 1-based indexing. The
@@ -145,11 +145,11 @@ Namespace Reporting
                             .Values = New Double(_lineStyle.ResponseCount) {}
                             .PlacementX = New Double(_lineStyle.ResponseCount) {}
                             .PlacementY = New Double(_lineStyle.ResponseCount) {}
-                            .Label = _fileName
-                            .Frequency = _maxValue
-                            .Group = _minValue
+                            .Label = _breakLabel
+                            .Frequency = _frequency
+                            .Group = _rowGroup
                             For _precision = 1 To _lineStyle.ResponseCount
-                                .Values(_precision) = _weights(_precision)
+                                .Values(_precision) = _responseValues(_precision)
                             Next
                         End With
                     End If
@@ -166,7 +166,7 @@ Namespace Reporting
             ' With no valid rows, only the footer message is set. The group tables stay
             ' unallocated and the statistics step is never reached.
             If _lineStyle.ValidRowCount < 1 Then
-                _footerText = StringTable.GetString(1248901)
+                _errorMessage = StringTable.GetString(1248901)
                 Exit Sub
             End If
 
@@ -182,25 +182,25 @@ Namespace Reporting
             End If
 
             REM * Assign each row to its group *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
                 If _lineStyle.BreakVarIndex > 0 Then
-                    With _cellItems(_pixelWidth)
-                        For _pixelHeight = 1 To _lineStyle.GroupCount
-                            If UCase(_lineStyle.GroupLabels(_pixelHeight)) = UCase(.Label) Then
-                                .GroupIndex = _pixelHeight
+                    With _cellItems(_itemIndex)
+                        For _labelIndex = 1 To _lineStyle.GroupCount
+                            If UCase(_lineStyle.GroupLabels(_labelIndex)) = UCase(.Label) Then
+                                .GroupIndex = _labelIndex
                                 Exit For
                             End If
                         Next
                     End With
                 Else
-                    _cellItems(_pixelWidth).GroupIndex = 1
+                    _cellItems(_itemIndex).GroupIndex = 1
                 End If
             Next
 
             REM * Allocate the group tables *
             ReDim _rulerItems(_lineStyle.GroupCount)
-            For _initialRow = 1 To _lineStyle.GroupCount
-                With _rulerItems(_initialRow)
+            For _groupIndex = 1 To _lineStyle.GroupCount
+                With _rulerItems(_groupIndex)
                     .Theta = New Double(_lineStyle.ResponseCount) {}
                     .Covariance = New Double(_lineStyle.ResponseCount, _lineStyle.ResponseCount) {}
                     .WeightX = New Double(_lineStyle.ResponseCount, _lineStyle.ResponseCount) {}
@@ -212,10 +212,10 @@ Namespace Reporting
                 End With
             Next
 
-            For _initialRow = 1 To _lineStyle.GroupCount
-                _rulerItems(_initialRow).Records = New SectionVariable.CellRecord(_lineStyle.ResponseCount) {}
+            For _groupIndex = 1 To _lineStyle.GroupCount
+                _rulerItems(_groupIndex).Records = New SectionVariable.CellRecord(_lineStyle.ResponseCount) {}
                 For _precision = 1 To _lineStyle.ResponseCount
-                    With _rulerItems(_initialRow).Records(_precision)
+                    With _rulerItems(_groupIndex).Records(_precision)
                         ' Sized by ValidRowCount so that even a group holding every row fits.
                         .AllValues = New Double(_lineStyle.ValidRowCount) {}
                         .ValuesX = New Double(_lineStyle.ValidRowCount) {}
@@ -230,33 +230,33 @@ Namespace Reporting
                         Else
                             ' With several groups, titles carry the break variable name and the
                             ' group label to tell the groups apart.
-                            .Title = _lineStyle.Responses(_precision).VarName & StringTable.GetString(926351) & _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_initialRow)
-                            .ShortTitle = _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_initialRow)
+                            .Title = _lineStyle.Responses(_precision).VarName & StringTable.GetString(926351) & _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_groupIndex)
+                            .ShortTitle = _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_groupIndex)
                         End If
                     End With
                 Next
             Next
 
             REM * Distribute the values into the groups *
-            For _lineWidth = 1 To _lineStyle.ValidRowCount
-                _initialRow = _cellItems(_lineWidth).GroupIndex
+            For _rowIndex = 1 To _lineStyle.ValidRowCount
+                _groupIndex = _cellItems(_rowIndex).GroupIndex
                 For _precision = 1 To _lineStyle.ResponseCount
                     ' Values equal to -1.7E+308 are skipped for that response only, so Count,
                     ' CountX and CountY can differ between responses of the same group.
-                    If _cellItems(_lineWidth).Values(_precision) <> -1.7E+308 Then
-                        With _rulerItems(_initialRow).Records(_precision)
+                    If _cellItems(_rowIndex).Values(_precision) <> -1.7E+308 Then
+                        With _rulerItems(_groupIndex).Records(_precision)
                             .Count = .Count + 1
-                            .AllValues(.Count) = _cellItems(_lineWidth).Values(_precision)
-                            .Groups(.Count) = _cellItems(_lineWidth).Group
-                            .Freqs(.Count) = _cellItems(_lineWidth).Frequency
-                            If _cellItems(_lineWidth).Group = 0 Then
+                            .AllValues(.Count) = _cellItems(_rowIndex).Values(_precision)
+                            .Groups(.Count) = _cellItems(_rowIndex).Group
+                            .Freqs(.Count) = _cellItems(_rowIndex).Frequency
+                            If _cellItems(_rowIndex).Group = 0 Then
                                 .CountX = .CountX + 1
-                                .ValuesX(.CountX) = _cellItems(_lineWidth).Values(_precision)
-                                .FreqsX(.CountX) = _cellItems(_lineWidth).Frequency
+                                .ValuesX(.CountX) = _cellItems(_rowIndex).Values(_precision)
+                                .FreqsX(.CountX) = _cellItems(_rowIndex).Frequency
                             Else
                                 .CountY = .CountY + 1
-                                .ValuesY(.CountY) = _cellItems(_lineWidth).Values(_precision)
-                                .FreqsY(.CountY) = _cellItems(_lineWidth).Frequency
+                                .ValuesY(.CountY) = _cellItems(_rowIndex).Values(_precision)
+                                .FreqsY(.CountY) = _cellItems(_rowIndex).Frequency
                             End If
                         End With
                     End If
@@ -264,9 +264,9 @@ Namespace Reporting
             Next
 
             REM * Summaries, means and standard deviations *
-            For _initialRow = 1 To _lineStyle.GroupCount
+            For _groupIndex = 1 To _lineStyle.GroupCount
                 For _precision = 1 To _lineStyle.ResponseCount
-                    With _rulerItems(_initialRow).Records(_precision)
+                    With _rulerItems(_groupIndex).Records(_precision)
                         ' Each summary also yields the sorted values and frequencies that the
                         ' moment calls below read, so it must run first.
                         ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .AllSortedCount, .AllSortedValues, .AllSortedFreqs, .AllSummary)
@@ -297,24 +297,24 @@ Namespace Reporting
             Next
 
             REM * Group weights and pairwise comparisons *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
-                _initialRow = _cellItems(_pixelWidth).GroupIndex
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
+                _groupIndex = _cellItems(_itemIndex).GroupIndex
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
                         ' WeightX(p, q) and WeightY(p, q) sum the frequencies of rows where both
                         ' responses p and q are present. Only the upper triangle is accumulated
                         ' and then mirrored, and the diagonal is the per-response weight used for
                         ' Theta and the placements.
-                        If Not (_cellItems(_pixelWidth).Values(_printWidth) = -1.7E+308) And Not (_cellItems(_pixelWidth).Values(_dpi) = -1.7E+308) Then
-                            If _cellItems(_pixelWidth).Group = 0 Then
-                                _rulerItems(_initialRow).WeightX(_printWidth, _dpi) = _rulerItems(_initialRow).WeightX(_printWidth, _dpi) + _cellItems(_pixelWidth).Frequency
-                                If _printWidth <> _dpi Then
-                                    _rulerItems(_initialRow).WeightX(_dpi, _printWidth) = _rulerItems(_initialRow).WeightX(_printWidth, _dpi)
+                        If Not (_cellItems(_itemIndex).Values(_rowResponse) = -1.7E+308) And Not (_cellItems(_itemIndex).Values(_columnResponse) = -1.7E+308) Then
+                            If _cellItems(_itemIndex).Group = 0 Then
+                                _rulerItems(_groupIndex).WeightX(_rowResponse, _columnResponse) = _rulerItems(_groupIndex).WeightX(_rowResponse, _columnResponse) + _cellItems(_itemIndex).Frequency
+                                If _rowResponse <> _columnResponse Then
+                                    _rulerItems(_groupIndex).WeightX(_columnResponse, _rowResponse) = _rulerItems(_groupIndex).WeightX(_rowResponse, _columnResponse)
                                 End If
                             Else
-                                _rulerItems(_initialRow).WeightY(_printWidth, _dpi) = _rulerItems(_initialRow).WeightY(_printWidth, _dpi) + _cellItems(_pixelWidth).Frequency
-                                If _printWidth <> _dpi Then
-                                    _rulerItems(_initialRow).WeightY(_dpi, _printWidth) = _rulerItems(_initialRow).WeightY(_printWidth, _dpi)
+                                _rulerItems(_groupIndex).WeightY(_rowResponse, _columnResponse) = _rulerItems(_groupIndex).WeightY(_rowResponse, _columnResponse) + _cellItems(_itemIndex).Frequency
+                                If _rowResponse <> _columnResponse Then
+                                    _rulerItems(_groupIndex).WeightY(_columnResponse, _rowResponse) = _rulerItems(_groupIndex).WeightY(_rowResponse, _columnResponse)
                                 End If
                             End If
                         End If
@@ -324,14 +324,14 @@ Namespace Reporting
                 ' For every group-1 row, each group-0 row in the same stratum is compared. The X
                 ' value is always passed first here and in the placement step, so Theta and the
                 ' placements agree in direction. Each comparison is weighted by both frequencies.
-                If _cellItems(_pixelWidth).Group = 1 Then
-                    For _printHeight = 1 To _lineStyle.ValidRowCount
-                        If _cellItems(_printHeight).Group = 0 And _initialRow = _cellItems(_printHeight).GroupIndex Then
+                If _cellItems(_itemIndex).Group = 1 Then
+                    For _otherItemIndex = 1 To _lineStyle.ValidRowCount
+                        If _cellItems(_otherItemIndex).Group = 0 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
                             For _precision = 1 To _lineStyle.ResponseCount
-                                _scaleX = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_printHeight).Values(_precision), _cellItems(_pixelWidth).Values(_precision))
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_precision), _cellItems(_itemIndex).Values(_precision))
                                 ' Comparisons that return -1.7E+308 add nothing.
-                                If _scaleX <> -1.7E+308 Then
-                                    _rulerItems(_initialRow).Theta(_precision) = _rulerItems(_initialRow).Theta(_precision) + _scaleX * _cellItems(_pixelWidth).Frequency * _cellItems(_printHeight).Frequency
+                                If _comparison <> -1.7E+308 Then
+                                    _rulerItems(_groupIndex).Theta(_precision) = _rulerItems(_groupIndex).Theta(_precision) + _comparison * _cellItems(_itemIndex).Frequency * _cellItems(_otherItemIndex).Frequency
                                 End If
                             Next
                         End If
@@ -339,9 +339,9 @@ Namespace Reporting
                 End If
             Next
 
-            For _initialRow = 1 To _lineStyle.GroupCount
+            For _groupIndex = 1 To _lineStyle.GroupCount
                 For _precision = 1 To _lineStyle.ResponseCount
-                    With _rulerItems(_initialRow)
+                    With _rulerItems(_groupIndex)
                         If .WeightX(_precision, _precision) > 0 And .WeightY(_precision, _precision) > 0 Then
                             ' Theta becomes the weighted mean comparison over all X-Y pairs. For
                             ' example, two X rows of frequency 1 and one Y row of frequency 2 with
@@ -356,29 +356,29 @@ Namespace Reporting
             Next
 
             REM * Placements of each row against the other group *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
-                _initialRow = _cellItems(_pixelWidth).GroupIndex
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
+                _groupIndex = _cellItems(_itemIndex).GroupIndex
                 ' An X row's placement is its weighted mean comparison against the Y rows of its
                 ' stratum, divided by the Y weight. Y rows are averaged over the X weight the same
                 ' way.
-                If _cellItems(_pixelWidth).Group = 0 Then
-                    For _printHeight = 1 To _lineStyle.ValidRowCount
-                        If _cellItems(_printHeight).Group = 1 And _initialRow = _cellItems(_printHeight).GroupIndex Then
+                If _cellItems(_itemIndex).Group = 0 Then
+                    For _otherItemIndex = 1 To _lineStyle.ValidRowCount
+                        If _cellItems(_otherItemIndex).Group = 1 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
                             For _precision = 1 To _lineStyle.ResponseCount
-                                _scaleX = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_pixelWidth).Values(_precision), _cellItems(_printHeight).Values(_precision))
-                                If _scaleX <> -1.7E+308 Then
-                                    _cellItems(_pixelWidth).PlacementX(_precision) = _cellItems(_pixelWidth).PlacementX(_precision) + _scaleX * _cellItems(_printHeight).Frequency / _rulerItems(_initialRow).WeightY(_precision, _precision)
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_itemIndex).Values(_precision), _cellItems(_otherItemIndex).Values(_precision))
+                                If _comparison <> -1.7E+308 Then
+                                    _cellItems(_itemIndex).PlacementX(_precision) = _cellItems(_itemIndex).PlacementX(_precision) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightY(_precision, _precision)
                                 End If
                             Next
                         End If
                     Next
                 Else
-                    For _printHeight = 1 To _lineStyle.ValidRowCount
-                        If _cellItems(_printHeight).Group = 0 And _initialRow = _cellItems(_printHeight).GroupIndex Then
+                    For _otherItemIndex = 1 To _lineStyle.ValidRowCount
+                        If _cellItems(_otherItemIndex).Group = 0 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
                             For _precision = 1 To _lineStyle.ResponseCount
-                                _scaleX = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_printHeight).Values(_precision), _cellItems(_pixelWidth).Values(_precision))
-                                If _scaleX <> -1.7E+308 Then
-                                    _cellItems(_pixelWidth).PlacementY(_precision) = _cellItems(_pixelWidth).PlacementY(_precision) + _scaleX * _cellItems(_printHeight).Frequency / _rulerItems(_initialRow).WeightX(_precision, _precision)
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_precision), _cellItems(_itemIndex).Values(_precision))
+                                If _comparison <> -1.7E+308 Then
+                                    _cellItems(_itemIndex).PlacementY(_precision) = _cellItems(_itemIndex).PlacementY(_precision) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightX(_precision, _precision)
                                 End If
                             Next
                         End If
@@ -387,22 +387,22 @@ Namespace Reporting
             Next
 
             REM * Correlations: sums for the means *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
                 ' Means are summed first and divided below before any deviations are taken,
                 ' because the sums of squares need the finished means.
-                _initialRow = _cellItems(_pixelWidth).GroupIndex
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        If _cellItems(_pixelWidth).Values(_printWidth) <> -1.7E+308 And _cellItems(_pixelWidth).Values(_dpi) <> -1.7E+308 Then
-                        With _rulerItems(_initialRow)
-                            If _cellItems(_pixelWidth).Group = 0 Then
-                                .CorrX(_printWidth, _dpi).N = .CorrX(_printWidth, _dpi).N + _cellItems(_pixelWidth).Frequency
-                                .CorrX(_printWidth, _dpi).MeanX = .CorrX(_printWidth, _dpi).MeanX + _cellItems(_pixelWidth).Frequency * _cellItems(_pixelWidth).Values(_printWidth)
-                                .CorrX(_printWidth, _dpi).MeanY = .CorrX(_printWidth, _dpi).MeanY + _cellItems(_pixelWidth).Frequency * _cellItems(_pixelWidth).Values(_dpi)
+                _groupIndex = _cellItems(_itemIndex).GroupIndex
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        If _cellItems(_itemIndex).Values(_rowResponse) <> -1.7E+308 And _cellItems(_itemIndex).Values(_columnResponse) <> -1.7E+308 Then
+                        With _rulerItems(_groupIndex)
+                            If _cellItems(_itemIndex).Group = 0 Then
+                                .CorrX(_rowResponse, _columnResponse).N = .CorrX(_rowResponse, _columnResponse).N + _cellItems(_itemIndex).Frequency
+                                .CorrX(_rowResponse, _columnResponse).MeanX = .CorrX(_rowResponse, _columnResponse).MeanX + _cellItems(_itemIndex).Frequency * _cellItems(_itemIndex).Values(_rowResponse)
+                                .CorrX(_rowResponse, _columnResponse).MeanY = .CorrX(_rowResponse, _columnResponse).MeanY + _cellItems(_itemIndex).Frequency * _cellItems(_itemIndex).Values(_columnResponse)
                             Else
-                                .CorrY(_printWidth, _dpi).N = .CorrY(_printWidth, _dpi).N + _cellItems(_pixelWidth).Frequency
-                                .CorrY(_printWidth, _dpi).MeanX = .CorrY(_printWidth, _dpi).MeanX + _cellItems(_pixelWidth).Frequency * _cellItems(_pixelWidth).Values(_printWidth)
-                                .CorrY(_printWidth, _dpi).MeanY = .CorrY(_printWidth, _dpi).MeanY + _cellItems(_pixelWidth).Frequency * _cellItems(_pixelWidth).Values(_dpi)
+                                .CorrY(_rowResponse, _columnResponse).N = .CorrY(_rowResponse, _columnResponse).N + _cellItems(_itemIndex).Frequency
+                                .CorrY(_rowResponse, _columnResponse).MeanX = .CorrY(_rowResponse, _columnResponse).MeanX + _cellItems(_itemIndex).Frequency * _cellItems(_itemIndex).Values(_rowResponse)
+                                .CorrY(_rowResponse, _columnResponse).MeanY = .CorrY(_rowResponse, _columnResponse).MeanY + _cellItems(_itemIndex).Frequency * _cellItems(_itemIndex).Values(_columnResponse)
                             End If
                         End With
                         End If
@@ -410,10 +410,10 @@ Namespace Reporting
                 Next
             Next
 
-            For _initialRow = 1 To _lineStyle.GroupCount
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        With _rulerItems(_initialRow).CorrX(_printWidth, _dpi)
+            For _groupIndex = 1 To _lineStyle.GroupCount
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        With _rulerItems(_groupIndex).CorrX(_rowResponse, _columnResponse)
                             ' N stays 0 for a side with no rows in the group; its means are then
                             ' left as 0.
                             If .N > 0 Then
@@ -421,7 +421,7 @@ Namespace Reporting
                                 .MeanY = .MeanY / .N
                             End If
                         End With
-                        With _rulerItems(_initialRow).CorrY(_printWidth, _dpi)
+                        With _rulerItems(_groupIndex).CorrY(_rowResponse, _columnResponse)
                             If .N > 0 Then
                                 .MeanX = .MeanX / .N
                                 .MeanY = .MeanY / .N
@@ -432,36 +432,36 @@ Namespace Reporting
             Next
 
             REM * Correlations: sums of squares and cross products *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
-                _initialRow = _cellItems(_pixelWidth).GroupIndex
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        If _cellItems(_pixelWidth).Values(_printWidth) = -1.7E+308 Or _cellItems(_pixelWidth).Values(_dpi) = -1.7E+308 Then
-                        ElseIf _cellItems(_pixelWidth).Group = 0 Then
-                            With _rulerItems(_initialRow).CorrX(_printWidth, _dpi)
-                                _topMargin = _cellItems(_pixelWidth).Values(_printWidth) - .MeanX
-                                _lineSpacing = _cellItems(_pixelWidth).Values(_dpi) - .MeanY
-                                .SDX = .SDX + _topMargin * _topMargin * _cellItems(_pixelWidth).Frequency
-                                .SDY = .SDY + _lineSpacing * _lineSpacing * _cellItems(_pixelWidth).Frequency
-                                .SXY = .SXY + _topMargin * _lineSpacing * _cellItems(_pixelWidth).Frequency
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
+                _groupIndex = _cellItems(_itemIndex).GroupIndex
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        If _cellItems(_itemIndex).Values(_rowResponse) = -1.7E+308 Or _cellItems(_itemIndex).Values(_columnResponse) = -1.7E+308 Then
+                        ElseIf _cellItems(_itemIndex).Group = 0 Then
+                            With _rulerItems(_groupIndex).CorrX(_rowResponse, _columnResponse)
+                                _xDeviation = _cellItems(_itemIndex).Values(_rowResponse) - .MeanX
+                                _yDeviation = _cellItems(_itemIndex).Values(_columnResponse) - .MeanY
+                                .SDX = .SDX + _xDeviation * _xDeviation * _cellItems(_itemIndex).Frequency
+                                .SDY = .SDY + _yDeviation * _yDeviation * _cellItems(_itemIndex).Frequency
+                                .SXY = .SXY + _xDeviation * _yDeviation * _cellItems(_itemIndex).Frequency
                             End With
                         Else
-                            With _rulerItems(_initialRow).CorrY(_printWidth, _dpi)
-                                _topMargin = _cellItems(_pixelWidth).Values(_printWidth) - .MeanX
-                                _lineSpacing = _cellItems(_pixelWidth).Values(_dpi) - .MeanY
-                                .SDX = .SDX + _topMargin * _topMargin * _cellItems(_pixelWidth).Frequency
-                                .SDY = .SDY + _lineSpacing * _lineSpacing * _cellItems(_pixelWidth).Frequency
-                                .SXY = .SXY + _topMargin * _lineSpacing * _cellItems(_pixelWidth).Frequency
+                            With _rulerItems(_groupIndex).CorrY(_rowResponse, _columnResponse)
+                                _xDeviation = _cellItems(_itemIndex).Values(_rowResponse) - .MeanX
+                                _yDeviation = _cellItems(_itemIndex).Values(_columnResponse) - .MeanY
+                                .SDX = .SDX + _xDeviation * _xDeviation * _cellItems(_itemIndex).Frequency
+                                .SDY = .SDY + _yDeviation * _yDeviation * _cellItems(_itemIndex).Frequency
+                                .SXY = .SXY + _xDeviation * _yDeviation * _cellItems(_itemIndex).Frequency
                             End With
                         End If
                     Next
                 Next
             Next
 
-            For _initialRow = 1 To _lineStyle.GroupCount
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        With _rulerItems(_initialRow).CorrX(_printWidth, _dpi)
+            For _groupIndex = 1 To _lineStyle.GroupCount
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        With _rulerItems(_groupIndex).CorrX(_rowResponse, _columnResponse)
                             ' r is taken while SDX and SDY still hold sums of squares, so this
                             ' step must come before they are turned into standard deviations. If
                             ' either sum is 0, r stays 0.
@@ -479,7 +479,7 @@ Namespace Reporting
                                 .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
                             End If
                         End With
-                        With _rulerItems(_initialRow).CorrY(_printWidth, _dpi)
+                        With _rulerItems(_groupIndex).CorrY(_rowResponse, _columnResponse)
                             .r = Math.Sqrt(Math.Abs(.SDX * .SDY))
                             If .r > 0 Then
                                 .r = .SXY / .r
@@ -491,55 +491,55 @@ Namespace Reporting
                                 .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
                             End If
                         End With
-                        If _printWidth <> _dpi Then
+                        If _rowResponse <> _columnResponse Then
                             ' The lower triangle gets its own copy of the upper-triangle result.
-                            _rulerItems(_initialRow).CorrX(_dpi, _printWidth) = CType(_rulerItems(_initialRow).CorrX(_printWidth, _dpi).Clone(), SectionVariable.CorrType)
-                            _rulerItems(_initialRow).CorrY(_dpi, _printWidth) = CType(_rulerItems(_initialRow).CorrY(_printWidth, _dpi).Clone(), SectionVariable.CorrType)
+                            _rulerItems(_groupIndex).CorrX(_columnResponse, _rowResponse) = CType(_rulerItems(_groupIndex).CorrX(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
+                            _rulerItems(_groupIndex).CorrY(_columnResponse, _rowResponse) = CType(_rulerItems(_groupIndex).CorrY(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
                         End If
                     Next
                 Next
             Next
 
             REM * Covariances of the placements *
-            For _pixelWidth = 1 To _lineStyle.ValidRowCount
-                _initialRow = _cellItems(_pixelWidth).GroupIndex
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        With _rulerItems(_initialRow)
-                            If _cellItems(_pixelWidth).Group = 0 Then
+            For _itemIndex = 1 To _lineStyle.ValidRowCount
+                _groupIndex = _cellItems(_itemIndex).GroupIndex
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        With _rulerItems(_groupIndex)
+                            If _cellItems(_itemIndex).Group = 0 Then
                                 ' Weighted cross products of the placements around Theta. These
                                 ' use the same upper triangle and are mirrored only in the final
                                 ' step.
-                                .CovX(_printWidth, _dpi) = .CovX(_printWidth, _dpi) + (_cellItems(_pixelWidth).PlacementX(_printWidth) - .Theta(_printWidth)) * (_cellItems(_pixelWidth).PlacementX(_dpi) - .Theta(_dpi)) * _cellItems(_pixelWidth).Frequency
+                                .CovX(_rowResponse, _columnResponse) = .CovX(_rowResponse, _columnResponse) + (_cellItems(_itemIndex).PlacementX(_rowResponse) - .Theta(_rowResponse)) * (_cellItems(_itemIndex).PlacementX(_columnResponse) - .Theta(_columnResponse)) * _cellItems(_itemIndex).Frequency
                             Else
-                                .CovY(_printWidth, _dpi) = .CovY(_printWidth, _dpi) + (_cellItems(_pixelWidth).PlacementY(_printWidth) - .Theta(_printWidth)) * (_cellItems(_pixelWidth).PlacementY(_dpi) - .Theta(_dpi)) * _cellItems(_pixelWidth).Frequency
+                                .CovY(_rowResponse, _columnResponse) = .CovY(_rowResponse, _columnResponse) + (_cellItems(_itemIndex).PlacementY(_rowResponse) - .Theta(_rowResponse)) * (_cellItems(_itemIndex).PlacementY(_columnResponse) - .Theta(_columnResponse)) * _cellItems(_itemIndex).Frequency
                             End If
                         End With
                     Next
                 Next
             Next
 
-            For _initialRow = 1 To _lineStyle.GroupCount
-                For _printWidth = 1 To _lineStyle.ResponseCount
-                    For _dpi = _printWidth To _lineStyle.ResponseCount
-                        With _rulerItems(_initialRow)
-                            If .WeightX(_printWidth, _dpi) > 1 Then
+            For _groupIndex = 1 To _lineStyle.GroupCount
+                For _rowResponse = 1 To _lineStyle.ResponseCount
+                    For _columnResponse = _rowResponse To _lineStyle.ResponseCount
+                        With _rulerItems(_groupIndex)
+                            If .WeightX(_rowResponse, _columnResponse) > 1 Then
                                 ' Each side's covariance is divided by its weight minus 1 and then
                                 ' by its weight, and the two sides are added. For example, 0.04
                                 ' with WeightX 10 gives 0.004, and 0.06 with WeightY 20 gives
                                 ' 0.003, for a Covariance of 0.007. A side with weight 1 or less
                                 ' adds nothing.
-                                .CovX(_printWidth, _dpi) = .CovX(_printWidth, _dpi) / (.WeightX(_printWidth, _dpi) - 1)
-                                .Covariance(_printWidth, _dpi) = .CovX(_printWidth, _dpi) / .WeightX(_printWidth, _dpi)
-                                If _printWidth <> _dpi Then
-                                    .Covariance(_dpi, _printWidth) = .Covariance(_printWidth, _dpi)
+                                .CovX(_rowResponse, _columnResponse) = .CovX(_rowResponse, _columnResponse) / (.WeightX(_rowResponse, _columnResponse) - 1)
+                                .Covariance(_rowResponse, _columnResponse) = .CovX(_rowResponse, _columnResponse) / .WeightX(_rowResponse, _columnResponse)
+                                If _rowResponse <> _columnResponse Then
+                                    .Covariance(_columnResponse, _rowResponse) = .Covariance(_rowResponse, _columnResponse)
                                 End If
                             End If
-                            If .WeightY(_printWidth, _dpi) > 1 Then
-                                .CovY(_printWidth, _dpi) = .CovY(_printWidth, _dpi) / (.WeightY(_printWidth, _dpi) - 1)
-                                .Covariance(_printWidth, _dpi) = .Covariance(_printWidth, _dpi) + .CovY(_printWidth, _dpi) / .WeightY(_printWidth, _dpi)
-                                If _printWidth <> _dpi Then
-                                    .Covariance(_dpi, _printWidth) = .Covariance(_printWidth, _dpi)
+                            If .WeightY(_rowResponse, _columnResponse) > 1 Then
+                                .CovY(_rowResponse, _columnResponse) = .CovY(_rowResponse, _columnResponse) / (.WeightY(_rowResponse, _columnResponse) - 1)
+                                .Covariance(_rowResponse, _columnResponse) = .Covariance(_rowResponse, _columnResponse) + .CovY(_rowResponse, _columnResponse) / .WeightY(_rowResponse, _columnResponse)
+                                If _rowResponse <> _columnResponse Then
+                                    .Covariance(_columnResponse, _rowResponse) = .Covariance(_rowResponse, _columnResponse)
                                 End If
                             End If
                         End With

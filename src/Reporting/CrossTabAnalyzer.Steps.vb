@@ -22,7 +22,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
 
     ''' <summary>The ROC curves' plot, which the picture section after the report places.</summary>
     Private Sub DrawPlots()
-        CrossProducts.WriteCurvePlot(_lineStyle, _rulerItems, _gridCells, _colorIndex, _columnHeaders)
+        CrossProducts.WriteCurvePlot(_lineStyle, _rulerItems, _gridCells, _pictureCount, _columnHeaders)
     End Sub
 
     ''' <summary>Closes the report's sections.</summary>

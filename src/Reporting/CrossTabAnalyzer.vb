@@ -11,47 +11,47 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
     Private _columnCount As Integer
     Private _gridRows As Integer
     Private _gridColumns As Integer
-    Private _scaleX As Double
+    Private _comparison As Double
     Private _scaleY As Double
-    Private _labelFontSize As Integer
-    Private _tickCount As Integer
-    Private _legendPosition As Integer
-    Private _minValue As Double
-    Private _maxValue As Double
-    Private _seriesIndex As Integer
+    Private _matchedLabel As Integer
+    Private _responseColumn As Integer
+    Private _missingResponseCount As Integer
+    Private _rowGroup As Double
+    Private _frequency As Double
+    Private _missingCount As Integer
     Private _pointSize As Integer
-    Private _lineWidth As Integer
+    Private _rowIndex As Integer
     Private _markerStyle As Integer
-    Private _colorIndex As Integer
-    Private _dashStyle As Integer
+    Private _pictureCount As Integer
+    Private _maxVarNo As Integer
     Private _precision As Integer
-    Private _sectionCount As Integer
+    Private _chosenSectionCount As Integer
     Private _selectedSection As Integer
     Private _zoomLevel As Integer
     Private _offsetX As Integer
     Private _offsetY As Integer
     Private _axisFlags As Integer
     Private _startIndex As Integer
-    Private _endIndex As Integer
-    Private _stepCount As Integer
-    Private _repeatCount As Integer
-    Private _outlineWidth As Integer
-    Private _shadowOffset As Integer
-    Private _hatchMode As Integer
-    Private _printMode As Integer
-    Private _exportFormat As Integer
-    Private _gridMode As Integer
-    Private _tickLength As Integer
-    Private _minorTickCount As Integer
-    Private _majorTickCount As Integer
-    Private _labelAngle As Integer
-    Private _decimalPlaces As Integer
-    Private _fontStyle As Integer
-    Private _borderStyle As Integer
+    Private _sectionOption60 As Integer
+    Private _sectionOption59 As Integer
+    Private _sectionOption41 As Integer
+    Private _sectionOption68 As Integer
+    Private _sectionOption67 As Integer
+    Private _sectionOption61 As Integer
+    Private _sectionOption62 As Integer
+    Private _sectionOption63 As Integer
+    Private _sectionOption64 As Integer
+    Private _sectionOption65 As Integer
+    Private _sectionOption66 As Integer
+    Private _sectionOption141 As Integer
+    Private _sectionOption142 As Integer
+    Private _sectionOption143 As Integer
+    Private _sectionOption144 As Integer
+    Private _sectionOption145 As Integer
     Private _headerText As String
-    Private _footerLines As Integer
-    Private _pageMargin As Integer
-    Private _footerText As String
+    Private _readErrors As Integer
+    Private _confidenceReadErrors As Integer
+    Private _errorMessage As String
     Private _lineStyle As SectionVariable.CellFormat
     ''' <summary>
     ''' Arrays declared with empty parentheses start as Nothing. Length, UBound or indexing on them
@@ -85,15 +85,15 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
     Private _blockItems() As SectionModels.BlockItem
     Private _columnHeaders() As String
     Private _rowHeaders() As String
-    Private _initialRow As Integer
-    Private _initialColumn As Integer
+    Private _groupIndex As Integer
+    Private _rejectRow As Integer
     Private _lastRow As Integer
-    Private _fileName As String
-    Private _printWidth As Integer
-    Private _printHeight As Integer
-    Private _pixelWidth As Integer
-    Private _pixelHeight As Integer
-    Private _dpi As Integer
+    Private _breakLabel As String
+    Private _rowResponse As Integer
+    Private _otherItemIndex As Integer
+    Private _itemIndex As Integer
+    Private _labelIndex As Integer
+    Private _columnResponse As Integer
     Private _xOrigin As Double
     Private _yOrigin As Double
     ''' <summary>
@@ -109,16 +109,16 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
     Private _lastVisible As Integer
     Private _leftMargin As Integer
     Private _rightMargin As Integer
-    Private _topMargin As Double
+    Private _xDeviation As Double
     Private _bottomMargin As Double
     Private _gapWidth As Double
     Private _barWidth As Double
-    Private _lineSpacing As Double
+    Private _yDeviation As Double
     Private _xValues() As Double
     Private _yValues() As Double
     Private _sectionItems() As ReportTypes.CellRecord
     Private _panel As FENBEFEN.PanelFrm
-    Private _weights() As Double
+    Private _responseValues() As Double
     Private _startRow As Integer
     Private _endRow As Integer
 
