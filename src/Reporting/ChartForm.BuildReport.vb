@@ -11,7 +11,7 @@ Namespace Reporting
 
         ''' <summary>
         ''' Builds the whole report from the panel cells. Any bad input ends at ShowMessage with the
-        ''' text in _caption, and run-time errors go to ErrorTrap.
+        ''' text in _errorMessage, and run-time errors go to ErrorTrap.
         ''' </summary>
         Friend Sub BuildReport(ByRef mode As Integer, ByRef cells() As ReportTypes.CellRecord, ByRef panel As FENBEFEN.PanelFrm)
 
@@ -46,11 +46,11 @@ Namespace Reporting
                 _format.LabelOption = 2
             End If
 
-            ' A non-empty _caption after parsing signals a parse error. It gets a prefix and is
+            ' A non-empty _errorMessage after parsing signals a parse error. It gets a prefix and is
             ' shown without building the report.
-            SpecParser.ParseDistributionSpec(CStr(_cellStyles(77).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _format.NullCount, _format.NullValues, _caption)
-            If Len(_caption) > 0 Then
-                _caption = StringTable.GetString(1249035) & _caption
+            SpecParser.ParseDistributionSpec(CStr(_cellStyles(77).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _format.NullCount, _format.NullValues, _errorMessage)
+            If Len(_errorMessage) > 0 Then
+                _errorMessage = StringTable.GetString(1249035) & _errorMessage
                 GoTo ShowMessage
             End If
 
@@ -74,9 +74,9 @@ Namespace Reporting
             End If
             _format.ShowDefinitions = CInt(lateResult)
 
-            ReadBoundedValue(_cellStyles(71).Values(0), 0, 1, 0.0, 100.0, _format.Alpha, _height)
-            If _height > 0 Then
-                _caption = StringTable.GetString(1247886)
+            ReadBoundedValue(_cellStyles(71).Values(0), 0, 1, 0.0, 100.0, _format.Alpha, _readErrors)
+            If _readErrors > 0 Then
+                _errorMessage = StringTable.GetString(1247886)
                 GoTo ShowMessage
             End If
             ' The panel holds a confidence percentage, which is turned into alpha here: 95 becomes
@@ -98,17 +98,17 @@ Namespace Reporting
             _format.Bounds.Alpha = _format.TailAlpha
             _format.Bounds.Z = Math.Abs(NormalDistribution.ComputeNormalQuantile(_format.TailAlpha))
 
-            ReadBoundedValue(_cellStyles(84).Values(0), 1, 1, 0.0, 1.0, _format.LowerLimit, _height)
-            ReadBoundedValue(_cellStyles(85).Values(0), 1, 1, 0.0, 1.0, _format.UpperLimit, _width)
-            ' _height and _width act as error flags here, and any nonzero flag rejects the limits.
+            ReadBoundedValue(_cellStyles(84).Values(0), 1, 1, 0.0, 1.0, _format.LowerLimit, _readErrors)
+            ReadBoundedValue(_cellStyles(85).Values(0), 1, 1, 0.0, 1.0, _format.UpperLimit, _otherReadErrors)
+            ' _readErrors and _otherReadErrors act as error flags here, and any nonzero flag rejects the limits.
             ' The flag set while reading the confidence level is tested before it is overwritten.
-            If _height + _width > 0 Then
-                _caption = StringTable.GetString(1248011)
+            If _readErrors + _otherReadErrors > 0 Then
+                _errorMessage = StringTable.GetString(1248011)
                 GoTo ShowMessage
             End If
             ' Equal limits are rejected as well, so LimitWidth is strictly positive from here on.
             If _format.LowerLimit >= _format.UpperLimit Then
-                _caption = StringTable.GetString(1248090)
+                _errorMessage = StringTable.GetString(1248090)
                 GoTo ShowMessage
             End If
 
@@ -154,9 +154,9 @@ Namespace Reporting
             _format.SampleCount = _linePlotParams.NumSurvivors + 1
 
             ' Cell 9 is read again into Chart.FirstValue when ShowReport8 is set.
-            ReadBoundedValue(_cellStyles(9).Values(0), 0, 1, 0.0, 1.0, _format.Chart.Proportion, _width)
-            If _width > 0 Then
-                _caption = StringTable.GetString(1248207)
+            ReadBoundedValue(_cellStyles(9).Values(0), 0, 1, 0.0, 1.0, _format.Chart.Proportion, _otherReadErrors)
+            If _otherReadErrors > 0 Then
+                _errorMessage = StringTable.GetString(1248207)
                 GoTo ShowMessage
             End If
 
@@ -181,9 +181,9 @@ Namespace Reporting
             ' in cell 78 get parsed and checked.
             _sectionIndex = _valueCount + _dataColumns + _dataRows + _precision + _firstIndex + _itemCount + _startIndex + _endIndex + _lastIndex + _stepSize + _offset + _flags + _mode + _option + _kind + _code
             If _sectionIndex > 0 Then
-                SpecParser.ParseDistributionSpec(CStr(_cellStyles(78).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _format.SecondNullCount, _format.SecondNullValues, _caption)
-                If Len(_caption) > 0 Then
-                    _caption = StringTable.GetString(1248298) & _caption
+                SpecParser.ParseDistributionSpec(CStr(_cellStyles(78).Values(0)), StringTable.GetString(199037), -1.0E+100, 1.0E+100, _format.SecondNullCount, _format.SecondNullValues, _errorMessage)
+                If Len(_errorMessage) > 0 Then
+                    _errorMessage = StringTable.GetString(1248298) & _errorMessage
                     GoTo ShowMessage
                 End If
             End If
@@ -220,37 +220,37 @@ Namespace Reporting
 
             If _format.ShowReport8 <> 0 Then
                 _format.Chart.ShowFirst = 1
-                ReadBoundedValue(_cellStyles(9).Values(0), 0, 1, 0.0, 1.0, _format.Chart.FirstValue, _width)
+                ReadBoundedValue(_cellStyles(9).Values(0), 0, 1, 0.0, 1.0, _format.Chart.FirstValue, _otherReadErrors)
             Else
                 _format.Chart.ShowFirst = 0
             End If
 
             If _format.ShowReport12 <> 0 Then
                 _format.Chart.ShowSecond = 1
-                ReadBoundedValue(_cellStyles(135).Values(0), 0, 1, 0.0, 1.0, _format.Chart.SecondValue, _width)
+                ReadBoundedValue(_cellStyles(135).Values(0), 0, 1, 0.0, 1.0, _format.Chart.SecondValue, _otherReadErrors)
             Else
                 _format.Chart.ShowSecond = 0
             End If
 
             If _format.ShowReport13 <> 0 Then
                 _format.Chart.ShowThird = 1
-                ReadBoundedValue(_cellStyles(125).Values(0), 0, 1, 0.0, 1.0, _format.Chart.ThirdValue, _width)
+                ReadBoundedValue(_cellStyles(125).Values(0), 0, 1, 0.0, 1.0, _format.Chart.ThirdValue, _otherReadErrors)
                 _format.ValueSource = CInt(_cellStyles(118).Values(0))
                 ' A ValueSource of 0 means four explicit limits, and any other value means a list
                 ' parsed from cell 11. The first and fourth limits must differ by at least 1E-8.
                 If _format.ValueSource = 0 Then
-                    ReadBoundedValue(_cellStyles(126).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit1, _width)
-                    ReadBoundedValue(_cellStyles(127).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit2, _width)
-                    ReadBoundedValue(_cellStyles(128).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit3, _width)
-                    ReadBoundedValue(_cellStyles(129).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit4, _width)
+                    ReadBoundedValue(_cellStyles(126).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit1, _otherReadErrors)
+                    ReadBoundedValue(_cellStyles(127).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit2, _otherReadErrors)
+                    ReadBoundedValue(_cellStyles(128).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit3, _otherReadErrors)
+                    ReadBoundedValue(_cellStyles(129).Values(0), 0, 1, 0.0, 1.0E+100, _format.Limit4, _otherReadErrors)
                     If Math.Abs(_format.Limit4 - _format.Limit1) < 0.00000001 Then
-                        _caption = StringTable.GetString(1249096)
+                        _errorMessage = StringTable.GetString(1249096)
                         GoTo ShowMessage
                     End If
                 Else
-                    SpecParser.ParseDistributionSpec(CStr(_cellStyles(11).Values(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, _format.ListCount, _format.ListValues, _caption)
-                    If Len(_caption) > 0 Then
-                        _caption = StringTable.GetString(1247837) & _caption
+                    SpecParser.ParseDistributionSpec(CStr(_cellStyles(11).Values(0)), StringTable.GetString(425072), -1.0E+100, 1.0E+100, _format.ListCount, _format.ListValues, _errorMessage)
+                    If Len(_errorMessage) > 0 Then
+                        _errorMessage = StringTable.GetString(1247837) & _errorMessage
                         GoTo ShowMessage
                     End If
                 End If
@@ -262,21 +262,21 @@ Namespace Reporting
             ' Or is bitwise on these Integers, so the result is nonzero when either flag is
             ' nonzero.
             If (_format.ShowReport15 Or _format.ShowReport16) <> 0 Then
-                ReadBoundedValue(_cellStyles(139).Values(0), 0, 1, 0.0, 1.0, _format.Weight, _width)
+                ReadBoundedValue(_cellStyles(139).Values(0), 0, 1, 0.0, 1.0, _format.Weight, _otherReadErrors)
             End If
 
             ' Exactly one response variable is accepted. Slot 1 is the only one used.
             ReDim _format.ResponseFactors(1)
             CellWriter.ReadVariables(_cellStyles(1).Values(0), 0, 0, _format.ResponseCount, _format.ResponseFactors)
             If _format.ResponseCount <> 1 Then
-                _caption = StringTable.GetString(1249155)
+                _errorMessage = StringTable.GetString(1249155)
                 GoTo ShowMessage
             End If
             _format.ResponseFactors(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
 
             CellWriter.ReadVariables(_cellStyles(3).Values(0), 0, 0, _format.GroupCount, _format.GroupFactors)
             If _format.GroupCount < 1 Then
-                _caption = StringTable.GetString(1249254)
+                _errorMessage = StringTable.GetString(1249254)
                 GoTo ShowMessage
             End If
 
@@ -296,7 +296,7 @@ Namespace Reporting
             ' At most one extra variable is allowed, and none is fine.
             CellWriter.ReadVariables(_cellStyles(6).Values(0), 0, 0, _format.ExtraCount, _format.ExtraFactors)
             If _format.ExtraCount > 1 Then
-                _caption = StringTable.GetString(1249347)
+                _errorMessage = StringTable.GetString(1249347)
                 GoTo ShowMessage
             End If
 
@@ -332,15 +332,15 @@ Namespace Reporting
                 _format.AllFactors(_format.FactorCount) = CType(_format.ExtraFactors(1).Clone(), Factors.FactorType)
             End If
 
-            ' _rowCount ends as the largest VarNo among all factors and sizes _rowValues below.
+            ' _maxVarNo ends as the largest VarNo among all factors and sizes _rowValues below.
             ReDim _seriesNames(_format.FactorCount)
             ReDim _values(_format.FactorCount)
-            _rowCount = 0
+            _maxVarNo = 0
             For _columnCount = 1 To _format.FactorCount
                 _seriesNames(_columnCount) = ColumnWriter.FormatFactor(_format.AllFactors(_columnCount), _format.NameFormat, 0)
                 _values(_columnCount) = CType(_format.AllFactors(_columnCount).Var.Clone(), DataTypes.ValueType)
-                If _rowCount < _format.AllFactors(_columnCount).Var.VarNo Then
-                    _rowCount = _format.AllFactors(_columnCount).Var.VarNo
+                If _maxVarNo < _format.AllFactors(_columnCount).Var.VarNo Then
+                    _maxVarNo = _format.AllFactors(_columnCount).Var.VarNo
                 End If
             Next
 
@@ -351,12 +351,12 @@ Namespace Reporting
             InitializeResults()
             _format.Chart.Alpha = _format.Alpha
             _format.RowCount = CellWriter.GetCount()
-            ReDim _rowValues(_rowCount)
+            ReDim _rowValues(_maxVarNo)
 
-            ' Calculate reports failure through _caption. Every earlier check leaves it empty, so
+            ' Calculate reports failure through _errorMessage. Every earlier check leaves it empty, so
             ' any text here comes from Calculate and stops the run before any section is written.
             Calculate()
-            If Len(_caption) > 0 Then
+            If Len(_errorMessage) > 0 Then
                 GoTo ShowMessage
             End If
 
@@ -451,7 +451,7 @@ ErrorTrap:
 ' refreshed on this path.
 ShowMessage:
             System.Windows.Forms.Cursor.Current = Cursors.Default
-            MsgBox(_caption)
+            MsgBox(_errorMessage)
 
         End Sub
 

@@ -22,12 +22,12 @@ Namespace Reporting
             ' Each row can add at most one stratum name, so RowCount slots are always enough.
             ReDim _format.BlockNames(_format.RowCount)
 
-            For _fontSize = 1 To _format.RowCount
-                If _fontSize Mod 50 = 0 Then
+            For _rowNumber = 1 To _format.RowCount
+                If _rowNumber Mod 50 = 0 Then
                     ProgressReporter.DoEvents()
                 End If
-                If FilterEngine.IsRowAllowed(_fontSize) Then
-                    CellWriter.ReadRecord(_fontSize, _format.MaxVar, _values, _rowValues, _pointSize)
+                If FilterEngine.IsRowAllowed(_rowNumber) Then
+                    CellWriter.ReadRecord(_rowNumber, _format.MaxVar, _values, _rowValues, _missingCount)
 
                     ' _columnIndex is a drop flag, where 0 keeps the row and 1 drops it. Each
                     ' later check can only set it to 1.
@@ -38,13 +38,13 @@ Namespace Reporting
                         If _values(_format.FreqVar).IsMissing Then
                             _columnIndex = 1
                         Else
-                            _maxY = CDbl(_rowValues(_values(_format.FreqVar).VarNo))
-                            If _maxY < 1 Then
+                            _frequency = CDbl(_rowValues(_values(_format.FreqVar).VarNo))
+                            If _frequency < 1 Then
                                 _columnIndex = 1
                             End If
                         End If
                     Else
-                        _maxY = 1
+                        _frequency = 1
                     End If
 
                     If _values(_format.GroupVar).IsMissing Or _columnIndex = 1 Then
@@ -63,32 +63,32 @@ Namespace Reporting
                         ' other non-missing value is group 0, so a grouping variable with three or
                         ' more values still yields exactly two groups.
                         If groupValue = _fileName Then
-                            _minY = 1
+                            _rowGroup = 1
                         Else
-                            _minY = 0
+                            _rowGroup = 0
                         End If
                     End If
 
                     If _columnIndex = 0 Then
                         ReDim _weights(_format.ResponseCount)
-                        _gridLineCount = 0
+                        _missingResponseCount = 0
                         For _columnCount = 1 To _format.ResponseCount
                             _labelCount = _format.FirstResponseVar + _columnCount - 1
                             ' -1.7E+308 marks a missing value throughout this routine.
                             If _rowValues(_values(_labelCount).VarNo) = -1.7E+308 Then
-                                _gridLineCount = _gridLineCount + 1
+                                _missingResponseCount = _missingResponseCount + 1
                             End If
                             _weights(_columnCount) = CDbl(_rowValues(_values(_labelCount).VarNo))
                         Next
                         ' A row with every response missing is always dropped.
-                        If _gridLineCount = _format.ResponseCount Then
+                        If _missingResponseCount = _format.ResponseCount Then
                             _columnIndex = 1
                         End If
                         ' Without a stratum variable and with several responses, a row missing any
                         ' response is dropped, so only complete cases are kept. With strata,
                         ' partly missing rows are kept and each pair of variables only counts rows
                         ' where both are present.
-                        If _format.BlockVar = 0 And _format.ResponseCount > 1 AndAlso _gridLineCount > 0 Then
+                        If _format.BlockVar = 0 And _format.ResponseCount > 1 AndAlso _missingResponseCount > 0 Then
                             _columnIndex = 1
                         End If
                     End If
@@ -96,26 +96,26 @@ Namespace Reporting
                     If _columnIndex = 0 And _format.BlockVar > 0 Then
                         ' A blank stratum name drops the row. Names match case-insensitively, and
                         ' the first spelling seen becomes the stored name.
-                        _exportPath = Trim(CStr(_rowValues(_values(_format.BlockVar).VarNo)))
-                        If Len(_exportPath) = 0 Then
+                        _blockName = Trim(CStr(_rowValues(_values(_format.BlockVar).VarNo)))
+                        If Len(_blockName) = 0 Then
                             _columnIndex = 1
                         Else
-                            _tickCount = 0
-                            For _splitIndex = 1 To _format.BlockCount
-                                If UCase(_exportPath) = UCase(_format.BlockNames(_splitIndex)) Then
-                                    _tickCount = _splitIndex
+                            _matchedBlock = 0
+                            For _blockIndex = 1 To _format.BlockCount
+                                If UCase(_blockName) = UCase(_format.BlockNames(_blockIndex)) Then
+                                    _matchedBlock = _blockIndex
                                     Exit For
                                 End If
                             Next
-                            If _tickCount = 0 Then
+                            If _matchedBlock = 0 Then
                                 _format.BlockCount = _format.BlockCount + 1
-                                _format.BlockNames(_format.BlockCount) = _exportPath
+                                _format.BlockNames(_format.BlockCount) = _blockName
                             End If
                         End If
                     Else
                         ' Without strata the name stays empty, and every entry is later put in
                         ' stratum 1.
-                        _exportPath = ""
+                        _blockName = ""
                     End If
 
                     If _columnIndex = 0 Then
@@ -124,9 +124,9 @@ Namespace Reporting
                             ReDim .Values(_format.ResponseCount)
                             ReDim .Placement0(_format.ResponseCount)
                             ReDim .Placement1(_format.ResponseCount)
-                            .BlockName = _exportPath
-                            .Freq = _maxY
-                            .Group = _minY
+                            .BlockName = _blockName
+                            .Freq = _frequency
+                            .Group = _rowGroup
                             For _columnCount = 1 To _format.ResponseCount
                                 .Values(_columnCount) = _weights(_columnCount)
                             Next
@@ -141,9 +141,9 @@ Namespace Reporting
                 _format.BlockCount = 1
             End If
 
-            ' When no row survives, nothing is computed or passed on, and only _caption is set.
+            ' When no row survives, nothing is computed or passed on, and only _errorMessage is set.
             If _format.ObsCount < 1 Then
-                _caption = StringTable.GetString(1248901)
+                _errorMessage = StringTable.GetString(1248901)
                 Exit Sub
             End If
 
@@ -158,18 +158,18 @@ Namespace Reporting
                 _format.TableCount = _format.ResponseCount
             End If
 
-            For _splitCount = 1 To _format.ObsCount
+            For _entryIndex = 1 To _format.ObsCount
                 If _format.BlockVar > 0 Then
-                    With _entries(_splitCount)
-                        For _splitIndex = 1 To _format.BlockCount
-                            If UCase(_format.BlockNames(_splitIndex)) = UCase(.BlockName) Then
-                                .BlockIndex = _splitIndex
+                    With _entries(_entryIndex)
+                        For _blockIndex = 1 To _format.BlockCount
+                            If UCase(_format.BlockNames(_blockIndex)) = UCase(.BlockName) Then
+                                .BlockIndex = _blockIndex
                                 Exit For
                             End If
                         Next
                     End With
                 Else
-                    _entries(_splitCount).BlockIndex = 1
+                    _entries(_entryIndex).BlockIndex = 1
                 End If
             Next
 
@@ -213,23 +213,23 @@ Namespace Reporting
 
             ' Per-response arrays hold only non-missing values. Because of this, Count, Count0 and
             ' Count1 can differ between responses in the same stratum.
-            For _fontSize = 1 To _format.ObsCount
-                _rowIndex = _entries(_fontSize).BlockIndex
+            For _rowNumber = 1 To _format.ObsCount
+                _rowIndex = _entries(_rowNumber).BlockIndex
                 For _columnCount = 1 To _format.ResponseCount
-                    If _entries(_fontSize).Values(_columnCount) <> -1.7E+308 Then
+                    If _entries(_rowNumber).Values(_columnCount) <> -1.7E+308 Then
                         With _seriesData(_rowIndex).Responses(_columnCount)
                             .Count = .Count + 1
-                            .AllValues(.Count) = _entries(_fontSize).Values(_columnCount)
-                            .Groups(.Count) = _entries(_fontSize).Group
-                            .Freqs(.Count) = _entries(_fontSize).Freq
-                            If _entries(_fontSize).Group = 0 Then
+                            .AllValues(.Count) = _entries(_rowNumber).Values(_columnCount)
+                            .Groups(.Count) = _entries(_rowNumber).Group
+                            .Freqs(.Count) = _entries(_rowNumber).Freq
+                            If _entries(_rowNumber).Group = 0 Then
                                 .Count0 = .Count0 + 1
-                                .Values0(.Count0) = _entries(_fontSize).Values(_columnCount)
-                                .Freqs0(.Count0) = _entries(_fontSize).Freq
+                                .Values0(.Count0) = _entries(_rowNumber).Values(_columnCount)
+                                .Freqs0(.Count0) = _entries(_rowNumber).Freq
                             Else
                                 .Count1 = .Count1 + 1
-                                .Values1(.Count1) = _entries(_fontSize).Values(_columnCount)
-                                .Freqs1(.Count1) = _entries(_fontSize).Freq
+                                .Values1(.Count1) = _entries(_rowNumber).Values(_columnCount)
+                                .Freqs1(.Count1) = _entries(_rowNumber).Freq
                             End If
                         End With
                     End If
@@ -267,20 +267,20 @@ Namespace Reporting
 
             ' N0 and N1 (i, j) are weighted group counts of rows where responses i and j are both
             ' present. Their diagonals are the per-variable group sizes used as divisors below.
-            For _splitCount = 1 To _format.ObsCount
-                _rowIndex = _entries(_splitCount).BlockIndex
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
-                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
-                            If _entries(_splitCount).Group = 0 Then
-                                _seriesData(_rowIndex).N0(_minLabel, _bandCount) = _seriesData(_rowIndex).N0(_minLabel, _bandCount) + _entries(_splitCount).Freq
-                                If _minLabel <> _bandCount Then
-                                    _seriesData(_rowIndex).N0(_bandCount, _minLabel) = _seriesData(_rowIndex).N0(_minLabel, _bandCount)
+            For _entryIndex = 1 To _format.ObsCount
+                _rowIndex = _entries(_entryIndex).BlockIndex
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
+                        If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
+                            If _entries(_entryIndex).Group = 0 Then
+                                _seriesData(_rowIndex).N0(_rowResponse, _columnResponse) = _seriesData(_rowIndex).N0(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
+                                If _rowResponse <> _columnResponse Then
+                                    _seriesData(_rowIndex).N0(_columnResponse, _rowResponse) = _seriesData(_rowIndex).N0(_rowResponse, _columnResponse)
                                 End If
                             Else
-                                _seriesData(_rowIndex).N1(_minLabel, _bandCount) = _seriesData(_rowIndex).N1(_minLabel, _bandCount) + _entries(_splitCount).Freq
-                                If _minLabel <> _bandCount Then
-                                    _seriesData(_rowIndex).N1(_bandCount, _minLabel) = _seriesData(_rowIndex).N1(_minLabel, _bandCount)
+                                _seriesData(_rowIndex).N1(_rowResponse, _columnResponse) = _seriesData(_rowIndex).N1(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
+                                If _rowResponse <> _columnResponse Then
+                                    _seriesData(_rowIndex).N1(_columnResponse, _rowResponse) = _seriesData(_rowIndex).N1(_rowResponse, _columnResponse)
                                 End If
                             End If
                         End If
@@ -291,13 +291,13 @@ Namespace Reporting
                 ' and a group-0 row in the same stratum adds ScoreDifference(group-0 value,
                 ' group-1 value) times both frequencies. A -1.7E+308 result adds nothing. The
                 ' pairing makes the cost grow with ObsCount squared.
-                If _entries(_splitCount).Group = 1 Then
-                    For _maxLabel = 1 To _format.ObsCount
-                        If _entries(_maxLabel).Group = 0 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+                If _entries(_entryIndex).Group = 1 Then
+                    For _otherEntryIndex = 1 To _format.ObsCount
+                        If _entries(_otherEntryIndex).Group = 0 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
-                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_maxLabel).Values(_columnCount), _entries(_splitCount).Values(_columnCount))
-                                If _minX <> -1.7E+308 Then
-                                    _seriesData(_rowIndex).UStat(_columnCount) = _seriesData(_rowIndex).UStat(_columnCount) + _minX * _entries(_splitCount).Freq * _entries(_maxLabel).Freq
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
+                                If _comparison <> -1.7E+308 Then
+                                    _seriesData(_rowIndex).UStat(_columnCount) = _seriesData(_rowIndex).UStat(_columnCount) + _comparison * _entries(_entryIndex).Freq * _entries(_otherEntryIndex).Freq
                                 End If
                             Next
                         End If
@@ -324,26 +324,26 @@ Namespace Reporting
             ' weighted average score against the group-1 rows of its stratum, divided by N1. A
             ' group-1 row is scored against group 0 and divided by N0. Argument order matches the
             ' U sum, so group 0 always comes first.
-            For _splitCount = 1 To _format.ObsCount
-                _rowIndex = _entries(_splitCount).BlockIndex
-                If _entries(_splitCount).Group = 0 Then
-                    For _maxLabel = 1 To _format.ObsCount
-                        If _entries(_maxLabel).Group = 1 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+            For _entryIndex = 1 To _format.ObsCount
+                _rowIndex = _entries(_entryIndex).BlockIndex
+                If _entries(_entryIndex).Group = 0 Then
+                    For _otherEntryIndex = 1 To _format.ObsCount
+                        If _entries(_otherEntryIndex).Group = 1 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
-                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_splitCount).Values(_columnCount), _entries(_maxLabel).Values(_columnCount))
-                                If _minX <> -1.7E+308 Then
-                                    _entries(_splitCount).Placement0(_columnCount) = _entries(_splitCount).Placement0(_columnCount) + _minX * _entries(_maxLabel).Freq / _seriesData(_rowIndex).N1(_columnCount, _columnCount)
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_entryIndex).Values(_columnCount), _entries(_otherEntryIndex).Values(_columnCount))
+                                If _comparison <> -1.7E+308 Then
+                                    _entries(_entryIndex).Placement0(_columnCount) = _entries(_entryIndex).Placement0(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_rowIndex).N1(_columnCount, _columnCount)
                                 End If
                             Next
                         End If
                     Next
                 Else
-                    For _maxLabel = 1 To _format.ObsCount
-                        If _entries(_maxLabel).Group = 0 And _rowIndex = _entries(_maxLabel).BlockIndex Then
+                    For _otherEntryIndex = 1 To _format.ObsCount
+                        If _entries(_otherEntryIndex).Group = 0 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
-                                _minX = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_maxLabel).Values(_columnCount), _entries(_splitCount).Values(_columnCount))
-                                If _minX <> -1.7E+308 Then
-                                    _entries(_splitCount).Placement1(_columnCount) = _entries(_splitCount).Placement1(_columnCount) + _minX * _entries(_maxLabel).Freq / _seriesData(_rowIndex).N0(_columnCount, _columnCount)
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
+                                If _comparison <> -1.7E+308 Then
+                                    _entries(_entryIndex).Placement1(_columnCount) = _entries(_entryIndex).Placement1(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_rowIndex).N0(_columnCount, _columnCount)
                                 End If
                             Next
                         End If
@@ -354,20 +354,20 @@ Namespace Reporting
             ' Correlations take three passes. This pass sums weighted N, X and Y, the next divides
             ' to means, and the third accumulates centred squares and cross-products. Only the
             ' upper triangle (i <= j) is built.
-            For _splitCount = 1 To _format.ObsCount
-                _rowIndex = _entries(_splitCount).BlockIndex
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
-                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
+            For _entryIndex = 1 To _format.ObsCount
+                _rowIndex = _entries(_entryIndex).BlockIndex
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
+                        If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
                             With _seriesData(_rowIndex)
-                                If _entries(_splitCount).Group = 0 Then
-                                    .Corr0(_minLabel, _bandCount).N = .Corr0(_minLabel, _bandCount).N + _entries(_splitCount).Freq
-                                    .Corr0(_minLabel, _bandCount).MeanX = .Corr0(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
-                                    .Corr0(_minLabel, _bandCount).MeanY = .Corr0(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                If _entries(_entryIndex).Group = 0 Then
+                                    .Corr0(_rowResponse, _columnResponse).N = .Corr0(_rowResponse, _columnResponse).N + _entries(_entryIndex).Freq
+                                    .Corr0(_rowResponse, _columnResponse).MeanX = .Corr0(_rowResponse, _columnResponse).MeanX + _entries(_entryIndex).Freq * _entries(_entryIndex).Values(_rowResponse)
+                                    .Corr0(_rowResponse, _columnResponse).MeanY = .Corr0(_rowResponse, _columnResponse).MeanY + _entries(_entryIndex).Freq * _entries(_entryIndex).Values(_columnResponse)
                                 Else
-                                    .Corr1(_minLabel, _bandCount).N = .Corr1(_minLabel, _bandCount).N + _entries(_splitCount).Freq
-                                    .Corr1(_minLabel, _bandCount).MeanX = .Corr1(_minLabel, _bandCount).MeanX + _entries(_splitCount).Freq * _entries(_splitCount).Values(_minLabel)
-                                    .Corr1(_minLabel, _bandCount).MeanY = .Corr1(_minLabel, _bandCount).MeanY + _entries(_splitCount).Freq * _entries(_splitCount).Values(_bandCount)
+                                    .Corr1(_rowResponse, _columnResponse).N = .Corr1(_rowResponse, _columnResponse).N + _entries(_entryIndex).Freq
+                                    .Corr1(_rowResponse, _columnResponse).MeanX = .Corr1(_rowResponse, _columnResponse).MeanX + _entries(_entryIndex).Freq * _entries(_entryIndex).Values(_rowResponse)
+                                    .Corr1(_rowResponse, _columnResponse).MeanY = .Corr1(_rowResponse, _columnResponse).MeanY + _entries(_entryIndex).Freq * _entries(_entryIndex).Values(_columnResponse)
                                 End If
                             End With
                         End If
@@ -376,15 +376,15 @@ Namespace Reporting
             Next
 
             For _rowIndex = 1 To _format.BlockCount
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
-                        With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
+                        With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
                             If .N > 0 Then
                                 .MeanX = .MeanX / .N
                                 .MeanY = .MeanY / .N
                             End If
                         End With
-                        With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                        With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
                             If .N > 0 Then
                                 .MeanX = .MeanX / .N
                                 .MeanY = .MeanY / .N
@@ -395,26 +395,26 @@ Namespace Reporting
             Next
 
             ' Uses the means from the previous pass, so this loop must stay after it.
-            For _splitCount = 1 To _format.ObsCount
-                _rowIndex = _entries(_splitCount).BlockIndex
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
-                        If Not (_entries(_splitCount).Values(_minLabel) = -1.7E+308) And Not (_entries(_splitCount).Values(_bandCount) = -1.7E+308) Then
-                            If _entries(_splitCount).Group = 0 Then
-                                With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
-                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
-                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
-                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
-                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
-                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+            For _entryIndex = 1 To _format.ObsCount
+                _rowIndex = _entries(_entryIndex).BlockIndex
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
+                        If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
+                            If _entries(_entryIndex).Group = 0 Then
+                                With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
+                                    _xDeviation = _entries(_entryIndex).Values(_rowResponse) - .MeanX
+                                    _yDeviation = _entries(_entryIndex).Values(_columnResponse) - .MeanY
+                                    .SDX = .SDX + _xDeviation * _xDeviation * _entries(_entryIndex).Freq
+                                    .SDY = .SDY + _yDeviation * _yDeviation * _entries(_entryIndex).Freq
+                                    .SXY = .SXY + _xDeviation * _yDeviation * _entries(_entryIndex).Freq
                                 End With
                             Else
-                                With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
-                                    _lowerBound = _entries(_splitCount).Values(_minLabel) - .MeanX
-                                    _thresholdValue = _entries(_splitCount).Values(_bandCount) - .MeanY
-                                    .SDX = .SDX + _lowerBound * _lowerBound * _entries(_splitCount).Freq
-                                    .SDY = .SDY + _thresholdValue * _thresholdValue * _entries(_splitCount).Freq
-                                    .SXY = .SXY + _lowerBound * _thresholdValue * _entries(_splitCount).Freq
+                                With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
+                                    _xDeviation = _entries(_entryIndex).Values(_rowResponse) - .MeanX
+                                    _yDeviation = _entries(_entryIndex).Values(_columnResponse) - .MeanY
+                                    .SDX = .SDX + _xDeviation * _xDeviation * _entries(_entryIndex).Freq
+                                    .SDY = .SDY + _yDeviation * _yDeviation * _entries(_entryIndex).Freq
+                                    .SXY = .SXY + _xDeviation * _yDeviation * _entries(_entryIndex).Freq
                                 End With
                             End If
                         End If
@@ -423,9 +423,9 @@ Namespace Reporting
             Next
 
             For _rowIndex = 1 To _format.BlockCount
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
-                        With _seriesData(_rowIndex).Corr0(_minLabel, _bandCount)
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
+                        With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
                             ' r = SXY / sqrt(SDX * SDY), left at 0 when either sum of squares is
                             ' 0. For example, SDX = 4, SDY = 9 and SXY = 3 give r = 0.5. The sums
                             ' then become standard deviations with N - 1, but only when N > 1.
@@ -442,7 +442,7 @@ Namespace Reporting
                                 .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
                             End If
                         End With
-                        With _seriesData(_rowIndex).Corr1(_minLabel, _bandCount)
+                        With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
                             .r = Math.Sqrt(Math.Abs(.SDX * .SDY))
                             If .r > 0 Then
                                 .r = .SXY / .r
@@ -456,9 +456,9 @@ Namespace Reporting
                         End With
                         ' The lower triangle is filled from the finished upper cell. Finishing the
                         ' upper cell first keeps both halves the same.
-                        If _minLabel <> _bandCount Then
-                            _seriesData(_rowIndex).Corr0(_bandCount, _minLabel) = CType(_seriesData(_rowIndex).Corr0(_minLabel, _bandCount).Clone(), SectionVariable.CorrType)
-                            _seriesData(_rowIndex).Corr1(_bandCount, _minLabel) = CType(_seriesData(_rowIndex).Corr1(_minLabel, _bandCount).Clone(), SectionVariable.CorrType)
+                        If _rowResponse <> _columnResponse Then
+                            _seriesData(_rowIndex).Corr0(_columnResponse, _rowResponse) = CType(_seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
+                            _seriesData(_rowIndex).Corr1(_columnResponse, _rowResponse) = CType(_seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
                         End If
                     Next
                 Next
@@ -466,15 +466,15 @@ Namespace Reporting
 
             ' Needs UStat already divided and every placement complete. Accumulates weighted
             ' cross-products of placement deviations from UStat, kept separately for each group.
-            For _splitCount = 1 To _format.ObsCount
-                _rowIndex = _entries(_splitCount).BlockIndex
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
+            For _entryIndex = 1 To _format.ObsCount
+                _rowIndex = _entries(_entryIndex).BlockIndex
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
                         With _seriesData(_rowIndex)
-                            If _entries(_splitCount).Group = 0 Then
-                                .Var0(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) + (_entries(_splitCount).Placement0(_minLabel) - .UStat(_minLabel)) * (_entries(_splitCount).Placement0(_bandCount) - .UStat(_bandCount)) * _entries(_splitCount).Freq
+                            If _entries(_entryIndex).Group = 0 Then
+                                .Var0(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) + (_entries(_entryIndex).Placement0(_rowResponse) - .UStat(_rowResponse)) * (_entries(_entryIndex).Placement0(_columnResponse) - .UStat(_columnResponse)) * _entries(_entryIndex).Freq
                             Else
-                                .Var1(_minLabel, _bandCount) = .Var1(_minLabel, _bandCount) + (_entries(_splitCount).Placement1(_minLabel) - .UStat(_minLabel)) * (_entries(_splitCount).Placement1(_bandCount) - .UStat(_bandCount)) * _entries(_splitCount).Freq
+                                .Var1(_rowResponse, _columnResponse) = .Var1(_rowResponse, _columnResponse) + (_entries(_entryIndex).Placement1(_rowResponse) - .UStat(_rowResponse)) * (_entries(_entryIndex).Placement1(_columnResponse) - .UStat(_columnResponse)) * _entries(_entryIndex).Freq
                             End If
                         End With
                     Next
@@ -486,21 +486,21 @@ Namespace Reporting
             ' 0.5. A sum of 10 with N1 = 6 gives 2 and then 0.333, so Covariance is 0.833. When a
             ' group's N is 1 or less, its term is left out and its Var keeps the raw sum.
             For _rowIndex = 1 To _format.BlockCount
-                For _minLabel = 1 To _format.ResponseCount
-                    For _bandCount = _minLabel To _format.ResponseCount
+                For _rowResponse = 1 To _format.ResponseCount
+                    For _columnResponse = _rowResponse To _format.ResponseCount
                         With _seriesData(_rowIndex)
-                            If .N0(_minLabel, _bandCount) > 1 Then
-                                .Var0(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) / (.N0(_minLabel, _bandCount) - 1)
-                                .Covariance(_minLabel, _bandCount) = .Var0(_minLabel, _bandCount) / .N0(_minLabel, _bandCount)
-                                If _minLabel <> _bandCount Then
-                                    .Covariance(_bandCount, _minLabel) = .Covariance(_minLabel, _bandCount)
+                            If .N0(_rowResponse, _columnResponse) > 1 Then
+                                .Var0(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) / (.N0(_rowResponse, _columnResponse) - 1)
+                                .Covariance(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) / .N0(_rowResponse, _columnResponse)
+                                If _rowResponse <> _columnResponse Then
+                                    .Covariance(_columnResponse, _rowResponse) = .Covariance(_rowResponse, _columnResponse)
                                 End If
                             End If
-                            If .N1(_minLabel, _bandCount) > 1 Then
-                                .Var1(_minLabel, _bandCount) = .Var1(_minLabel, _bandCount) / (.N1(_minLabel, _bandCount) - 1)
-                                .Covariance(_minLabel, _bandCount) = .Covariance(_minLabel, _bandCount) + .Var1(_minLabel, _bandCount) / .N1(_minLabel, _bandCount)
-                                If _minLabel <> _bandCount Then
-                                    .Covariance(_bandCount, _minLabel) = .Covariance(_minLabel, _bandCount)
+                            If .N1(_rowResponse, _columnResponse) > 1 Then
+                                .Var1(_rowResponse, _columnResponse) = .Var1(_rowResponse, _columnResponse) / (.N1(_rowResponse, _columnResponse) - 1)
+                                .Covariance(_rowResponse, _columnResponse) = .Covariance(_rowResponse, _columnResponse) + .Var1(_rowResponse, _columnResponse) / .N1(_rowResponse, _columnResponse)
+                                If _rowResponse <> _columnResponse Then
+                                    .Covariance(_columnResponse, _rowResponse) = .Covariance(_rowResponse, _columnResponse)
                                 End If
                             End If
                         End With

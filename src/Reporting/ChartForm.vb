@@ -11,19 +11,19 @@ Partial Friend NotInheritable Class ChartForm
     Private _marginRight As Integer
     Private _marginTop As Integer
     Private _marginBottom As Integer
-    Private _minX As Double
+    Private _comparison As Double
     Private _maxX As Double
-    Private _tickCount As Integer
+    Private _matchedBlock As Integer
     Private _labelCount As Integer
-    Private _gridLineCount As Integer
-    Private _minY As Double
-    Private _maxY As Double
-    Private _pointSize As Integer
+    Private _missingResponseCount As Integer
+    Private _rowGroup As Double
+    Private _frequency As Double
+    Private _missingCount As Integer
     Private _lineWidth As Integer
-    Private _fontSize As Integer
+    Private _rowNumber As Integer
     Private _axisIndex As Integer
     Private _selectedIndex As Integer
-    Private _rowCount As Integer
+    Private _maxVarNo As Integer
     Private _columnCount As Integer
     Private _sectionIndex As Integer
     Private _sectionCount As Integer
@@ -49,9 +49,9 @@ Partial Friend NotInheritable Class ChartForm
     Private _kind As Integer
     Private _code As Integer
     Private _fileName As String
-    Private _width As Integer
-    Private _height As Integer
-    Private _caption As String
+    Private _otherReadErrors As Integer
+    Private _readErrors As Integer
+    Private _errorMessage As String
 #End Region
 
 #Region "Filled Text Box Variables"
@@ -100,12 +100,12 @@ Partial Friend NotInheritable Class ChartForm
     Private _columnIndex As Integer 'Current variable in the lstVar
     Private _groupIndex As Integer 'Text list index
 
-    Private _exportPath As String 'Temporary storage
-    Private _minLabel As Integer 'Temporary storage
-    Private _maxLabel As Integer 'Temporary storage
-    Private _splitCount As Integer 'Temporary storage
-    Private _splitIndex As Integer 'Temporary storage
-    Private _bandCount As Integer 'Dimension for ListBoxPrint and TablePrint local vars
+    Private _blockName As String 'Temporary storage
+    Private _rowResponse As Integer 'Temporary storage
+    Private _otherEntryIndex As Integer 'Temporary storage
+    Private _entryIndex As Integer 'Temporary storage
+    Private _blockIndex As Integer 'Temporary storage
+    Private _columnResponse As Integer 'Dimension for ListBoxPrint and TablePrint local vars
 
 #End Region
 
@@ -122,11 +122,11 @@ Partial Friend NotInheritable Class ChartForm
     Private _hitIndex As Integer 'Standard record size
     Private _hoverIndex As Integer 'Number of plots on a page
     Private _dragIndex As Integer 'Number of characters per line
-    Private _lowerBound As Double 'Default width of report
+    Private _xDeviation As Double 'Default width of report
     Private _upperBound As Double 'Minimum width of report
     Private _meanValue As Double 'Maximum width of report
     Private _spreadValue As Double 'Width of page
-    Private _thresholdValue As Double 'Length of trace
+    Private _yDeviation As Double 'Length of trace
     Private _xValues() As Double 'Array to temporarily store text box setting
     Private _yValues() As Double  'Array to temporarily store text box setting
     Private _cellStyles() As ReportTypes.CellRecord
