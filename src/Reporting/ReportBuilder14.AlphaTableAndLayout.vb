@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         With _panel : NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(865318))
         End With
         ReportPrinter.AddSectionEntry(148, 52, _sectionIndex, _sectionLists)
-        ReportSettings.PageLayout.OutputWidth = 7 + _offset
+        ReportSettings.PageLayout.OutputWidth = 7 + _labelWidth
         _linesOnPage = 0
         _document.FirstSectionTitle = 1
         ' iArray and dArray run in parallel, nine entries each. Entry 0 is a placeholder for the

@@ -154,14 +154,14 @@ Partial Friend NotInheritable Class ReportBuilder14
 		_model.DfBetasFlag = 0
 		' This marker value means "no previous value". The first used row of a lag plot therefore
 		' produces no point.
-		_previousX = -1.7E+308
+		_previousActual = -1.7E+308
 		
 		For rowIndex = 1 To parms.NumRows
 			' Yields to the UI every 1000 rows so long data sets do not freeze the form.
 			If rowIndex Mod 1000 = 0 Then ProgressReporter.DoEvents()
 			row = _model.A.RowUsed(rowIndex)
 			' Only rows with a positive RowUsed entry are plotted. Skipped rows neither add a
-			' point nor reset _previousX, so lag pairs link across them.
+			' point nor reset _previousActual, so lag pairs link across them.
 			If row > 0 Then
 				' _currentRow is overwritten for every row, so read it only within this iteration.
 				RegressionEngine2.ComputePrediction(row, _currentRow, _model)
@@ -169,11 +169,11 @@ Partial Friend NotInheritable Class ReportBuilder14
 					Case 1
 						' The lag plot pairs each actual value with the previous used row's actual
 						' value. For actuals 5, 7, 9 the points are (5,7) and (7,9).
-						If Not (_previousX = -1.7E+308) And Not (_currentRow.Pred.Actual = -1.7E+308) Then
+						If Not (_previousActual = -1.7E+308) And Not (_currentRow.Pred.Actual = -1.7E+308) Then
 							count = count + 1
 							With points(count)
 								.Y = _currentRow.Pred.Actual
-								.X = _previousX
+								.X = _previousActual
 								.Group = 1
 								.W = 1
 								.F = 1
@@ -182,7 +182,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 						End If
 						' This is updated even when the current actual is the marker. A missing
 						' value therefore also suppresses the pair for the next row.
-						_previousX = _currentRow.Pred.Actual
+						_previousActual = _currentRow.Pred.Actual
 					Case 2
 						count = count + 1
 						With points(count)
@@ -272,7 +272,7 @@ Partial Friend NotInheritable Class ReportBuilder14
             ' NumRows shrinks to the filled count, so the writer ignores the unused tail of
             ' points.
             parms.NumRows = count
-            PlotWriter2.WritePlot(parms, points, _columnSpan, _groupLabels, _annotationItems(formatItem).Values(0), _panel)
+            PlotWriter2.WritePlot(parms, points, _pictureCount, _groupLabels, _annotationItems(formatItem).Values(0), _panel)
 		End If
 
 	End Sub

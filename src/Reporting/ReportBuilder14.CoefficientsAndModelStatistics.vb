@@ -8,7 +8,7 @@ Namespace Reporting
             Dim colTitle As String
             '
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1165471))
-            ReportSettings.PageLayout.OutputWidth = 7 + _offset
+            ReportSettings.PageLayout.OutputWidth = 7 + _labelWidth
             _linesOnPage = 0
             ReportPrinter.AddSectionEntry(146, 3, _sectionIndex, _sectionLists)
             _document.FirstSectionTitle = 1
@@ -72,7 +72,7 @@ Namespace Reporting
             Dim ruler As ReportTypes.RulerType
             '
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(865430))
-            ReportSettings.PageLayout.OutputWidth = 7 + _offset
+            ReportSettings.PageLayout.OutputWidth = 7 + _labelWidth
             _linesOnPage = 0
             ' This writes df back onto _model, so later code sees N - NAX - 1. Example: N 20 and
             ' NAX 3 give df 16.

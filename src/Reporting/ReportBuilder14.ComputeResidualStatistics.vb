@@ -15,21 +15,21 @@ Namespace Reporting
             _model.NonPredictors = _model.N - _model.P
             _model.NonPredictorsMinusOne = _model.N - _model.P - 1
 
-            _densityFactor = 0
-            _markerRadius = 0
+            _sumSquaredResiduals = 0
+            _sumSquaredDifferences = 0
 
             If _model.N > 0 Then
                 ' Example: P = 4 and N = 100 give 0.08, 0.12 and 0.4. When N is zero, all four
                 ' values fall back to 100.
-                _binWidth = 2 * _model.P / _model.N
-                _dampingFactor = 2.5
-                _scaleFactor = 3 * _model.P / _model.N
-                _zoomLevel = 2 * Math.Sqrt(_model.P / _model.N)
+                _leverageCutoff = 2 * _model.P / _model.N
+                _residualCutoff = 2.5
+                _highLeverageCutoff = 3 * _model.P / _model.N
+                _dffitsCutoff = 2 * Math.Sqrt(_model.P / _model.N)
             Else
-                _binWidth = 100
-                _dampingFactor = 100
-                _scaleFactor = 100
-                _zoomLevel = 100
+                _leverageCutoff = 100
+                _residualCutoff = 100
+                _highLeverageCutoff = 100
+                _dffitsCutoff = 100
             End If
 
             _model.Press = 0
@@ -38,7 +38,7 @@ Namespace Reporting
 
             ' -1.7E+308 marks a missing value throughout. Here it means there is no previous
             ' residual yet.
-            _adjustedRSquared = -1.7E+308
+            _previousResidual = -1.7E+308
             If _annotationItems(230).ParagraphValues(0) > 0 Then
                 _model.DfBetasFlag = 1
                 ReDim _matrixValues(_model.Nobs, _model.MaxCases)
@@ -55,11 +55,11 @@ Namespace Reporting
                 Exit Sub
             End If
             _pageNumber = 24
-            ReDim _sampleValues(_pageNumber)
+            ReDim _laggedResiduals(_pageNumber)
             ReDim _model.Mat.SerialCorr(_pageNumber)
             For _rowIndex = 0 To _pageNumber
                 ' The sentinel makes lag products skip the slots not yet filled by real rows.
-                _sampleValues(_rowIndex) = -1.7E+308
+                _laggedResiduals(_rowIndex) = -1.7E+308
                 _model.Mat.SerialCorr(_rowIndex) = 0.0
             Next
             ' Caps the lag count at Nobs - 5, so Nobs = 20 gives lags 0 to 15. With fewer than 5
@@ -72,19 +72,19 @@ Namespace Reporting
             _model.AAPErrorN = 0.0
 
             For CurrentAlpha = 1 To _model.Nobs
-                _precision = _model.A.RowUsed(CurrentAlpha)
-                RegressionEngine2.ComputePrediction(_precision, _currentRow, _model)
+                _sheetRow = _model.A.RowUsed(CurrentAlpha)
+                RegressionEngine2.ComputePrediction(_sheetRow, _currentRow, _model)
                 If (CurrentAlpha Mod 200) = 0 Then
                     ProgressReporter.DoEvents()
-                    NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_precision))
+                    NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(570922) & Math.Abs(_sheetRow))
                 End If
                 ' Shifts the window before slot 0 is overwritten, so slot k holds the residual
                 ' from k rows back.
                 For _rowIndex = _pageNumber To 1 Step -1
-                    _sampleValues(_rowIndex) = _sampleValues(_rowIndex - 1)
+                    _laggedResiduals(_rowIndex) = _laggedResiduals(_rowIndex - 1)
                 Next
 
-                _sampleValues(0) = _currentRow.Pred.Residual
+                _laggedResiduals(0) = _currentRow.Pred.Residual
 
                 If _currentRow.Y <> -1.7E+308 Then
                     If _model.DfBetasFlag = 1 Then
@@ -116,8 +116,8 @@ Namespace Reporting
                     For _rowIndex = 0 To _pageNumber
                         ' Skips lags that would reach before the first row.
                         If CurrentAlpha - _rowIndex > 0 Then
-                            If (_sampleValues(0) <> -1.7E+308) And (_sampleValues(_rowIndex) <> -1.7E+308) Then
-                                _model.Mat.SerialCorr(_rowIndex) = _model.Mat.SerialCorr(_rowIndex) + _sampleValues(0) * _sampleValues(_rowIndex)
+                            If (_laggedResiduals(0) <> -1.7E+308) And (_laggedResiduals(_rowIndex) <> -1.7E+308) Then
+                                _model.Mat.SerialCorr(_rowIndex) = _model.Mat.SerialCorr(_rowIndex) + _laggedResiduals(0) * _laggedResiduals(_rowIndex)
                             End If
                         End If
                     Next
@@ -129,13 +129,13 @@ Namespace Reporting
 
                         _model.PressAbs = _model.PressAbs + Math.Abs(_currentRow.Pred.PressResid)
                         _model.Press = _model.Press + _currentRow.Pred.PressResid ^ 2
-                        _densityFactor = _densityFactor + (_currentRow.Pred.Residual ^ 2)
+                        _sumSquaredResiduals = _sumSquaredResiduals + (_currentRow.Pred.Residual ^ 2)
                         ' The first qualifying residual adds only to the denominator; differences
                         ' start with the second one.
-                        If _adjustedRSquared <> -1.7E+308 Then
-                            _markerRadius = _markerRadius + (_currentRow.Pred.Residual - _adjustedRSquared) ^ 2
+                        If _previousResidual <> -1.7E+308 Then
+                            _sumSquaredDifferences = _sumSquaredDifferences + (_currentRow.Pred.Residual - _previousResidual) ^ 2
                         End If
-                        _adjustedRSquared = _currentRow.Pred.Residual
+                        _previousResidual = _currentRow.Pred.Residual
                     End If
 
                     If _currentRow.Pred.Residual <> -1.7E+308 Then
@@ -155,47 +155,47 @@ Namespace Reporting
                         If _model.S.SV(_rowIndex).Active = 1 Then
                             Select Case _rowIndex
                                 Case 1
-                                    CellWriter.WriteNumber(_currentRow.Pred.Predicted, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.Predicted, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 2
-                                    CellWriter.WriteNumber(_currentRow.Pred.Residual, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.Residual, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 3
-                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.SE, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 4
-                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Lower, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 5
-                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.MeanLimits.Upper, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 6
-                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.SE, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.SE, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 7
-                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Lower, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Lower, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 8
-                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Upper, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.PredLimits.Upper, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 9
-                                    CellWriter.WriteNumber(_currentRow.Pred.StudentizedResid, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.StudentizedResid, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 10
-                                    CellWriter.WriteNumber(_currentRow.Pred.HatDiag, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.HatDiag, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 11
-                                    CellWriter.WriteNumber(_currentRow.Pred.CookD, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.CookD, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 12
-                                    CellWriter.WriteNumber(_currentRow.Pred.DfFits, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.DfFits, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 13
-                                    CellWriter.WriteNumber(_currentRow.Pred.RStudent, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.RStudent, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 14
-                                    CellWriter.WriteNumber(_currentRow.Pred.CovRatio, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.Pred.CovRatio, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 15
                                     If _model.Rob.Active = 0 Then Exit Select
-                                    CellWriter.WriteNumber(_currentRow.RobustWeight, _precision, _model.S.SV(_rowIndex).FCol)
+                                    CellWriter.WriteNumber(_currentRow.RobustWeight, _sheetRow, _model.S.SV(_rowIndex).FCol)
                                 Case 16 'dfbetas all
                                     ' Offsets from NoInt so the first DfBetas value always lands
                                     ' in FCol.
                                     For _startIndex = _model.Mdl.NoInt To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.WriteNumber(_currentRow.Pred.DfBetas(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
+                                        CellWriter.WriteNumber(_currentRow.Pred.DfBetas(_labelCount), _sheetRow, _model.S.SV(_rowIndex).FCol + _startIndex - _model.Mdl.NoInt)
                                     Next
                                 Case 19 'x matrix
                                     For _startIndex = 1 To _model.Nax
                                         _labelCount = _model.i(_startIndex)
-                                        CellWriter.WriteNumber(_currentRow.Data.Xd(_labelCount), _precision, _model.S.SV(_rowIndex).FCol + _startIndex - 1)
+                                        CellWriter.WriteNumber(_currentRow.Data.Xd(_labelCount), _sheetRow, _model.S.SV(_rowIndex).FCol + _startIndex - 1)
                                     Next
                             End Select
                         End If
@@ -271,10 +271,10 @@ Namespace Reporting
                 If _model.PressR2 < 0 Then _model.PressR2 = 0
 
             End If
-            If Math.Abs(_densityFactor) > ReportSettings.Epsilon Then
+            If Math.Abs(_sumSquaredResiduals) > ReportSettings.Epsilon Then
                 ' Example: a squared-difference sum of 30 over a squared-residual sum of 15 gives
                 ' 2.
-                _model.DW.DW = _markerRadius / _densityFactor    'DW approx=Sum(res[t]-res[t-1])^2 / sum(res[t]^2)
+                _model.DW.DW = _sumSquaredDifferences / _sumSquaredResiduals    'DW approx=Sum(res[t]-res[t-1])^2 / sum(res[t]^2)
             Else
                 _model.DW.DW = -1.7E+308
             End If

@@ -67,14 +67,14 @@ Partial Friend NotInheritable Class ReportBuilder14
 
       For _sectionIndex2 = 1 To RowCount
 
-         _randomSeed = _model.i(_sectionIndex2)                    'Pointer to var
+         _varPointer = _model.i(_sectionIndex2)                    'Pointer to var
          ' Position NAX1 takes a fixed header from the string table instead of variable labels,
          ' and it sets no side header.
          If _sectionIndex2 = _model.NAX1 Then
             _columnHeaders(_sectionIndex2) = StringTable.GetString(387269)
          Else
-            _columnHeaders(_sectionIndex2) = _model.Mdl.XLab1(_randomSeed)
-            SideHeaders(_sectionIndex2) = _model.Mdl.XLab2(_randomSeed)
+            _columnHeaders(_sectionIndex2) = _model.Mdl.XLab1(_varPointer)
+            SideHeaders(_sectionIndex2) = _model.Mdl.XLab2(_varPointer)
          End If
          RowNumbers(_sectionIndex2) = Format(_sectionIndex2, "")
          If ReportKind = 1 Then

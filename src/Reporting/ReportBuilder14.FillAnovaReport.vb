@@ -55,16 +55,16 @@ Partial Friend NotInheritable Class ReportBuilder14
 
         ' -1.7E+308 is the marker for a missing value, compared against on the next line;
         ' resetting it stops the model row from showing a stale power.
-        _adjustedValue = -1.7E+308
+        _power = -1.7E+308
         If ReportState.FRatio <> -1.7E+308 Then
-            _maxX = ReportState.NAX
+            _modelDf = ReportState.NAX
             _dfeValue = ReportState.DFe
             If _dfeValue > 0 Then
                 ' Power at the tests' alpha: take the critical F for (NAX, DFe), then the upper
                 ' tail of the noncentral F with noncentrality NAX * F. For example, NAX = 3 and F
                 ' = 4 give 12.
-                _offsetX = NormalDistribution.FInverse(1 - ReportState.AlphaTests, _maxX, _dfeValue)
-                _adjustedValue = 1 - NormalDistribution.NoncentralFDistribution(_offsetX, _maxX, _dfeValue, _maxX * ReportState.FRatio)
+                _fCritical = NormalDistribution.FInverse(1 - ReportState.AlphaTests, _modelDf, _dfeValue)
+                _power = 1 - NormalDistribution.NoncentralFDistribution(_fCritical, _modelDf, _dfeValue, _modelDf * ReportState.FRatio)
             End If
         End If
 
@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                                     ValueFormatter.FormatValue(ReportState.MSModel, ReportState.Fmt(6)), DoubleSpaced,
                                     ValueFormatter.FormatValue(ReportState.FRatio, ReportState.Fmt(12)), DoubleSpaced,
                                     ValueFormatter.FormatValue(ReportState.FFProb, ReportState.Fmt(8)), DoubleSpaced,
-                                    If(_includeFitStats, "", ValueFormatter.FormatValue(_adjustedValue, ReportState.Fmt(8))), DoubleSpaced, _document)
+                                    If(_includeFitStats, "", ValueFormatter.FormatValue(_power, ReportState.Fmt(8))), DoubleSpaced, _document)
 
         ' Starting at 1 keeps the headings from being repeated before the first term row.
         _linesOnPage = 1
@@ -83,18 +83,18 @@ Partial Friend NotInheritable Class ReportBuilder14
         For _rowIndex = 2 - ReportState.Mdl.NoInt To ReportState.Mdl.NumTerms
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1164037) & CStr(_rowIndex) &
                                   StringTable.GetString(325985) & CStr(ReportState.Mdl.NumTerms))
-            _decimalPlaces = 0
-            ' A term gets a row only if at least one of the NAX columns maps to it. _decimalPlaces
+            _termMapped = 0
+            ' A term gets a row only if at least one of the NAX columns maps to it. _termMapped
             ' is used here just as a found flag.
             For _startIndex = 1 To ReportState.NAX
                 ' Column indices are shifted by 1 - NoInt, the same offset as the loop start.
                 _labelCount = ReportState.i(_startIndex) + (1 - ReportState.Mdl.NoInt)
                 If ReportState.Mdl.df(_labelCount).Term = _rowIndex Then
-                    _decimalPlaces = 1
+                    _termMapped = 1
                     Exit For
                 End If
             Next
-            If _decimalPlaces = 1 Then
+            If _termMapped = 1 Then
                 ' Zero means the page limit was passed after the last row, so the titles and
                 ' headings are written again before this row.
                 If _linesOnPage = 0 Then
@@ -118,40 +118,40 @@ Partial Friend NotInheritable Class ReportBuilder14
                 ' The term's sum of squares is what the model loses when Terms(k).R2 * SST
                 ' replaces SSModel. For example, 50 - 0.4 * 100 = 10. Negative results are clamped
                 ' to 0.
-                _axisPadding = ReportState.SSModel - ReportState.Mdl.Terms(_rowIndex).R2 * ReportState.SST
-                If _axisPadding < 0 Then _axisPadding = 0
+                _termSumOfSquares = ReportState.SSModel - ReportState.Mdl.Terms(_rowIndex).R2 * ReportState.SST
+                If _termSumOfSquares < 0 Then _termSumOfSquares = 0
                 ' A zero total sum of squares gives a fraction of 0 rather than dividing by zero.
                 If ReportState.SSTotal > 0 Then
-                    _confidenceLevel = _axisPadding / ReportState.SSTotal
+                    _termRSquared = _termSumOfSquares / ReportState.SSTotal
                 Else
-                    _confidenceLevel = 0
+                    _termRSquared = 0
                 End If
-                _minX = ReportState.Mdl.Terms(_rowIndex).NumDF
-                _slopeCoefficient = _axisPadding / _minX
+                _termDf = ReportState.Mdl.Terms(_rowIndex).NumDF
+                _termMeanSquare = _termSumOfSquares / _termDf
                 ' Without a positive error mean square, F, its probability and power are all set
                 ' to the missing marker.
                 If ReportState.MSError > 0 Then
-                    _rotationAngle = _slopeCoefficient / ReportState.MSError
-                    _offsetY = 1 - NormalDistribution.FDistribution(_rotationAngle, _minX, ReportState.DFe)
+                    _termFRatio = _termMeanSquare / ReportState.MSError
+                    _termPValue = 1 - NormalDistribution.FDistribution(_termFRatio, _termDf, ReportState.DFe)
                     If ReportState.DFe > 0 Then
-                        _offsetX = NormalDistribution.FInverse(1 - ReportState.AlphaTests, _minX, ReportState.DFe)
-                        _adjustedValue = 1 - NormalDistribution.NoncentralFDistribution(_offsetX, _minX, ReportState.DFe, _minX * _rotationAngle)
+                        _fCritical = NormalDistribution.FInverse(1 - ReportState.AlphaTests, _termDf, ReportState.DFe)
+                        _power = 1 - NormalDistribution.NoncentralFDistribution(_fCritical, _termDf, ReportState.DFe, _termDf * _termFRatio)
                     End If
                 Else
-                    _rotationAngle = -1.7E+308
-                    _offsetY = -1.7E+308
-                    _adjustedValue = -1.7E+308
+                    _termFRatio = -1.7E+308
+                    _termPValue = -1.7E+308
+                    _power = -1.7E+308
                 End If
                 ' Index 0 is unused; cells 1 to 8 line up with the eight columns.
                 _rowValues = New Object(8) {}
                 _rowValues(1) = ReportState.Mdl.Terms(_rowIndex).NameCase
-                _rowValues(2) = _minX
-                _rowValues(3) = ValueFormatter.FormatValue(_confidenceLevel, ReportState.Fmt(2))
-                _rowValues(4) = ValueFormatter.FormatValue(_axisPadding, ReportState.Fmt(6))
-                _rowValues(5) = ValueFormatter.FormatValue(_slopeCoefficient, ReportState.Fmt(6))
-                _rowValues(6) = ValueFormatter.FormatValue(_rotationAngle, ReportState.Fmt(12))
-                _rowValues(7) = ValueFormatter.FormatValue(_offsetY, ReportState.Fmt(8))
-                _rowValues(8) = If(_includeFitStats, "", ValueFormatter.FormatValue(_adjustedValue, ReportState.Fmt(8)))
+                _rowValues(2) = _termDf
+                _rowValues(3) = ValueFormatter.FormatValue(_termRSquared, ReportState.Fmt(2))
+                _rowValues(4) = ValueFormatter.FormatValue(_termSumOfSquares, ReportState.Fmt(6))
+                _rowValues(5) = ValueFormatter.FormatValue(_termMeanSquare, ReportState.Fmt(6))
+                _rowValues(6) = ValueFormatter.FormatValue(_termFRatio, ReportState.Fmt(12))
+                _rowValues(7) = ValueFormatter.FormatValue(_termPValue, ReportState.Fmt(8))
+                _rowValues(8) = If(_includeFitStats, "", ValueFormatter.FormatValue(_power, ReportState.Fmt(8)))
                 Call ReportPrinter.WriteCellRow(8, ReportState.SkipChars, _rowValues, DoubleSpaced, _document)
                 _linesOnPage = _linesOnPage + 1
                 ' A reset to 0 triggers the heading block above on the next printed term.

@@ -11,7 +11,7 @@ Namespace Reporting
 
             NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1164977))
 
-            ReportSettings.PageLayout.OutputWidth = 8 + _offset
+            ReportSettings.PageLayout.OutputWidth = 8 + _labelWidth
 
             ' _model.df is set to DFe just below, and TTestPower in the row loop reads _model.df, so
             ' that assignment has to stay ahead of the loop.
@@ -104,7 +104,7 @@ Namespace Reporting
                 ' -1.7E+308 marks a t value that is absent; in that case the adjusted value
                 ' carries the same marker and the label stays empty.
                 If (_model.Mat.TvBeta(_rowIndex) <> -1.7E+308) Then
-                    _adjustedValue = NormalDistribution.TTestPower(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
+                    _power = NormalDistribution.TTestPower(0, _model.Mat.TvBeta(_rowIndex), _model.df, _model.AlphaTests)
 
                     ' A p value equal to AlphaTests takes the first label, the same as one below
                     ' it.
@@ -114,7 +114,7 @@ Namespace Reporting
                         _dataLabel = StringTable.GetString(199621)
                     End If
                 Else
-                    _adjustedValue = -1.7E+308
+                    _power = -1.7E+308
                 End If
 
                 ' New Object(8) gives indices 0 to 8, and slot 0 stays Nothing because
@@ -127,7 +127,7 @@ Namespace Reporting
                 _rowValues(5) = ValueFormatter.FormatValue(_model.Mat.TvBeta(_rowIndex), _model.Fmt(12))
                 _rowValues(6) = ValueFormatter.FormatValue(_model.Mat.TpBeta(_rowIndex), _model.Fmt(8))
                 _rowValues(7) = _dataLabel
-                _rowValues(8) = If(_includeFitStats, "", ValueFormatter.FormatValue(_adjustedValue, _model.Fmt(8)))
+                _rowValues(8) = If(_includeFitStats, "", ValueFormatter.FormatValue(_power, _model.Fmt(8)))
 
                 Call ReportPrinter.WriteCellRow(8, _model.SkipChars, _rowValues, DoubleSpaced, _document)
 

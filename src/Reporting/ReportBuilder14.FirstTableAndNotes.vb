@@ -9,7 +9,7 @@ Partial Friend NotInheritable Class ReportBuilder14
         Dim Ruler As ReportTypes.RulerType
 
         NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(1163328))
-        ReportSettings.PageLayout.OutputWidth = 7 + _offset
+        ReportSettings.PageLayout.OutputWidth = 7 + _labelWidth
         _linesOnPage = 0
         ReportPrinter.AddSectionEntry(29, 89, _sectionIndex, _sectionLists)
         _document.FirstSectionTitle = 1
@@ -61,37 +61,37 @@ Partial Friend NotInheritable Class ReportBuilder14
             _linesOnPage += 1
             _rowValues(1) = _model.Mdl.XLab(_rowIndex)
 
-            _minY = _rowIndex2
+            _numeratorDf = _rowIndex2
             ' Adding NoInt raises the denominator degrees of freedom by its value.
-            _lineWidth = _model.N + _model.Mdl.NoInt - _rowIndex2 - 1
-            _maxY = _model.NAX - _rowIndex2
+            _denominatorDf = _model.N + _model.Mdl.NoInt - _rowIndex2 - 1
+            _incrementDf = _model.NAX - _rowIndex2
             _errorDf = _model.DFe
             ' These sentinels stay in place and are formatted as they are whenever a degree of
             ' freedom is zero or R-squared equals one, so no division by zero occurs.
-            _lowerBound = -1.7E+308
+            _partialF = -1.7E+308
             _partialPValue = -1.7E+308
             _incrementF = -1.7E+308
             _incrementPValue = -1.7E+308
-            If (_minY > 0.0# AndAlso _lineWidth > 0.0#) Then
+            If (_numeratorDf > 0.0# AndAlso _denominatorDf > 0.0#) Then
                 If ((1.0# - _model.Mat.Sqr2(_rowIndex)) > 0.0#) Then
                     ' Sequential F for the first k predictors: (R²k / k) / ((1 - R²k) / df2). For
                     ' example, R²k = 0.4, k = 2 and df2 = 20 give 0.2 / 0.03 = 6.67.
-                    _lowerBound = _model.Mat.Sqr2(_rowIndex) / _minY / ((1.0# - _model.Mat.Sqr2(_rowIndex)) / _lineWidth)
+                    _partialF = _model.Mat.Sqr2(_rowIndex) / _numeratorDf / ((1.0# - _model.Mat.Sqr2(_rowIndex)) / _denominatorDf)
                     ' The p-value is one minus what FCdf returns for this F and its two
                     ' degrees of freedom.
-                    _partialPValue = 1.0# - NormalDistribution.FCdf(_lowerBound, _minY, _lineWidth)
+                    _partialPValue = 1.0# - NormalDistribution.FCdf(_partialF, _numeratorDf, _denominatorDf)
                 End If
             End If
-            If ((_maxY > 0.0#) AndAlso (_errorDf > 0.0#)) Then
+            If ((_incrementDf > 0.0#) AndAlso (_errorDf > 0.0#)) Then
                 If ((1.0# - _model.RSquare) > 0.0#) Then
                     ' Incremental F for the remaining predictors: ((R²full - R²k) / (NAX - k)) /
                     ' ((1 - R²full) / DFe). For example, 0.1 / 3 against 0.5 / 30 gives 2.0.
-                    _incrementF = (_model.RSquare - _model.Mat.Sqr2(_rowIndex)) / _maxY / ((1.0# - _model.RSquare) / _errorDf)
-                    _incrementPValue = 1.0# - NormalDistribution.FCdf(_incrementF, _maxY, _errorDf)
+                    _incrementF = (_model.RSquare - _model.Mat.Sqr2(_rowIndex)) / _incrementDf / ((1.0# - _model.RSquare) / _errorDf)
+                    _incrementPValue = 1.0# - NormalDistribution.FCdf(_incrementF, _incrementDf, _errorDf)
                 End If
             End If
             _rowValues(2) = ValueFormatter.FormatValue(_model.Mat.Sqr2(_rowIndex), _model.Fmt(2))
-            _rowValues(3) = ValueFormatter.FormatValue(_lowerBound, _model.Fmt(12))
+            _rowValues(3) = ValueFormatter.FormatValue(_partialF, _model.Fmt(12))
             _rowValues(4) = ValueFormatter.FormatValue(_partialPValue, _model.Fmt(8))
             _rowValues(5) = ValueFormatter.FormatValue(_model.RSquare - _model.Mat.Sqr2(_rowIndex), _model.Fmt(2))
             _rowValues(6) = ValueFormatter.FormatValue(_incrementF, _model.Fmt(12))

@@ -3,7 +3,7 @@ Partial Friend NotInheritable Class ReportBuilder14
     Private Sub RefreshPageContent()
         ' Computed before any section is printed, so every writer below sees the offset for the
         ' current model.
-        _offset = RegressionSolver.GetDimension(_model.NAX, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
+        _labelWidth = RegressionSolver.GetDimension(_model.NAX, _model.Mdl.NoInt, _model.i, _model.Mdl.XLab, _model.SkipChars)
         ' Print header information 
         If _model.Rob.Active = 0 Then
             _document.Ptt.Title = StringTable.GetString(862299)
@@ -132,10 +132,10 @@ Partial Friend NotInheritable Class ReportBuilder14
         If _annotationItems(230).Values(0) <> 0 Then WriteObservationsTable()
 
 
-        ' Kept output columns are resolved only when _columnSpan is positive.
-        If _columnSpan > 0 Then
+        ' Kept output columns are resolved only when _pictureCount is positive.
+        If _pictureCount > 0 Then
             _document.FirstSectionTitle = 1
-            ReportPrinter.WritePictureSection(_columnSpan, StringTable.GetString(796367), 138, 139, 3, _
+            ReportPrinter.WritePictureSection(_pictureCount, StringTable.GetString(796367), 138, 139, 3, _
                   _groupLabels, _sectionIndex, SectionTitles, _rulers, _sectionLists, _document)
         End If
 

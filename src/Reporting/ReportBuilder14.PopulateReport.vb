@@ -60,20 +60,20 @@ Partial Friend NotInheritable Class ReportBuilder14
 				ReportPrinter.ApplyFormatting(_document, 0, 0)
 			End With
 			
-			' Each row prints _cachedState, _upperLimit and _alphaLevel as they stand after the
+			' Each row prints _statisticText, _probabilityText and _decisionIndex as they stand after the
 			' call just above it, so each conversion must stay directly before its own row.
-			ConvertStatValue(_model.SWilk, _model.SWilkProb, _cachedState, _upperLimit, _model.AlphaAssumptions, _alphaLevel, _model.Fmt(12), _model.Fmt(8))
-			' Choose is 1-based: an _alphaLevel of 1 leaves the decision cell empty, 2 and 3 pick
+			ConvertStatValue(_model.SWilk, _model.SWilkProb, _statisticText, _probabilityText, _model.AlphaAssumptions, _decisionIndex, _model.Fmt(12), _model.Fmt(8))
+			' Choose is 1-based: an _decisionIndex of 1 leaves the decision cell empty, 2 and 3 pick
 			' the two strings, and any other value makes Choose return Nothing.
-			ReportPrinter.WriteCells(StringTable.GetString(954717), 0, _cachedState, DoubleSpaced, _upperLimit, DoubleSpaced, VB.Choose(_alphaLevel, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
-			ConvertStatValue(_model.AD, _model.ADProb, _cachedState, _upperLimit, _model.AlphaAssumptions, _alphaLevel, _model.Fmt(12), _model.Fmt(8))
-			ReportPrinter.WriteCells(StringTable.GetString(954742), 0, _cachedState, DoubleSpaced, _upperLimit, DoubleSpaced, VB.Choose(_alphaLevel, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
-			ConvertStatValue(_model.Ntd.Sb1z, _model.Ntd.Sb1Prob, _cachedState, _upperLimit, _model.AlphaAssumptions, _alphaLevel, _model.Fmt(12), _model.Fmt(8))
-			ReportPrinter.WriteCells(StringTable.GetString(905965), 0, _cachedState, DoubleSpaced, _upperLimit, DoubleSpaced, VB.Choose(_alphaLevel, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
-			ConvertStatValue(_model.Ntd.B2z, _model.Ntd.B2prob, _cachedState, _upperLimit, _model.AlphaAssumptions, _alphaLevel, _model.Fmt(12), _model.Fmt(8))
-			ReportPrinter.WriteCells(StringTable.GetString(906004), 0, _cachedState, DoubleSpaced, _upperLimit, DoubleSpaced, VB.Choose(_alphaLevel, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
-			ConvertStatValue(_model.Ntd.OmniK, _model.Ntd.OmniProb, _cachedState, _upperLimit, _model.AlphaAssumptions, _alphaLevel, _model.Fmt(12), _model.Fmt(8))
-			ReportPrinter.WriteCells(StringTable.GetString(906043), 0, _cachedState, DoubleSpaced, _upperLimit, DoubleSpaced, VB.Choose(_alphaLevel, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
+			ReportPrinter.WriteCells(StringTable.GetString(954717), 0, _statisticText, DoubleSpaced, _probabilityText, DoubleSpaced, VB.Choose(_decisionIndex, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
+			ConvertStatValue(_model.AD, _model.ADProb, _statisticText, _probabilityText, _model.AlphaAssumptions, _decisionIndex, _model.Fmt(12), _model.Fmt(8))
+			ReportPrinter.WriteCells(StringTable.GetString(954742), 0, _statisticText, DoubleSpaced, _probabilityText, DoubleSpaced, VB.Choose(_decisionIndex, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
+			ConvertStatValue(_model.Ntd.Sb1z, _model.Ntd.Sb1Prob, _statisticText, _probabilityText, _model.AlphaAssumptions, _decisionIndex, _model.Fmt(12), _model.Fmt(8))
+			ReportPrinter.WriteCells(StringTable.GetString(905965), 0, _statisticText, DoubleSpaced, _probabilityText, DoubleSpaced, VB.Choose(_decisionIndex, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
+			ConvertStatValue(_model.Ntd.B2z, _model.Ntd.B2prob, _statisticText, _probabilityText, _model.AlphaAssumptions, _decisionIndex, _model.Fmt(12), _model.Fmt(8))
+			ReportPrinter.WriteCells(StringTable.GetString(906004), 0, _statisticText, DoubleSpaced, _probabilityText, DoubleSpaced, VB.Choose(_decisionIndex, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
+			ConvertStatValue(_model.Ntd.OmniK, _model.Ntd.OmniProb, _statisticText, _probabilityText, _model.AlphaAssumptions, _decisionIndex, _model.Fmt(12), _model.Fmt(8))
+			ReportPrinter.WriteCells(StringTable.GetString(906043), 0, _statisticText, DoubleSpaced, _probabilityText, DoubleSpaced, VB.Choose(_decisionIndex, "", StringTable.GetString(199614), StringTable.GetString(199621)), 0, _document)
 			
 			ReportPrinter.WriteSectionBreaks(_document)
 			

@@ -43,19 +43,19 @@ Partial Friend NotInheritable Class ReportBuilder14
             End If
             ' -1.7E+308 marks "no value". It stays in place when FRatio carries that mark or when
             ' DFe is not positive, and is then passed to FormatValue unchanged.
-            _adjustedValue = -1.7E+308
+            _power = -1.7E+308
             If _model.FRatio <> -1.7E+308 Then
-                _maxX = _model.NAX
+                _modelDf = _model.NAX
                 _dfeValue = _model.DFe
                 ' With zero or negative error degrees of freedom, the critical value and power are
                 ' skipped.
                 If _dfeValue > 0.0# Then
                     ' Critical value at 1 - AlphaTests, with NAX numerator and DFe denominator
                     ' degrees of freedom.
-                    _offsetX = NormalDistribution.QuanF(1.0# - _model.AlphaTests, _maxX, _dfeValue)
+                    _fCritical = NormalDistribution.QuanF(1.0# - _model.AlphaTests, _modelDf, _dfeValue)
                     ' The noncentrality is NAX * FRatio. For example, NAX = 3 and FRatio = 4 give
                     ' 12, and one minus NcFProb at the critical value fills the power column.
-                    _adjustedValue = 1.0# - NormalDistribution.NcFProb(_offsetX, _maxX, _dfeValue, _maxX * _model.FRatio)
+                    _power = 1.0# - NormalDistribution.NcFProb(_fCritical, _modelDf, _dfeValue, _modelDf * _model.FRatio)
                 End If
             End If
 
@@ -66,7 +66,7 @@ Partial Friend NotInheritable Class ReportBuilder14
                 _rowValues(3) = ""
             End If
 
-            ReportPrinter.WriteRow(SectionTitles(19), 0, _model.NAX, DoubleSpaced, _rowValues(3), DoubleSpaced, ValueFormatter.FormatValue(_model.SSModel, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSModel, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.FRatio, _model.Fmt(12)), DoubleSpaced, ValueFormatter.FormatValue(_model.FFProb, _model.Fmt(8)), DoubleSpaced, ValueFormatter.FormatValue(_adjustedValue, _model.Fmt(8)), DoubleSpaced, _document)
+            ReportPrinter.WriteRow(SectionTitles(19), 0, _model.NAX, DoubleSpaced, _rowValues(3), DoubleSpaced, ValueFormatter.FormatValue(_model.SSModel, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.MSModel, _model.Fmt(6)), DoubleSpaced, ValueFormatter.FormatValue(_model.FRatio, _model.Fmt(12)), DoubleSpaced, ValueFormatter.FormatValue(_model.FFProb, _model.Fmt(8)), DoubleSpaced, ValueFormatter.FormatValue(_power, _model.Fmt(8)), DoubleSpaced, _document)
 
             If _model.RSquare >= 0 Then
                 ' The error row shows 1 - R². For example, R² = 0.82 gives 0.18. A negative

@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 			NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(865285))
 		End With
 
-		ReportSettings.PageLayout.OutputWidth = 8 + _offset
+		ReportSettings.PageLayout.OutputWidth = 8 + _labelWidth
 		_linesOnPage = 0
 		ReportPrinter.AddSectionEntry(30, 5, _sectionIndex, _sectionLists)
 		_document.FirstSectionTitle = 1
@@ -95,7 +95,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 			NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1163874))
 		End With
 
-		ReportSettings.PageLayout.OutputWidth = 8 + _offset
+		ReportSettings.PageLayout.OutputWidth = 8 + _labelWidth
 		_linesOnPage = 0
 		ReportPrinter.AddSectionEntry(34, 63, _sectionIndex, _sectionLists)
 		_document.FirstSectionTitle = 1

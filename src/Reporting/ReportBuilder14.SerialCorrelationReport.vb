@@ -48,13 +48,13 @@ Partial NotInheritable Class ReportBuilder14
         Next
 
         'Messages
-        _sessionData = ReportSettings.ValueNotAvailable
+        _correlationLimitText = ReportSettings.ValueNotAvailable
         ' 2/sqrt(n) is the size hint for large correlations. For example, 100 residuals give 0.2.
         ' With no non-missing residuals, the text stays ValueNotAvailable and the division by zero
         ' is avoided.
-        If _model.NumNoMissResid > 0 Then _sessionData = ValueFormatter.FormatValue(2 / Sqrt(_model.NumNoMissResid), _model.Fmt(2))
+        If _model.NumNoMissResid > 0 Then _correlationLimitText = ValueFormatter.FormatValue(2 / Sqrt(_model.NumNoMissResid), _model.Fmt(2))
         ReportPrinter.WriteBlankLine(_document)
-        ReportPrinter.WriteCells(StringTable.GetString(1164644) & _sessionData, 0, _document)
+        ReportPrinter.WriteCells(StringTable.GetString(1164644) & _correlationLimitText, 0, _document)
         ReportPrinter.WriteSectionBreaks(_document)
 
         ReportPrinter.ApplyFormatting(_document, 1, 1)

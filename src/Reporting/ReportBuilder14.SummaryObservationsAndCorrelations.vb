@@ -57,13 +57,13 @@ Partial Friend NotInheritable Class ReportBuilder14
 			_rowValues(2) = _model.N
 			_rowValues(3) = ValueFormatter.FormatValue(_model.Mat.Mean(_rowIndex), _model.Fmt(5))
 			' IR and IC map the variable's diagonal position to its row and column in AX.
-			_randomSeed = _model.IR(_rowIndex, _rowIndex)
+			_varPointer = _model.IR(_rowIndex, _rowIndex)
 			_columnIndex = _model.IC(_rowIndex, _rowIndex)
 			' The standard deviation is the square root of the diagonal sum of squares over N - 1.
 			' For example, 18 with N = 10 gives √(18 / 9) ≈ 1.414. A non-positive sum or N ≤ 1
 			' would give no usable result.
-			If ((_model.Mat.AX(_randomSeed, _columnIndex) > 0.0#) And (_model.N > 1)) Then
-				_rowValues(4) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_model.Mat.AX(_randomSeed, _columnIndex) / (_model.N - 1))), _model.Fmt(9))
+			If ((_model.Mat.AX(_varPointer, _columnIndex) > 0.0#) And (_model.N > 1)) Then
+				_rowValues(4) = ValueFormatter.FormatValue(Math.Sqrt(Math.Abs(_model.Mat.AX(_varPointer, _columnIndex) / (_model.N - 1))), _model.Fmt(9))
 			Else
 				' This sentinel goes in place of a formatted value when no deviation can be
 				' computed.
