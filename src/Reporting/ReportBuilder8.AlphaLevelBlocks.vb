@@ -83,9 +83,9 @@ Partial Friend NotInheritable Class ReportBuilder8
          ' _index is a class field and XVals, YCL and YPL are read from index 1 through NXVals;
          ' with NXVals = 0 neither loop runs.
          For _index = 1 To _regression.NXVals
-            _defaultLabel = (_regression.Collab(_regression.Xp)) & StringTable.GetString(567839) & ValueFormatter.FormatValue(_regression.XVals(_index), _regression.FmtX)
-            _defaultLabel = StringTable.GetString(928655) & _regression.Collab(_regression.Yp) & StringTable.GetString(926351) & _defaultLabel
-            RegressionMethods.WriteDetailRowsCompact(_defaultLabel, _regression.FmtY, _regression.FmtPr, _regression.BT.LRB.YCL(_index), _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
+            _rowLabel = (_regression.Collab(_regression.Xp)) & StringTable.GetString(567839) & ValueFormatter.FormatValue(_regression.XVals(_index), _regression.FmtX)
+            _rowLabel = StringTable.GetString(928655) & _regression.Collab(_regression.Yp) & StringTable.GetString(926351) & _rowLabel
+            RegressionMethods.WriteDetailRowsCompact(_rowLabel, _regression.FmtY, _regression.FmtPr, _regression.BT.LRB.YCL(_index), _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
 
             If ReportSettings.PageLayout.CurrentPage + _alphaCount > ReportSettings.PageLayout.PageLimit Then
                Call StartNewPage()
@@ -93,9 +93,9 @@ Partial Friend NotInheritable Class ReportBuilder8
          Next _index
 
          For _index = 1 To _regression.NXVals
-            _defaultLabel = (_regression.Collab(_regression.Xp)) & StringTable.GetString(567839) & ValueFormatter.FormatValue(_regression.XVals(_index), _regression.FmtX)
-            _defaultLabel = StringTable.GetString(955900) & _regression.Collab(_regression.Yp) & StringTable.GetString(926351) & _defaultLabel
-            RegressionMethods.WriteDetailRowsCompact(_defaultLabel, _regression.FmtY, _regression.FmtPr, _regression.BT.LRB.YPL(_index), _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
+            _rowLabel = (_regression.Collab(_regression.Xp)) & StringTable.GetString(567839) & ValueFormatter.FormatValue(_regression.XVals(_index), _regression.FmtX)
+            _rowLabel = StringTable.GetString(955900) & _regression.Collab(_regression.Yp) & StringTable.GetString(926351) & _rowLabel
+            RegressionMethods.WriteDetailRowsCompact(_rowLabel, _regression.FmtY, _regression.FmtPr, _regression.BT.LRB.YPL(_index), _regression.BT.NAlphas, _regression.BT.Alpha, _regression.Dbl, _document)
             ' No page check follows the last individual prediction, so the method summary goes
             ' straight after it.
             If _index < _regression.NXVals Then If ReportSettings.PageLayout.CurrentPage + _alphaCount > ReportSettings.PageLayout.PageLimit Then Call StartNewPage()
@@ -105,9 +105,9 @@ Partial Friend NotInheritable Class ReportBuilder8
       ReportPrinter.WriteBlankLine(_document)
 
       If _regression.BT.Method = 0 Then
-         _defaultLabel = StringTable.GetString(842862)
+         _rowLabel = StringTable.GetString(842862)
       Else
-         _defaultLabel = StringTable.GetString(57007)
+         _rowLabel = StringTable.GetString(57007)
       End If
 
       If _regression.BT.CL_Type = 0 Then
@@ -116,10 +116,10 @@ Partial Friend NotInheritable Class ReportBuilder8
          _className = StringTable.GetString(928832)
       End If
 
-      _defaultLabel = StringTable.GetString(928853) & _defaultLabel & StringTable.GetString(928890) & _className & StringTable.GetString(928943) & CStr(_regression.BT.Nb) & StringTable.GetString(198807)
-      ReportPrinter.WriteCells(_defaultLabel, 0, _document)
+      _rowLabel = StringTable.GetString(928853) & _rowLabel & StringTable.GetString(928890) & _className & StringTable.GetString(928943) & CStr(_regression.BT.Nb) & StringTable.GetString(198807)
+      ReportPrinter.WriteCells(_rowLabel, 0, _document)
       ' Both strings are reset after the summary line is written.
-      _defaultLabel = StringTable.GetString(287310)
+      _rowLabel = StringTable.GetString(287310)
       _className = StringTable.GetString(287310)
       ReportPrinter.WriteBlankLine(_document)
 

@@ -4,32 +4,32 @@ Partial Friend NotInheritable Class ReportBuilder8
     Private Sub ComputeFitAndDiagnostics()
         Dim NP As Integer
         NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(852735))
-        ' This equals 2 when NoInt is 0. _alphaInterval and _betaInterval subtract it from N.
-        _deviationSum = 2 - _regression.NoInt
-        _alphaInterval = _regression.N - _deviationSum
-        _betaInterval = _regression.N - _deviationSum - 1
-        _midpoint = 0
-        _trimmedMean = 0
+        ' This equals 2 when NoInt is 0. _errorDf and _deletedErrorDf subtract it from N.
+        _parameterCount = 2 - _regression.NoInt
+        _errorDf = _regression.N - _parameterCount
+        _deletedErrorDf = _regression.N - _parameterCount - 1
+        _sumSquaredResiduals = 0
+        _sumSquaredDifferences = 0
         If (_regression.N > 0) Then
-            ' For N = 20 and _deviationSum = 2 this gives 0.2, _alphaLevel gives 0.3 and
-            ' _minimumValue gives 2*sqrt(0.1) ≈ 0.632.
-            _precision = 2 * _deviationSum / _regression.N
-            _confidenceBound = 2.5
-            _alphaLevel = 3 * _deviationSum / _regression.N
-            _minimumValue = 2 * Math.Sqrt(1.0# * _deviationSum / _regression.N)
+            ' For N = 20 and _parameterCount = 2 this gives 0.2, _highLeverageCutoff gives 0.3 and
+            ' _dffitsCutoff gives 2*sqrt(0.1) ≈ 0.632.
+            _leverageCutoff = 2 * _parameterCount / _regression.N
+            _residualCutoff = 2.5
+            _highLeverageCutoff = 3 * _parameterCount / _regression.N
+            _dffitsCutoff = 2 * Math.Sqrt(1.0# * _parameterCount / _regression.N)
         Else
             ' These values apply when N is not positive, which keeps the divisions above from
             ' dividing by zero.
-            _precision = 100
-            _confidenceBound = 100
-            _alphaLevel = 100
-            _minimumValue = 100
+            _leverageCutoff = 100
+            _residualCutoff = 100
+            _highLeverageCutoff = 100
+            _dffitsCutoff = 100
         End If
         _regression.Press = 0
         _regression.PressAbs = 0
         _regression.ResidAbs = 0
         ' -1.7E+308 marks a missing value. Here it means no previous residual has been seen yet.
-        _residualVariance = -1.7E+308
+        _previousResidual = -1.7E+308
         _bootstrapCount = _regression.NRowsUsed
         ' Slots 1 to N are used, counted per frequency copy. The sum of integer frequencies over
         ' valid rows must not exceed N.
@@ -80,18 +80,18 @@ Partial Friend NotInheritable Class ReportBuilder8
             If (_currentRow.Hat > ReportSettings.Epsilon) And (_currentRow.Hat < 1) And (_currentRow.Frequency > 0) And (Not (_currentRow.Residual = -1.7E+308)) Then
                 ' This is the PRESS residual e/(1-h). The Hat < 1 test keeps the divisor non-zero.
                 ' For example, e = 2 and h = 0.5 give 4, adding f*16 to Press.
-                _percentile = _currentRow.Residual / (1 - _currentRow.Hat)
-                _regression.PressAbs = _regression.PressAbs + _currentRow.Frequency * Math.Abs(_percentile)
+                _pressResidual = _currentRow.Residual / (1 - _currentRow.Hat)
+                _regression.PressAbs = _regression.PressAbs + _currentRow.Frequency * Math.Abs(_pressResidual)
                 _regression.ResidAbs = _regression.ResidAbs + _currentRow.Frequency * Math.Abs(_currentRow.Residual)
-                _regression.Press = _regression.Press + _currentRow.Frequency * _percentile * _percentile
-                _midpoint += _currentRow.Frequency * _currentRow.Residual * _currentRow.Residual
-                If (_residualVariance <> -1.7E+308) Then
+                _regression.Press = _regression.Press + _currentRow.Frequency * _pressResidual * _pressResidual
+                _sumSquaredResiduals += _currentRow.Frequency * _currentRow.Residual * _currentRow.Residual
+                If (_previousResidual <> -1.7E+308) Then
                     ' The squared difference from the previous valid residual is not frequency
-                    ' weighted, while the denominator in _midpoint is. The first valid residual
+                    ' weighted, while the denominator in _sumSquaredResiduals is. The first valid residual
                     ' has no predecessor and adds nothing.
-                    _trimmedMean += (_currentRow.Residual - _residualVariance) * (_currentRow.Residual - _residualVariance)
+                    _sumSquaredDifferences += (_currentRow.Residual - _previousResidual) * (_currentRow.Residual - _previousResidual)
                 End If
-                _residualVariance = _currentRow.Residual
+                _previousResidual = _currentRow.Residual
             End If
             If (_regression.S.NumSVC > 0) Then
                 For _rowIndex2 = 1 To _regression.S.NumSV
@@ -217,10 +217,10 @@ Partial Friend NotInheritable Class ReportBuilder8
         Else
             _regression.PressR2 = -1.7E+308
         End If
-        If (System.Math.Abs(_midpoint) > ReportSettings.Epsilon) Then
+        If (System.Math.Abs(_sumSquaredResiduals) > ReportSettings.Epsilon) Then
             ' This is the Durbin-Watson ratio. A near-zero residual sum of squares sets ZWarn and
             ' marks the statistic missing.
-            _regression.DW.DW = _trimmedMean / _midpoint
+            _regression.DW.DW = _sumSquaredDifferences / _sumSquaredResiduals
         Else
             _regression.ZWarn = 1
             _regression.DW.DW = -1.7E+308

@@ -123,24 +123,24 @@ Partial Friend NotInheritable Class ReportBuilder8
                 ' A negative probability gets no verdict. Below Alpha1 gets one label, and
                 ' anything else gets the other.
                 If .PosProb < 0 Then
-                    _defaultLabel = ""
+                    _rowLabel = ""
                 ElseIf .PosProb < _regression.Alpha1 Then
-                    _defaultLabel = StringTable.GetString(199614)
+                    _rowLabel = StringTable.GetString(199614)
                 Else
-                    _defaultLabel = StringTable.GetString(199621)
+                    _rowLabel = StringTable.GetString(199621)
                 End If
 
-                ReportPrinter.WriteCells(StringTable.GetString(954332), 0, ValueFormatter.FormatValue(.PosProb, _regression.FmtPr), _regression.Dbl, _defaultLabel, 0, _document)
+                ReportPrinter.WriteCells(StringTable.GetString(954332), 0, ValueFormatter.FormatValue(.PosProb, _regression.FmtPr), _regression.Dbl, _rowLabel, 0, _document)
 
                 If .NegProb < 0 Then
-                    _defaultLabel = ""
+                    _rowLabel = ""
                 ElseIf .NegProb < _regression.Alpha1 Then
-                    _defaultLabel = StringTable.GetString(199614)
+                    _rowLabel = StringTable.GetString(199614)
                 Else
-                    _defaultLabel = StringTable.GetString(199621)
+                    _rowLabel = StringTable.GetString(199621)
                 End If
 
-                ReportPrinter.WriteCells(StringTable.GetString(954413), 0, ValueFormatter.FormatValue(.NegProb, _regression.FmtPr), _regression.Dbl, _defaultLabel, 0, _document)
+                ReportPrinter.WriteCells(StringTable.GetString(954413), 0, ValueFormatter.FormatValue(.NegProb, _regression.FmtPr), _regression.Dbl, _rowLabel, 0, _document)
             End With
 
             ReportPrinter.WriteBlankLine(_document)

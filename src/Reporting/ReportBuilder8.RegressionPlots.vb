@@ -153,7 +153,7 @@ Partial Friend NotInheritable Class ReportBuilder8
         ' This holds the settings shared by all responses. Each pass restores _regression from it,
         ' so values computed for one response cannot carry into the next.
         _linRegOutput = _regression.Clone
-        For _sortFlag = 1 To _regression.NY
+        For _yIndex = 1 To _regression.NY
             _regression = _linRegOutput.Clone
             _extraSectionCount = 0
             _firstSectionCount = 0
@@ -168,8 +168,8 @@ Partial Friend NotInheritable Class ReportBuilder8
             _regression.Collab(0) = StringTable.GetString(387269)
             _regression.Vt = New DataTypes.ValueType(_regression.NInV) {}
             ' The current response fills the slot held at Yp. YV is its column number.
-            _regression.Vars(_regression.Yp) = _regression.YVars(_sortFlag).Clone
-            _regression.YV = _regression.YVars(_sortFlag).Var.VarNo
+            _regression.Vars(_regression.Yp) = _regression.YVars(_yIndex).Clone
+            _regression.YV = _regression.YVars(_yIndex).Var.VarNo
             _regression.MaxColUsed = 0
             ' Column labels and value types are rebuilt for every slot. MaxColUsed ends as the
             ' highest column number among the predictor, response, frequency and weight.
@@ -209,169 +209,169 @@ Partial Friend NotInheritable Class ReportBuilder8
             Call ProgressReporter.DoEvents()
             Call NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(952299))
 
-            _storedProcParams.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
-            _storedProcParams.VariableLabels = CInt(_cells(61).Values(0))
-            _storedProcParams.Overlay = 0
+            _scatterParams.Formtype = FENBEFEN.Enums._FormType.ScatPlotFrm1
+            _scatterParams.VariableLabels = CInt(_cells(61).Values(0))
+            _scatterParams.Overlay = 0
 
-            _storedProcParams.NumGroups = 1
-            _storedProcParams.GroupName = New String(1) {}
-            _storedProcParams.GroupName(1) = StringTable.GetString(120110)
-            _storedProcParams.Labels.G = StringTable.GetString(120110)
+            _scatterParams.NumGroups = 1
+            _scatterParams.GroupName = New String(1) {}
+            _scatterParams.GroupName(1) = StringTable.GetString(120110)
+            _scatterParams.Labels.G = StringTable.GetString(120110)
 
-            _colorSpec.XLabel = _regression.Collab(_regression.Xp)
+            _axisSettings.XLabel = _regression.Collab(_regression.Xp)
 
-            _colorSpec.YLabel = _regression.Collab(_regression.Yp)
-            _storedProcParams.Labels.T1 = ""
-            _storedProcParams.Labels.T2 = ""
-            _storedProcParams.Alpha = Offset
-            _storedProcParams.NoInt = _regression.NoInt
-            _storedProcParams.Labels.XVar = _colorSpec.XLabel
-            _storedProcParams.Labels.YVar = _colorSpec.YLabel
+            _axisSettings.YLabel = _regression.Collab(_regression.Yp)
+            _scatterParams.Labels.T1 = ""
+            _scatterParams.Labels.T2 = ""
+            _scatterParams.Alpha = Offset
+            _scatterParams.NoInt = _regression.NoInt
+            _scatterParams.Labels.XVar = _axisSettings.XLabel
+            _scatterParams.Labels.YVar = _axisSettings.YLabel
 
             If _cells(41).Values(0) <> 0 Then
-                _storedProcParams.NumRows = _regression.NRowsEst
-                _storedProcParams.EditInteractive = CInt(_cells(72).Values(0))
-                _storedProcParams.Labels.X = _colorSpec.XLabel
-                _storedProcParams.Labels.Y = _colorSpec.YLabel
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
-                _storedProcParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
-                _storedProcParams.Labels.YVarDataType = CellWriter.GetDataType(_regression.YV)
+                _scatterParams.NumRows = _regression.NRowsEst
+                _scatterParams.EditInteractive = CInt(_cells(72).Values(0))
+                _scatterParams.Labels.X = _axisSettings.XLabel
+                _scatterParams.Labels.Y = _axisSettings.YLabel
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
+                _scatterParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
+                _scatterParams.Labels.YVarDataType = CellWriter.GetDataType(_regression.YV)
 
                 With _cells(71)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(952324)
+                _scatterParams.OutMsg = StringTable.GetString(952324)
 
 
                 ' Only the fitted-line plot uses _firstSectionCount and _footerNames. Every
                 ' residual plot after it shares _extraSectionCount and _comparisonNames.
-                Call PlotWriter2.WritePlot(_storedProcParams, _plotPoints, _firstSectionCount, _footerNames, _cells(71).Values(0), _panelForm)
+                Call PlotWriter2.WritePlot(_scatterParams, _plotPoints, _firstSectionCount, _footerNames, _cells(71).Values(0), _panelForm)
 
             End If
             If _cells(42).Values(0) <> 0 Then
 
-                _storedProcParams.EditInteractive = CInt(_cells(76).Values(0))
+                _scatterParams.EditInteractive = CInt(_cells(76).Values(0))
 
-                _storedProcParams.NumRows = _regression.NRowsEst
-                _storedProcParams.Labels.X = _colorSpec.XLabel
-                _storedProcParams.Labels.Y = StringTable.GetString(567891) & _colorSpec.YLabel
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
-                _storedProcParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
+                _scatterParams.NumRows = _regression.NRowsEst
+                _scatterParams.Labels.X = _axisSettings.XLabel
+                _scatterParams.Labels.Y = StringTable.GetString(567891) & _axisSettings.YLabel
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
+                _scatterParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
 
-                _storedProcParams.Labels.YVarDataType = DataTypes.DataKind.Number
+                _scatterParams.Labels.YVarDataType = DataTypes.DataKind.Number
 
                 ' Point arrays are 1-based, so element 0 stays empty. Each point takes its fields
                 ' from _plotPoints, and Y is then replaced by the residual while X stays the
                 ' predictor.
-                ReDim residualPoints(_storedProcParams.NumRows)
-                For residualIndex = 1 To _storedProcParams.NumRows
+                ReDim residualPoints(_scatterParams.NumRows)
+                For residualIndex = 1 To _scatterParams.NumRows
                     residualPoints(residualIndex) = _plotPoints(residualIndex).Clone
                     residualPoints(residualIndex).Y = _plotPoints(residualIndex).Resid
                 Next residualIndex
 
                 With _cells(75)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(906455)
+                _scatterParams.OutMsg = StringTable.GetString(906455)
 
-                Call PlotWriter2.WritePlot(_storedProcParams, residualPoints, _extraSectionCount, _comparisonNames, _cells(75).Values(0), _panelForm)
+                Call PlotWriter2.WritePlot(_scatterParams, residualPoints, _extraSectionCount, _comparisonNames, _cells(75).Values(0), _panelForm)
             End If
             If _cells(43).Values(0) <> 0 Then
-                _storedProcParams.EditInteractive = CInt(_cells(65).Values(0))
-                _storedProcParams.NumRows = _regression.NRowsEst
-                _storedProcParams.Labels.X = _colorSpec.XLabel
-                _storedProcParams.Labels.Y = StringTable.GetString(952357) & _colorSpec.YLabel & StringTable.GetString(952380)
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
-                _storedProcParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
-                _storedProcParams.Labels.YVarDataType = DataTypes.DataKind.Number
-                ReDim absResidualPoints(_storedProcParams.NumRows)
-                For absResidualIndex = 1 To _storedProcParams.NumRows
+                _scatterParams.EditInteractive = CInt(_cells(65).Values(0))
+                _scatterParams.NumRows = _regression.NRowsEst
+                _scatterParams.Labels.X = _axisSettings.XLabel
+                _scatterParams.Labels.Y = StringTable.GetString(952357) & _axisSettings.YLabel & StringTable.GetString(952380)
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
+                _scatterParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
+                _scatterParams.Labels.YVarDataType = DataTypes.DataKind.Number
+                ReDim absResidualPoints(_scatterParams.NumRows)
+                For absResidualIndex = 1 To _scatterParams.NumRows
                     absResidualPoints(absResidualIndex) = _plotPoints(absResidualIndex).Clone
                     ' Taking absolute values puts every point at or above zero, so the plot shows
                     ' residual size regardless of sign.
                     absResidualPoints(absResidualIndex).Y = System.Math.Abs(_plotPoints(absResidualIndex).Resid)
                 Next absResidualIndex
                 With _cells(64)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(952385)
+                _scatterParams.OutMsg = StringTable.GetString(952385)
 
-                Call PlotWriter2.WritePlot(_storedProcParams, absResidualPoints, _extraSectionCount, _comparisonNames, _cells(64).Values(0), _panelForm)
+                Call PlotWriter2.WritePlot(_scatterParams, absResidualPoints, _extraSectionCount, _comparisonNames, _cells(64).Values(0), _panelForm)
             End If
             If _cells(44).Values(0) <> 0 Then
-                _storedProcParams.EditInteractive = CInt(_cells(111).Values(0))
-                _storedProcParams.NumRows = _regression.NRowsEst
-                _storedProcParams.Labels.X = _colorSpec.XLabel
-                _storedProcParams.Labels.Y = StringTable.GetString(952438) & _colorSpec.YLabel & StringTable.GetString(36888)
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
-                _storedProcParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
-                _storedProcParams.Labels.YVarDataType = DataTypes.DataKind.Number
-                ReDim rStudentPoints(_storedProcParams.NumRows)
-                For rStudentIndex = 1 To _storedProcParams.NumRows
+                _scatterParams.EditInteractive = CInt(_cells(111).Values(0))
+                _scatterParams.NumRows = _regression.NRowsEst
+                _scatterParams.Labels.X = _axisSettings.XLabel
+                _scatterParams.Labels.Y = StringTable.GetString(952438) & _axisSettings.YLabel & StringTable.GetString(36888)
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
+                _scatterParams.Labels.XVarDataType = CellWriter.GetDataType(_regression.XV)
+                _scatterParams.Labels.YVarDataType = DataTypes.DataKind.Number
+                ReDim rStudentPoints(_scatterParams.NumRows)
+                For rStudentIndex = 1 To _scatterParams.NumRows
                     rStudentPoints(rStudentIndex) = _plotPoints(rStudentIndex).Clone
                     rStudentPoints(rStudentIndex).Y = _plotPoints(rStudentIndex).RStudent
                 Next rStudentIndex
                 With _cells(68)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(952457)
+                _scatterParams.OutMsg = StringTable.GetString(952457)
 
-                Call PlotWriter2.WritePlot(_storedProcParams, rStudentPoints, _extraSectionCount, _comparisonNames, _cells(68).Values(0), _panelForm)
+                Call PlotWriter2.WritePlot(_scatterParams, rStudentPoints, _extraSectionCount, _comparisonNames, _cells(68).Values(0), _panelForm)
             End If
             If _cells(45).Values(0) <> 0 Then
-                _storedProcParams.EditInteractive = CInt(_cells(115).Values(0))
-                _storedProcParams.NumRows = _regression.NRowsEst
-                _storedProcParams.Labels.X = StringTable.GetString(10248)
-                _storedProcParams.Labels.Y = StringTable.GetString(952504) & _colorSpec.YLabel & StringTable.GetString(36888)
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
+                _scatterParams.EditInteractive = CInt(_cells(115).Values(0))
+                _scatterParams.NumRows = _regression.NRowsEst
+                _scatterParams.Labels.X = StringTable.GetString(10248)
+                _scatterParams.Labels.Y = StringTable.GetString(952504) & _axisSettings.YLabel & StringTable.GetString(36888)
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
 
-                _storedProcParams.Labels.XVarDataType = DataTypes.DataKind.Number
-                _storedProcParams.Labels.YVarDataType = DataTypes.DataKind.Number
+                _scatterParams.Labels.XVarDataType = DataTypes.DataKind.Number
+                _scatterParams.Labels.YVarDataType = DataTypes.DataKind.Number
                 ' For the sequence plot, X is the row number instead of the predictor, so
                 ' residuals appear in data order.
-                ReDim sequencePoints(_storedProcParams.NumRows)
-                For sequenceIndex = 1 To _storedProcParams.NumRows
+                ReDim sequencePoints(_scatterParams.NumRows)
+                For sequenceIndex = 1 To _scatterParams.NumRows
                     sequencePoints(sequenceIndex) = _plotPoints(sequenceIndex).Clone
                     sequencePoints(sequenceIndex).Y = _plotPoints(sequenceIndex).Resid
                     sequencePoints(sequenceIndex).X = _plotPoints(sequenceIndex).Row
                 Next sequenceIndex
 
                 With _cells(114)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(952525)
-                Call PlotWriter2.WritePlot(_storedProcParams, sequencePoints, _extraSectionCount, _comparisonNames, _cells(114).Values(0), _panelForm)
+                _scatterParams.OutMsg = StringTable.GetString(952525)
+                Call PlotWriter2.WritePlot(_scatterParams, sequencePoints, _extraSectionCount, _comparisonNames, _cells(114).Values(0), _panelForm)
             End If
             If _cells(46).Values(0) <> 0 Then
-                _storedProcParams.EditInteractive = CInt(_cells(119).Values(0))
+                _scatterParams.EditInteractive = CInt(_cells(119).Values(0))
                 ' The serial plot pairs each residual with the next one, so it has one point fewer
                 ' than the rows. For example, 10 rows give 9 points.
-                _storedProcParams.NumRows = _regression.NRowsEst - 1
+                _scatterParams.NumRows = _regression.NRowsEst - 1
 
-                _storedProcParams.Labels.X = StringTable.GetString(952578)
-                _storedProcParams.Labels.Y = StringTable.GetString(952504) & _colorSpec.YLabel & StringTable.GetString(36888)
-                _storedProcParams.Labels.T = _storedProcParams.Labels.Y & StringTable.GetString(567973) & _storedProcParams.Labels.X
+                _scatterParams.Labels.X = StringTable.GetString(952578)
+                _scatterParams.Labels.Y = StringTable.GetString(952504) & _axisSettings.YLabel & StringTable.GetString(36888)
+                _scatterParams.Labels.T = _scatterParams.Labels.Y & StringTable.GetString(567973) & _scatterParams.Labels.X
 
-                _storedProcParams.Labels.XVarDataType = DataTypes.DataKind.Number
-                _storedProcParams.Labels.YVarDataType = DataTypes.DataKind.Number
+                _scatterParams.Labels.XVarDataType = DataTypes.DataKind.Number
+                _scatterParams.Labels.YVarDataType = DataTypes.DataKind.Number
 
-                ReDim serialPoints(_storedProcParams.NumRows)
-                For serialIndex = 1 To _storedProcParams.NumRows
+                ReDim serialPoints(_scatterParams.NumRows)
+                For serialIndex = 1 To _scatterParams.NumRows
                     ' Residual i goes on X and residual i+1 on Y. The other point fields come from
                     ' row i+1.
                     nextIndex = serialIndex + 1
@@ -381,33 +381,33 @@ Partial Friend NotInheritable Class ReportBuilder8
                 Next serialIndex
 
                 With _cells(118)
-                    _storedProcParams.PlotSubType = .PlotSubType
-                    _storedProcParams.ShowRadiusPct = .ShowRadiusPct
-                    _storedProcParams.ShowAlpha = .ShowAlpha
-                    _storedProcParams.ShowNoInt = .ShowNoInt
+                    _scatterParams.PlotSubType = .PlotSubType
+                    _scatterParams.ShowRadiusPct = .ShowRadiusPct
+                    _scatterParams.ShowAlpha = .ShowAlpha
+                    _scatterParams.ShowNoInt = .ShowNoInt
                 End With
-                _storedProcParams.OutMsg = StringTable.GetString(952611)
-                Call PlotWriter2.WritePlot(_storedProcParams, serialPoints, _extraSectionCount, _comparisonNames, _cells(118).Values(0), _panelForm)
+                _scatterParams.OutMsg = StringTable.GetString(952611)
+                Call PlotWriter2.WritePlot(_scatterParams, serialPoints, _extraSectionCount, _comparisonNames, _cells(118).Values(0), _panelForm)
             End If
             If _cells(47).Values(0) <> 0 Then
-                ' The labels are set again because the earlier plot blocks leave _colorSpec in
+                ' The labels are set again because the earlier plot blocks leave _axisSettings in
                 ' place only if they ran.
-                _colorSpec.XLabel = _regression.Collab(_regression.Xp)
-                _colorSpec.YLabel = _regression.Collab(_regression.Yp)
+                _axisSettings.XLabel = _regression.Collab(_regression.Xp)
+                _axisSettings.YLabel = _regression.Collab(_regression.Yp)
 
                 ' The histogram and the probability plot both work from _standardErrors over N
                 ' observations, not from the point arrays built above.
-                Call PlotRenderer.CreateHistogram("", _cells(122).Values(0), CInt(_cells(123).Values(0)), _cells(122).PlotSubType, _extraSectionCount, _comparisonNames, _regression.N, _standardErrors, StringTable.GetString(39112), StringTable.GetString(952504) & _colorSpec.YLabel & StringTable.GetString(36888), _panelForm)
+                Call PlotRenderer.CreateHistogram("", _cells(122).Values(0), CInt(_cells(123).Values(0)), _cells(122).PlotSubType, _extraSectionCount, _comparisonNames, _regression.N, _standardErrors, StringTable.GetString(39112), StringTable.GetString(952504) & _axisSettings.YLabel & StringTable.GetString(36888), _panelForm)
             End If
             If _cells(48).Values(0) <> 0 Then
-                Call PlotRenderer.CreateProbPlot(_cells(126), _cells(127), _maxIterations, _extraSectionCount, _comparisonNames, _regression.N, _standardErrors, StringTable.GetString(952504) & _colorSpec.YLabel & StringTable.GetString(36888), _panelForm, 1, 0.0)
+                Call PlotRenderer.CreateProbPlot(_cells(126), _cells(127), _maxIterations, _extraSectionCount, _comparisonNames, _regression.N, _standardErrors, StringTable.GetString(952504) & _axisSettings.YLabel & StringTable.GetString(36888), _panelForm, 1, 0.0)
             End If
             Call FillPageContent()
 
 
             ' A page break goes between responses only. The last response does not get a trailing
             ' break.
-            If _sortFlag < _regression.NY Then
+            If _yIndex < _regression.NY Then
                 ReportSettings.PageLayout.PageBreakFlag = -1
                 ReportPrinter.InsertPageBreakIfNeeded(_document)
                 ReportSettings.PageLayout.CurrentPage = 0
@@ -415,7 +415,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 
             Call ProgressReporter.DoEvents()
 
-        Next _sortFlag
+        Next _yIndex
 
         Call ReportPrinter.ReserveSectionSlots(_axisCount, _sectionCount, _sectionLists, _labelsText)
         _panelForm.WriteProcSettingsReport(1, _document)

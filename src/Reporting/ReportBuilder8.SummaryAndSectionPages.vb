@@ -25,19 +25,19 @@ Namespace Reporting
             ' Collab is indexed by FP only when F_V is positive; otherwise a fixed label from the
             ' string table is used.
             If _regression.F_V > 0 Then
-                _defaultLabel = _regression.Collab(_regression.FP)
+                _rowLabel = _regression.Collab(_regression.FP)
             Else
-                _defaultLabel = StringTable.GetString(165885)
+                _rowLabel = StringTable.GetString(165885)
             End If
-            Call ReportPrinter.WriteCells(StringTable.GetString(950182), 0, _defaultLabel, 0, StringTable.GetString(955099), 0, CStr(_regression.NumXMiss), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(950182), 0, _rowLabel, 0, StringTable.GetString(955099), 0, CStr(_regression.NumXMiss), 0, _document)
             ' Collab is indexed by WP only when Wv is positive, with the same string-table
             ' fallback.
             If _regression.Wv > 0 Then
-                _defaultLabel = _regression.Collab(_regression.WP)
+                _rowLabel = _regression.Collab(_regression.WP)
             Else
-                _defaultLabel = StringTable.GetString(165885)
+                _rowLabel = StringTable.GetString(165885)
             End If
-            Call ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _defaultLabel, 0, StringTable.GetString(955138), 0, CStr(_regression.NumFMiss), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(950035), 0, _rowLabel, 0, StringTable.GetString(955138), 0, CStr(_regression.NumFMiss), 0, _document)
             ' -1.7E+308 is the sentinel kept when no ratio can be formed: a negative MSE, a mean
             ' within Epsilon of zero, or a mean that already holds the sentinel.
             _criticalValue = -1.7E+308

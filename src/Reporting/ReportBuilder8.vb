@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 	Private Probability As Double
 	Private TStatistic As Double
 	Private ProbabilityValue As Double
-	Private _alphaLevel As Double
+	Private _highLeverageCutoff As Double
 	Private _criticalValue As Double
 	Private _determinant As Double
 	''' <summary>
@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 	''' NullReferenceException.
 	''' </summary>
 	Private _coefficients() As Double
-	Private _minimumValue As Double
+	Private _dffitsCutoff As Double
 	Private SpearmanLowerBound As Double
 	Private SpearmanUpperBound As Double
 	
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ReportBuilder8
 	''' it is late-bound; a wrong member name fails only at run time.
 	''' </summary>
 	Private _sourceData
-	Private _precision As Double
+	Private _leverageCutoff As Double
 	
 	Private _document As ReportTypes.HeType
 	Private _secondaryHe As ReportTypes.HeType
@@ -87,8 +87,8 @@ Partial Friend NotInheritable Class ReportBuilder8
 	Private _residualVector() As Double
 	
 	Private Dimension As Integer
-	Private _alphaInterval As Double
-	Private _betaInterval As Double
+	Private _errorDf As Double
+	Private _deletedErrorDf As Double
 	Private _normalityTestA As Grid.NormTestType
 	Private _normalityTestB As Grid.NormTestType
 	
@@ -102,12 +102,12 @@ Partial Friend NotInheritable Class ReportBuilder8
 	''' </summary>
 	Private _cells() As ReportTypes.CellRecord
 	
-	Private _deviationSum As Double
+	Private _parameterCount As Double
 	Private _sampleIndex As Integer
 	Private _adjustedRSquared As Double
 	Private _outputFileName As String
 	
-	Private _percentile As Double
+	Private _pressResidual As Double
 	Private _currentRow As Regression.RowData
 	
 	Private PearsonLowerR2 As Double
@@ -116,26 +116,26 @@ Partial Friend NotInheritable Class ReportBuilder8
 	
 	Private _regressionKind As ClusterModel.RegressionType
 	Private _standardErrors() As Double
-	Private _residualVariance As Double
+	Private _previousResidual As Double
 	Private PearsonLowerBound As Double
 	Private PearsonUpperBound As Double
 	Private _rowIndex As Integer
 	Private _variableNames() As String
 	Private _predictorNames() As String
-	Private _confidenceBound As Double
+	Private _residualCutoff As Double
 	Private _labelsText() As String
 	Private _labelCount As Integer
 	Private _rulers() As ReportTypes.RulerType
 	Private SpearmanTValue As Double
 	Private PStatistic As Double
-	Private _midpoint As Double
+	Private _sumSquaredResiduals As Double
 	Private _sectionCount As Integer
 	Private _sectionLists() As ReportTypes.SectionListType
 	Private _dataValues() As Object
 	
 	Private _weightedDelta As Double
-	Private _trimmedMean As Double
-	Private _storedProcParams As ScatterPlots.SpInParmsType
+	Private _sumSquaredDifferences As Double
+	Private _scatterParams As ScatterPlots.SpInParmsType
 	Private _connectionText As String
 	Private _scatterMaker As ReportTypes.ScatPlotMakeType
 	Private SpearmanLowerR2 As Double
@@ -148,10 +148,10 @@ Partial Friend NotInheritable Class ReportBuilder8
 	Private _previousSumWeights As Double
 	Private _meanDelta As Double
 	Private _stringIndex As Integer
-	Private _colorSpec As ReportTypes.AxisSettingsType
+	Private _axisSettings As ReportTypes.AxisSettingsType
 	
 	
-	Private _defaultLabel As String
+	Private _rowLabel As String
 	Private _className As String
 	
 	Private _maxIterations As Integer
@@ -185,6 +185,6 @@ Partial Friend NotInheritable Class ReportBuilder8
 	
 	Private _statusText As String
 	
-	Private _sortFlag As Integer
+	Private _yIndex As Integer
 End Class
 End Namespace
