@@ -55,7 +55,7 @@ Namespace Reporting
             ChartParameters.ReportSubTitle = CStr(ChartRecords(42).value(0))
             ChartParameters.PlotSubtitle = CStr(ChartRecords(43).value(0))
             _dataLabel = "" ' first part of filter line
-            _colEnd = CellWriter.GetCount() 'get maximum row index for input variables
+            _sheetRowCount = CellWriter.GetCount() 'get maximum row index for input variables
             ChartParameters.InputType = CInt(ChartRecords(207).value(0))
             _doseNote = "" 'varlist summary for the header
             ' InputType 0 is a single response column with subgroups. InputType 1 takes a variable
@@ -63,17 +63,17 @@ Namespace Reporting
             If ChartParameters.InputType = 0 Then
                 ' ReadFirstValue gives a provisional value. It is replaced by VarNo only when
                 ' ReadVariables finds at least one variable. Otherwise the value stands and
-                ' _printWidth stays 0.
+                ' _responseRowCount stays 0.
                 ChartParameters.RespVar = SpecParser.ReadFirstValue(0, ChartRecords(208).value(0))
                 ReDim _factorsB(1)
                 CellWriter.ReadVariables(ChartRecords(208).value(0), 0, 0, _shiftCount, _factorsB)
                 ' Reset so it reads 0 when record 208 names no variable.
-                _printWidth = 0
+                _responseRowCount = 0
                 If _shiftCount > 0 Then
                     ChartParameters.RespVar = _factorsB(1).Var.VarNo
                     ChartParameters.RespVarFormat = _factorsB(1).Var.Format
                     ChartParameters.RespVarDataType = _factorsB(1).Var.DataType
-                    _printWidth = CellWriter.CountObservations(ChartParameters.RespVar, _colEnd)
+                    _responseRowCount = CellWriter.CountObservations(ChartParameters.RespVar, _sheetRowCount)
                     _doseNote = _factorsB(1).VarName 'varlist summary for header
                 End If
                 ' SubgroupType 0 takes subgroups from the variable in record 209. Any other value
@@ -83,12 +83,12 @@ Namespace Reporting
                     ChartParameters.SubgroupVar = SpecParser.ReadFirstValue(0, ChartRecords(209).value(0))
                     ReDim _factorsC(1)
                     CellWriter.ReadVariables(ChartRecords(209).value(0), 0, 0, _dayIndex, _factorsC)
-                    _printHeight = 0
+                    _subgroupRowCount = 0
                     If _dayIndex > 0 Then
                         ChartParameters.SubgroupVar = _factorsC(1).Var.VarNo
                         ChartParameters.SubgroupVarFormat = _factorsC(1).Var.Format
                         ChartParameters.SubgroupVarDataType = _factorsC(1).Var.DataType
-                        _printHeight = CellWriter.CountObservations(ChartParameters.SubgroupVar, _colEnd)
+                        _subgroupRowCount = CellWriter.CountObservations(ChartParameters.SubgroupVar, _sheetRowCount)
                     End If
                 Else
                     ChartParameters.SubgroupSize = CInt(ChartRecords(211).value(0))
@@ -101,12 +101,12 @@ Namespace Reporting
                     ChartParameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ChartRecords(217).value(0))
                     ReDim _factorsG(1)
                     CellWriter.ReadVariables(ChartRecords(217).value(0), 0, 0, _periodCount, _factorsG)
-                    _tableRows = 0
+                    _keepOneVarRowCount = 0
                     If _periodCount > 0 Then
                         ChartParameters.KeepRowsCalcOneVar = _factorsG(1).Var.VarNo
                         ChartParameters.KeepRowsCalcOneVarFormat = _factorsG(1).Var.Format
                         ChartParameters.KeepRowsCalcOneVarDataType = _factorsG(1).Var.DataType
-                        _tableRows = CellWriter.CountObservations(ChartParameters.KeepRowsCalcOneVar, _colEnd)
+                        _keepOneVarRowCount = CellWriter.CountObservations(ChartParameters.KeepRowsCalcOneVar, _sheetRowCount)
                     End If
                     ChartParameters.KeepRowsCalcOneVal = CStr(ChartRecords(218).value(0))
                 End If
@@ -114,12 +114,12 @@ Namespace Reporting
                     ChartParameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ChartRecords(219).value(0))
                     ReDim _factorsH(1)
                     CellWriter.ReadVariables(ChartRecords(219).value(0), 0, 0, _cycleIndex, _factorsH)
-                    _tableCols = 0
+                    _removeOneVarRowCount = 0
                     If _cycleIndex > 0 Then
                         ChartParameters.RemoveRowsCalcOneVar = _factorsH(1).Var.VarNo
                         ChartParameters.RemoveRowsCalcOneVarFormat = _factorsH(1).Var.Format
                         ChartParameters.RemoveRowsCalcOneVarDataType = _factorsH(1).Var.DataType
-                        _tableCols = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcOneVar, _colEnd)
+                        _removeOneVarRowCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcOneVar, _sheetRowCount)
                     End If
                     ChartParameters.RemoveRowsCalcOneVal = CStr(ChartRecords(220).value(0))
                 End If
@@ -160,12 +160,12 @@ Namespace Reporting
                     ChartParameters.StageVar = SpecParser.ReadFirstValue(0, ChartRecords(227).value(0))
                     ReDim _factorsE(1)
                     CellWriter.ReadVariables(ChartRecords(227).value(0), 0, 0, _weekIndex, _factorsE)
-                    _printOrder = 0
+                    _stageRowCount = 0
                     If _weekIndex > 0 Then
                         ChartParameters.StageVar = _factorsE(1).Var.VarNo
                         ChartParameters.StageVarFormat = _factorsE(1).Var.Format
                         ChartParameters.StageVarDataType = _factorsE(1).Var.DataType
-                        _printOrder = CellWriter.CountObservations(ChartParameters.StageVar, _colEnd)
+                        _stageRowCount = CellWriter.CountObservations(ChartParameters.StageVar, _sheetRowCount)
                     End If
                     ChartParameters.CalcRows.Method = 7
                 Else
@@ -176,12 +176,12 @@ Namespace Reporting
                     ChartParameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, ChartRecords(242).value(0))
                     ReDim _factorsK(1)
                     CellWriter.ReadVariables(ChartRecords(242).value(0), 0, 0, _zoneCount, _factorsK)
-                    _cellIndex = 0
+                    _keepMultVarRowCount = 0
                     If _zoneCount > 0 Then
                         ChartParameters.KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                         ChartParameters.KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                         ChartParameters.KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
-                        _cellIndex = CellWriter.CountObservations(ChartParameters.KeepRowsCalcMultVar, _colEnd)
+                        _keepMultVarRowCount = CellWriter.CountObservations(ChartParameters.KeepRowsCalcMultVar, _sheetRowCount)
                     End If
                     ChartParameters.KeepRowsCalcMultVal = CStr(ChartRecords(243).value(0))
                     _dataLabel = StringTable.GetString(920577) & ChartRecords(242).value(0) & StringTable.GetString(920592) & ChartRecords(243).value(0)
@@ -190,12 +190,12 @@ Namespace Reporting
                     ChartParameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, ChartRecords(244).value(0))
                     ReDim _factorsL(1)
                     CellWriter.ReadVariables(ChartRecords(244).value(0), 0, 0, _spanIndex, _factorsL)
-                    _cellCount = 0
+                    _removeMultVarRowCount = 0
                     If _spanIndex > 0 Then
                         ChartParameters.RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                         ChartParameters.RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                         ChartParameters.RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
-                        _cellCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcMultVar, _colEnd)
+                        _removeMultVarRowCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcMultVar, _sheetRowCount)
                     End If
                     ChartParameters.RemoveRowsCalcMultVal = CStr(ChartRecords(245).value(0))
                     _dataLabel = StringTable.GetString(920577) & ChartRecords(244).value(0) & StringTable.GetString(920609) & ChartRecords(245).value(0)
@@ -223,18 +223,18 @@ Namespace Reporting
             ControlChartRules.ParseSampleText(ChartRecords(35).value(0), ChartParameters.TargetFlag, ChartParameters.Target)
             _mode = CInt(ChartRecords(15).value(0))
             ' Without stages a single fixed mean and sigma are read. With stages, one set of
-            ' values is read per stage, bounded by _colEnd.
+            ' values is read per stage, bounded by _sheetRowCount.
             If ChartParameters.StageType = 0 Then
                 ChartCalculator.GetFixedMean(36, 37, 38, ChartParameters.FixedMeanInt, ChartParameters.fixedxbar, ChartRecords)
                 ChartCalculator.GetFixedSigma(_mode, 40, 41, _decimalPlaces, ChartParameters.FixedSigma, ChartRecords)
             Else
-                ChartCalculator.ReadStageValues(1, 36, 37, 38, ChartParameters.FixedMeanInt, _bandValues, _colEnd, _sampleIndex, ChartRecords)
-                ChartCalculator.ReadStageValues(2, _mode, 40, 41, _decimalPlaces, _bandWeights, _colEnd, _sampleTotal, ChartRecords)
+                ChartCalculator.ReadStageValues(1, 36, 37, 38, ChartParameters.FixedMeanInt, _bandValues, _sheetRowCount, _stageMeanCount, ChartRecords)
+                ChartCalculator.ReadStageValues(2, _mode, 40, 41, _decimalPlaces, _bandWeights, _sheetRowCount, _stageSigmaCount, ChartRecords)
             End If
             ' Copies FixedMeanInt and _mode now, because both are overwritten before the second
             ' chart is built.
-            _runLength = ChartParameters.FixedMeanInt
-            _runCount = _mode
+            _savedFixedMean = ChartParameters.FixedMeanInt
+            _savedMode = _mode
             _pageWidth = CInt(MathHelper.ReadDouble(ChartRecords(66).value(0)))
             If _pageWidth > 0 Then
                 ' Nine '#' characters, then the separator string, then one '0' per decimal place.
@@ -294,28 +294,28 @@ Namespace Reporting
             ' 2π.
             _intervalHeight = 6.28318530717958
             _plotSeriesIndex = CInt(ChartRecords(44).value(0))
-            ' Resets _colEnd to the full row count before counting the label variables'
+            ' Resets _sheetRowCount to the full row count before counting the label variables'
             ' observations.
-            _colEnd = CellWriter.GetCount()
+            _sheetRowCount = CellWriter.GetCount()
             ChartParameters.LabelVar = SpecParser.ReadFirstValue(0, ChartRecords(2).value(0))
             ReDim _factorsA(1)
             CellWriter.ReadVariables(ChartRecords(2).value(0), 0, 0, _stageIndex, _factorsA)
-            _printFlag = 0
+            _dataRowCount = 0
             If _stageIndex > 0 Then
                 ChartParameters.LabelVar = _factorsA(1).Var.VarNo
                 ChartParameters.LabelVarFormat = _factorsA(1).Var.Format
                 ChartParameters.LabelVarDataType = _factorsA(1).Var.DataType
-                _printFlag = CellWriter.CountObservations(ChartParameters.LabelVar, _colEnd)
+                _dataRowCount = CellWriter.CountObservations(ChartParameters.LabelVar, _sheetRowCount)
             End If
             ChartParameters.PointLabelVar = SpecParser.ReadFirstValue(0, ChartRecords(228).value(0))
             ReDim _factorsD(1)
             CellWriter.ReadVariables(ChartRecords(228).value(0), 0, 0, _dayCount, _factorsD)
-            _printMargin = 0
+            _pointLabelRowCount = 0
             If _dayCount > 0 Then
                 ChartParameters.PointLabelVar = _factorsD(1).Var.VarNo
                 ChartParameters.PointLabelVarFormat = _factorsD(1).Var.Format
                 ChartParameters.PointLabelVarDataType = _factorsD(1).Var.DataType
-                _printMargin = CellWriter.CountObservations(ChartParameters.PointLabelVar, _colEnd)
+                _pointLabelRowCount = CellWriter.CountObservations(ChartParameters.PointLabelVar, _sheetRowCount)
             End If
             ' Multi-variable input needs at least one variable. Otherwise the message in
             ' _columnHeaders(37) is shown and no chart is built.
@@ -378,14 +378,14 @@ Namespace Reporting
             LabelTexts(0) = _columnHeaders(3)
             _doseUnits(0) = ""
             ReDim _valueTypesA(LabelIndex)
-            _rowStart = 0
+            _maxVarNo = 0
             _rowCount = 0
             For _pageWidth = 1 To LabelIndex
                 LabelTexts(_pageWidth) = ColumnWriter.FormatFactor(_factorsO(_pageWidth), _plotSeriesIndex, 0)
                 _valueTypesA(_pageWidth) = _factorsO(_pageWidth).Var
-                ' _rowStart ends as the highest VarNo among all factor slots.
-                If _rowStart < _factorsO(_pageWidth).Var.VarNo Then
-                    _rowStart = _factorsO(_pageWidth).Var.VarNo
+                ' _maxVarNo ends as the highest VarNo among all factor slots.
+                If _maxVarNo < _factorsO(_pageWidth).Var.VarNo Then
+                    _maxVarNo = _factorsO(_pageWidth).Var.VarNo
                 End If
                 ' Only the response slots (1 to NumVars) are checked. A gap greater than 1 between
                 ' neighbouring VarNo values sets _rowCount to 1. For example, 3,4,5 leaves 0,
@@ -395,11 +395,11 @@ Namespace Reporting
                         _rowCount = 1
                     End If
                 End If
-                ' _printFlag starts at the label-variable count and grows to the largest
+                ' _dataRowCount starts at the label-variable count and grows to the largest
                 ' observation count over all factor slots.
-                _matrixOrder = CellWriter.CountObservations(_factorsO(_pageWidth).Var.VarNo, _colEnd)
-                If _matrixOrder > _printFlag Then
-                    _printFlag = _matrixOrder
+                _factorRowCount = CellWriter.CountObservations(_factorsO(_pageWidth).Var.VarNo, _sheetRowCount)
+                If _factorRowCount > _dataRowCount Then
+                    _dataRowCount = _factorRowCount
                 End If
                 ProgressReporter.DoEvents()
             Next
@@ -408,12 +408,12 @@ Namespace Reporting
             ' size is used. The result becomes NumRows.
             If ChartParameters.InputType = 0 Then
                 If ChartParameters.SubgroupType = 0 Then
-                    _printFlag = CellWriter.CountObservations(ChartParameters.SubgroupVar, _colEnd)
+                    _dataRowCount = CellWriter.CountObservations(ChartParameters.SubgroupVar, _sheetRowCount)
                 Else
-                    _printFlag = CellWriter.CountObservations(ChartParameters.RespVar, _colEnd)
+                    _dataRowCount = CellWriter.CountObservations(ChartParameters.RespVar, _sheetRowCount)
                 End If
             End If
-            _colEnd = _printFlag
+            _sheetRowCount = _dataRowCount
             If ChartParameters.NumVars = 1 Then
                 _rowCount = 1
             End If
@@ -441,7 +441,7 @@ Namespace Reporting
                     _valueTypesA(LabelIndex).formatflag = 1
                 End If
             End If
-            ChartParameters.NumRows = _colEnd
+            ChartParameters.NumRows = _sheetRowCount
             ChartParameters.RowStart = 1
             ChartParameters.RowStop = ChartParameters.NumRows
             ' A record value of 1 maps to 0. Any other value maps to 2.
@@ -479,12 +479,12 @@ Namespace Reporting
                     ChartParameters.KeepRowsCalcOneVar = SpecParser.ReadFirstValue(0, ChartRecords(221).value(0))
                     ReDim _factorsG(1)
                     CellWriter.ReadVariables(ChartRecords(221).value(0), 0, 0, _periodCount, _factorsG)
-                    _tableRows = 0
+                    _keepOneVarRowCount = 0
                     If _periodCount > 0 Then
                         ChartParameters.KeepRowsCalcOneVar = _factorsG(1).Var.VarNo
                         ChartParameters.KeepRowsCalcOneVarFormat = _factorsG(1).Var.Format
                         ChartParameters.KeepRowsCalcOneVarDataType = _factorsG(1).Var.DataType
-                        _tableRows = CellWriter.CountObservations(ChartParameters.KeepRowsCalcOneVar, _colEnd)
+                        _keepOneVarRowCount = CellWriter.CountObservations(ChartParameters.KeepRowsCalcOneVar, _sheetRowCount)
                     End If
                     ChartParameters.KeepRowsCalcOneVal = CStr(ChartRecords(222).value(0))
                 End If
@@ -492,12 +492,12 @@ Namespace Reporting
                     ChartParameters.RemoveRowsCalcOneVar = SpecParser.ReadFirstValue(0, ChartRecords(223).value(0))
                     ReDim _factorsH(1)
                     CellWriter.ReadVariables(ChartRecords(223).value(0), 0, 0, _cycleIndex, _factorsH)
-                    _tableCols = 0
+                    _removeOneVarRowCount = 0
                     If _cycleIndex > 0 Then
                         ChartParameters.RemoveRowsCalcOneVar = _factorsH(1).Var.VarNo
                         ChartParameters.RemoveRowsCalcOneVarFormat = _factorsH(1).Var.Format
                         ChartParameters.RemoveRowsCalcOneVarDataType = _factorsH(1).Var.DataType
-                        _tableCols = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcOneVar, _colEnd)
+                        _removeOneVarRowCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcOneVar, _sheetRowCount)
                     End If
                     ChartParameters.RemoveRowsCalcOneVal = CStr(ChartRecords(224).value(0))
                 End If
@@ -534,12 +534,12 @@ Namespace Reporting
                     ChartParameters.StageVar = SpecParser.ReadFirstValue(0, ChartRecords(227).value(0))
                     ReDim _factorsE(1)
                     CellWriter.ReadVariables(ChartRecords(227).value(0), 0, 0, _weekIndex, _factorsE)
-                    _printOrder = 0
+                    _stageRowCount = 0
                     If _weekIndex > 0 Then
                         ChartParameters.StageVar = _factorsE(1).Var.VarNo
                         ChartParameters.StageVarFormat = _factorsE(1).Var.Format
                         ChartParameters.StageVarDataType = _factorsE(1).Var.DataType
-                        _printOrder = CellWriter.CountObservations(ChartParameters.StageVar, _colEnd)
+                        _stageRowCount = CellWriter.CountObservations(ChartParameters.StageVar, _sheetRowCount)
                     End If
                     ChartParameters.CalcRows.Method = 7
                 Else
@@ -550,12 +550,12 @@ Namespace Reporting
                     ChartParameters.KeepRowsCalcMultVar = SpecParser.ReadFirstValue(0, ChartRecords(247).value(0))
                     ReDim _factorsK(1)
                     CellWriter.ReadVariables(ChartRecords(247).value(0), 0, 0, _zoneCount, _factorsK)
-                    _cellIndex = 0
+                    _keepMultVarRowCount = 0
                     If _zoneCount > 0 Then
                         ChartParameters.KeepRowsCalcMultVar = _factorsK(1).Var.VarNo
                         ChartParameters.KeepRowsCalcMultVarFormat = _factorsK(1).Var.Format
                         ChartParameters.KeepRowsCalcMultVarDataType = _factorsK(1).Var.DataType
-                        _cellIndex = CellWriter.CountObservations(ChartParameters.KeepRowsCalcMultVar, _colEnd)
+                        _keepMultVarRowCount = CellWriter.CountObservations(ChartParameters.KeepRowsCalcMultVar, _sheetRowCount)
                     End If
                     ChartParameters.KeepRowsCalcMultVal = CStr(ChartRecords(248).value(0))
                     _dataLabel = StringTable.GetString(920577) & ChartRecords(247).value(0) & StringTable.GetString(920592) & ChartRecords(248).value(0)
@@ -564,19 +564,19 @@ Namespace Reporting
                     ChartParameters.RemoveRowsCalcMultVar = SpecParser.ReadFirstValue(0, ChartRecords(249).value(0))
                     ReDim _factorsL(1)
                     CellWriter.ReadVariables(ChartRecords(249).value(0), 0, 0, _spanIndex, _factorsL)
-                    _cellCount = 0
+                    _removeMultVarRowCount = 0
                     If _spanIndex > 0 Then
                         ChartParameters.RemoveRowsCalcMultVar = _factorsL(1).Var.VarNo
                         ChartParameters.RemoveRowsCalcMultVarFormat = _factorsL(1).Var.Format
                         ChartParameters.RemoveRowsCalcMultVarDataType = _factorsL(1).Var.DataType
-                        _cellCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcMultVar, _colEnd)
+                        _removeMultVarRowCount = CellWriter.CountObservations(ChartParameters.RemoveRowsCalcMultVar, _sheetRowCount)
                     End If
                     ChartParameters.RemoveRowsCalcMultVal = CStr(ChartRecords(250).value(0))
                     _dataLabel = StringTable.GetString(920577) & ChartRecords(249).value(0) & StringTable.GetString(920609) & ChartRecords(250).value(0)
                 End If
             End If
             ' The second pass always recalculates the mean and uses a fixed _decimalPlaces of 1
-            ' and _mode of 3. _runLength and _runCount still hold the first-pass values of
+            ' and _mode of 3. _savedFixedMean and _savedMode still hold the first-pass values of
             ' FixedMeanInt and _mode.
             ChartParameters.FixedMeanInt = 1 'always calculate when creating a phase 2 for look at current process
             _decimalPlaces = 1

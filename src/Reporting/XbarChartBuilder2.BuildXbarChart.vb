@@ -158,9 +158,9 @@ If ChartParameters.InputType = 0 Then
 			If ChartParameters.LabelVar > 0 Then
 				' In the grid, the label sits just after the subgroup columns and the point label
 				' one column further.
-				_fileTitle = CStr(ChartGrid(i, ChartParameters.SubgroupSize + 1))
-				If _fileTitle > "" Then
-					RunLabels(ChartParameters.obscount) = _fileTitle
+				_labelText = CStr(ChartGrid(i, ChartParameters.SubgroupSize + 1))
+				If _labelText > "" Then
+					RunLabels(ChartParameters.obscount) = _labelText
 				Else
 					' With no label text, the row number becomes the label.
 					RunLabels(ChartParameters.obscount) = Format(i, "")
@@ -169,9 +169,9 @@ If ChartParameters.InputType = 0 Then
 				RunLabels(ChartParameters.obscount) = Format(i, "")
 			End If
 			If ChartParameters.PointLabelVar > 0 Then
-				_fileTitle = CStr(ChartGrid(i, ChartParameters.SubgroupSize + 2))
-				If _fileTitle > "" Then
-					SegmentLabels(ChartParameters.obscount) = _fileTitle
+				_labelText = CStr(ChartGrid(i, ChartParameters.SubgroupSize + 2))
+				If _labelText > "" Then
+					SegmentLabels(ChartParameters.obscount) = _labelText
 				Else
 					SegmentLabels(ChartParameters.obscount) = ""
 				End If
@@ -281,7 +281,7 @@ If ChartParameters.InputType = 0 Then
 		End If
 	Next i
 Else
-	Redim _doseRecords(_rowStart)
+	Redim _doseRecords(_maxVarNo)
 	ChartParameters.obscount = 0
 	' Sized by the last row, which bounds the count of kept rows.
 	Redim ChartStatistics(ChartParameters.Last)
@@ -319,9 +319,9 @@ Else
 					ChartIndex = ChartStatistics(ChartParameters.obscount).Segment
 					ChartStatistics(ChartParameters.obscount).Missing = _colStart
 					If ChartParameters.LabelVar > 0 Then
-						_fileTitle = CStr(_doseRecords(ChartParameters.LabelVar))
-						If _fileTitle > "" Then
-							RunLabels(ChartParameters.obscount) = _fileTitle
+						_labelText = CStr(_doseRecords(ChartParameters.LabelVar))
+						If _labelText > "" Then
+							RunLabels(ChartParameters.obscount) = _labelText
 						Else
 							RunLabels(ChartParameters.obscount) = Format(CurrentRow, "")
 						End If
@@ -329,9 +329,9 @@ Else
 						RunLabels(ChartParameters.obscount) = Format(CurrentRow, "")
 					End If
 					If ChartParameters.PointLabelVar > 0 Then
-						_fileTitle = CStr(_doseRecords(ChartParameters.PointLabelVar))
-						If _fileTitle > "" Then
-							SegmentLabels(ChartParameters.obscount) = _fileTitle
+						_labelText = CStr(_doseRecords(ChartParameters.PointLabelVar))
+						If _labelText > "" Then
+							SegmentLabels(ChartParameters.obscount) = _labelText
 						Else
 							SegmentLabels(ChartParameters.obscount) = ""
 						End If
@@ -487,8 +487,8 @@ For ChartIndex = 1 To RowCount
 	If ChartParameters.MaxCount = 1 Then
 		ChartParameters.RangeChart = 0
 		NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, _columnHeaders(133))
-		_gridRows = 0
-		_pValue = 0.0
+		_rangeCount = 0
+		_rangeSum = 0.0
 		_yUpperBound = -1.7e+308
 		For PointIndex = 1 To ChartParameters.obscount
 			If PointIndex Mod 1000 = 0 Then
@@ -497,20 +497,20 @@ For ChartIndex = 1 To RowCount
 			End If
 			_plotSeriesScale = ChartStatistics(PointIndex).xbar
 			If _yUpperBound <> -1.7e+308 And _plotSeriesScale <> -1.7e+308 Then
-				_gridRows += 1
+				_rangeCount += 1
 				ChartStatistics(PointIndex).Range = Math.Abs(_yUpperBound - _plotSeriesScale)
 				MathHelper.WidenRange(ChartStatistics(PointIndex).Range, LowerBarMin, UpperBarMax)
-				_pValue += ChartStatistics(PointIndex).Range
+				_rangeSum += ChartStatistics(PointIndex).Range
 			Else
 				ChartStatistics(PointIndex).Range = -1.7e+308
 			End If
 			If _plotSeriesScale <> -1.7e+308 Then _yUpperBound = _plotSeriesScale
 		Next PointIndex
 		ProgressReporter.DoEvents()
-		If _gridRows > 0 Then
-			_scaleOffset = _pValue / _gridRows
+		If _rangeCount > 0 Then
+			_meanRange = _rangeSum / _rangeCount
 		Else
-			_scaleOffset = 0.0
+			_meanRange = 0.0
 		End If
 	End If
 	If _sortedIndex(ChartIndex) > 0 Then
@@ -529,9 +529,9 @@ For ChartIndex = 1 To RowCount
 			_sectionGrid(ChartIndex, 2) = _sectionGrid(ChartIndex, 3)
 			_sectionGrid(ChartIndex, 1) = _plotMatrix(ChartIndex, 1)
 		Else
-			_covarianceMatrix(ChartIndex, 2) = _scaleOffset
-			_covarianceMatrix(ChartIndex, 3) = _scaleOffset
-			_covarianceMatrix(ChartIndex, 1) = _scaleOffset
+			_covarianceMatrix(ChartIndex, 2) = _meanRange
+			_covarianceMatrix(ChartIndex, 3) = _meanRange
+			_covarianceMatrix(ChartIndex, 1) = _meanRange
 			_sectionGrid(ChartIndex, 3) = 0.0
 			_sectionGrid(ChartIndex, 2) = 0.0
 			If _histogramBins(ChartIndex) > 1.0 Then
@@ -542,8 +542,8 @@ For ChartIndex = 1 To RowCount
 				_sectionGrid(ChartIndex, 1) = (_cumulativeValues(ChartIndex) - _rankedValues(ChartIndex) * _rankedValues(ChartIndex) * _histogramBins(ChartIndex)) / (_histogramBins(ChartIndex) - 1)
 				If Not (_sectionGrid(ChartIndex, 1) >= 0.0) Then _sectionGrid(ChartIndex, 1) = 0.0
 				_sectionGrid(ChartIndex, 1) = Math.Sqrt(_sectionGrid(ChartIndex, 1))
-				_meanValue = NormalDistribution.C4Constant(_histogramBins(ChartIndex))
-				_plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1) / _meanValue
+				_c4Constant = NormalDistribution.C4Constant(_histogramBins(ChartIndex))
+				_plotMatrix(ChartIndex, 1) = _sectionGrid(ChartIndex, 1) / _c4Constant
 			End If
 		End If
 	End If
@@ -572,18 +572,18 @@ For ChartIndex = 1 To RowCount
 			If ChartParameters.StageType = 0 Then
 				_plotMatrix(ChartIndex, 0) = ChartParameters.FixedSigma
 			Else
-				If ChartIndex <= _sampleTotal Then
+				If ChartIndex <= _stageSigmaCount Then
 					_plotMatrix(ChartIndex, 0) = _bandWeights(ChartIndex)
 				Else
-					_plotMatrix(ChartIndex, 0) = _bandWeights(_sampleTotal)
+					_plotMatrix(ChartIndex, 0) = _bandWeights(_stageSigmaCount)
 				End If
 			End If
 		End If
 	End If
 	' Centre lines for the fixed-sigma column are sigma × d2 for ranges and sigma × c4 for SDs,
-	' unless _runCount is 1.
+	' unless _savedMode is 1.
 	_covarianceMatrix(ChartIndex, 0) = _plotMatrix(ChartIndex, 0) * RangeSpreadBase
-	If _runCount = 1 Then
+	If _savedMode = 1 Then
 		_sectionGrid(ChartIndex, 0) = _plotMatrix(ChartIndex, 0)
 	Else
 		_sectionGrid(ChartIndex, 0) = _plotMatrix(ChartIndex, 0) * CenterBase
@@ -595,10 +595,10 @@ For ChartIndex = 1 To RowCount
 			If ChartParameters.StageType = 0 Then
 				_conformityMatrix(ChartIndex, 0) = ChartParameters.fixedxbar
 			Else
-				If ChartIndex <= _sampleIndex Then
+				If ChartIndex <= _stageMeanCount Then
 					_conformityMatrix(ChartIndex, 0) = _bandValues(ChartIndex)
 				Else
-					_conformityMatrix(ChartIndex, 0) = _bandValues(_sampleIndex)
+					_conformityMatrix(ChartIndex, 0) = _bandValues(_stageMeanCount)
 				End If
 			End If
 		End If

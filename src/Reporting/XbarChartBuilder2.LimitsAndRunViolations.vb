@@ -113,17 +113,17 @@ Namespace Reporting
             ' standard-deviation limits.
             If ChartParameters.RangeChart = 0 Then
                 _label = StringTable.GetString(373436)
-                _lowerBound2 = ChartParameters.rbarLow(ChartIndex)
-                _printOffset = ChartParameters.rbarUp(ChartIndex)
+                _chartLowerLimit = ChartParameters.rbarLow(ChartIndex)
+                _chartUpperLimit = ChartParameters.rbarUp(ChartIndex)
             Else
                 _label = StringTable.GetString(352839)
-                _lowerBound2 = ChartParameters.sbarLow(ChartIndex)
-                _printOffset = ChartParameters.sbarUp(ChartIndex)
+                _chartLowerLimit = ChartParameters.sbarLow(ChartIndex)
+                _chartUpperLimit = ChartParameters.sbarUp(ChartIndex)
             End If
             ' A range or standard deviation cannot be negative, so a negative lower limit is shown
             ' as 0.
-            If _lowerBound2 < 0 Then
-                _lowerBound2 = 0
+            If _chartLowerLimit < 0 Then
+                _chartLowerLimit = 0
             End If
 
             ReportSettings.PageLayout.OutputWidth = 25

@@ -147,24 +147,24 @@ Namespace Reporting
             _rankList(1) = 1
 
             'Loop through all observations filling the subgroup values.
-            For _tickCount = 1 To ChartParameters.obscount
+            For _observationIndex = 1 To ChartParameters.obscount
                 ' Every 1000 observations the UI is given a turn and a progress note is written.
-                If _tickCount Mod 1000 = 0 Then
+                If _observationIndex Mod 1000 = 0 Then
                     'Tell the user what point we are currently working on.
                     ProgressReporter.DoEvents()
-                    NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & _tickCount)
+                    NoteWriter.AppendText(ChartPanel.RichTextBox_Notes, StringTable.GetString(570922) & _observationIndex)
                 End If
                 ' Column 1 holds the subgroup mean and column 2 the range or standard deviation,
                 ' on the row stored with each subgroup.
-                CellWriter.WriteStorageValue(ChartStatistics(_tickCount).xbar, 1, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                CellWriter.WriteStorageValue(ChartStatistics(_observationIndex).xbar, 1, 1, ChartStatistics(_observationIndex).Row, _rankList, _plotCellIndex)
                 ' RangeChart 0 selects the range; any other value selects the standard deviation,
                 ' matching the axis label in PlotRBarChart.
                 If ChartParameters.RangeChart = 0 Then
-                    CellWriter.WriteStorageValue(ChartStatistics(_tickCount).Range, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                    CellWriter.WriteStorageValue(ChartStatistics(_observationIndex).Range, 2, 1, ChartStatistics(_observationIndex).Row, _rankList, _plotCellIndex)
                 Else
-                    CellWriter.WriteStorageValue(ChartStatistics(_tickCount).SD, 2, 1, ChartStatistics(_tickCount).Row, _rankList, _plotCellIndex)
+                    CellWriter.WriteStorageValue(ChartStatistics(_observationIndex).SD, 2, 1, ChartStatistics(_observationIndex).Row, _rankList, _plotCellIndex)
                 End If
-            Next _tickCount
+            Next _observationIndex
 
         End Sub
 

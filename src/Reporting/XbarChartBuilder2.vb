@@ -8,7 +8,7 @@ Namespace Reporting
         Private MaxValue As Double
         Private _breakParms As ReportTypes.BreakParmType
         Private _sampleCount As Integer
-        Private _meanValue As Double
+        Private _c4Constant As Double
         Private PreviousCenter As Double
         Private CenterBase As Double
         Private MeanCountAdjusted As Double
@@ -32,7 +32,7 @@ Namespace Reporting
         Private _marginRight As Double
         Private _marginTop As Double
         Private _marginBottom As Double
-        Private _fileTitle As String
+        Private _labelText As String
         Private _axisMin As Double
         Private _axisMax As Double
         Private _tickSpacing As Double
@@ -92,7 +92,7 @@ Namespace Reporting
         Private _lineWidth As Integer
         Private _fontSize As Integer
         Private PointIndex As Integer
-        Private _tickCount As Integer
+        Private _observationIndex As Integer
         Private _labelCount As Integer
         Private _yLowerBound As Double
         Private _yUpperBound As Double
@@ -115,37 +115,37 @@ Namespace Reporting
         Private _bandIndex As Integer
         Private _bandValues() As Double
         Private _bandWeights() As Double
-        Private _sampleIndex As Integer
-        Private _sampleTotal As Integer
-        Private _runLength As Integer
-        Private _runCount As Integer
+        Private _stageMeanCount As Integer
+        Private _stageSigmaCount As Integer
+        Private _savedFixedMean As Integer
+        Private _savedMode As Integer
         Private _dataLabel As String
         Private _caseIds() As Integer
         Private _caseGroups() As Integer
-        Private _rowStart As Integer
+        Private _maxVarNo As Integer
         Private _rowEnd As Integer
         Private _colStart As Integer
-        Private _colEnd As Integer
-        Private _scaleOffset As Double
-        Private _matrixOrder As Integer
+        Private _sheetRowCount As Integer
+        Private _meanRange As Double
+        Private _factorRowCount As Integer
         Private _matPrintMode As MatrixPrinter.MatPrintType
-        Private _printFlag As Integer
-        Private _printWidth As Integer
-        Private _printHeight As Integer
-        Private _printMargin As Integer
-        Private _printOrder As Integer
+        Private _dataRowCount As Integer
+        Private _responseRowCount As Integer
+        Private _subgroupRowCount As Integer
+        Private _pointLabelRowCount As Integer
+        Private _stageRowCount As Integer
         Private _printLimit As Integer
         Private _printLabels() As String
         Private SubgroupIndex As Integer
         Private _label As String
-        Private _lowerBound2 As Double
-        Private _printOffset As Double
-        Private _tableRows As Integer
-        Private _tableCols As Integer
+        Private _chartLowerLimit As Double
+        Private _chartUpperLimit As Double
+        Private _keepOneVarRowCount As Integer
+        Private _removeOneVarRowCount As Integer
         Private _tableHeaderRows As Integer
         Private _tableFooterRows As Integer
-        Private _cellIndex As Integer
-        Private _cellCount As Integer
+        Private _keepMultVarRowCount As Integer
+        Private _removeMultVarRowCount As Integer
         Private _selectedIndex As Integer
         Private _selectedCount As Integer
         Private _focusIndex As Integer
@@ -212,7 +212,7 @@ Namespace Reporting
         ''' </summary>
         Private ChartGrid(,) As Object
         Private _flagArray() As Boolean
-        Private _gridRows As Integer
+        Private _rangeCount As Integer
         Private _lowerBound As Double
         Private UpperBarMax As Double
         Private LowerBarMin As Double
@@ -235,7 +235,7 @@ Namespace Reporting
         Private CurrentRow As Integer
         Private _labelPrefix As String
         Private _chartTitle As String
-        Private _pValue As Double
+        Private _rangeSum As Double
         Private _columnHeaders() As String
         ''' <summary>
         ''' This holds sixteen rulers, at indices 0 through 15. _rulerCount is a separate value and
