@@ -20,7 +20,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         ' instead.
         _logCap = Math.Log(10000.0)
 
-        _headerType.FirstSectionTitle = 1
+        _document.FirstSectionTitle = 1
 
         For _rowIndex2 = 1 To _
                     _model.NumActiveXs
@@ -29,40 +29,40 @@ Partial Friend NotInheritable Class ReportBuilder19
             ' header rows repeat on every page.
             If _linesOnPage = 0 Then
 
-                _headerType.TitleRuler = _rulers(1)
+                _document.TitleRuler = _rulers(1)
 
-                ReportPrinter.WriteTitleBlock(_headerType)
+                ReportPrinter.WriteTitleBlock(_document)
 
                 ProgressReporter.DoEvents()
 
                 ReportPrinter.ApplyTabStops(_rulers(1), _
-                    _headerType)
+                    _document)
 
                 ReportPrinter.ApplyFormatting( _
-                    _headerType, 1, 1)
+                    _document, 1, 1)
 
-                ReportPrinter.WriteSectionTitle(StringTable.GetString(13254), 0, _headerType)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(13254), 0, _document)
 
-                ReportPrinter.WriteBlankLine(_headerType)
+                ReportPrinter.WriteBlankLine(_document)
 
                 ReportPrinter.ApplyTabStops(_rulers(5), _
-                    _headerType)
+                    _document)
 
                 'titles ready tabular listing of the results
                 ReportPrinter.WriteRow("", _
                     0, StringTable.GetString(201726), 0, StringTable.GetString(416322) & _analysisData.ConfidenceLabel & StringTable.GetString(29085), _
                     0, StringTable.GetString(416393) & _analysisData.ConfidenceLabel & StringTable.GetString(29085), _
-                    0, StringTable.GetString(884549), 0, StringTable.GetString(416322), 0, StringTable.GetString(416393), 0, _headerType)
+                    0, StringTable.GetString(884549), 0, StringTable.GetString(416322), 0, StringTable.GetString(416393), 0, _document)
 
                 ReportPrinter.WriteRow( _
                     StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(840363), 0, StringTable.GetString(840363), 0, StringTable.GetString(824648), 0, _analysisData.ConfidenceLabel & StringTable.GetString(912713), _
-                        0, _analysisData.ConfidenceLabel & StringTable.GetString(912713), 0, _headerType)
+                        0, _analysisData.ConfidenceLabel & StringTable.GetString(912713), 0, _document)
 
                 ReportPrinter.WriteRow( _
-                    StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(960044), 0, StringTable.GetString(960044), 0, StringTable.GetString(960031), 0, StringTable.GetString(960065), 0, StringTable.GetString(960065), 0, _headerType)
+                    StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(960044), 0, StringTable.GetString(960044), 0, StringTable.GetString(960031), 0, StringTable.GetString(960065), 0, StringTable.GetString(960065), 0, _document)
 
                 ReportPrinter.ApplyFormatting( _
-                    _headerType, 0, 0)
+                    _document, 0, 0)
             End If
 
             _linesOnPage = _linesOnPage + 1
@@ -173,14 +173,14 @@ Partial Friend NotInheritable Class ReportBuilder19
             ' the next line with an empty first cell.
             If Len(_rowValues(1)) > _analysisData.LabelWidth Then
                 ReportPrinter.WriteCells( _
-                    _rowValues(1), 0, _headerType)
+                    _rowValues(1), 0, _document)
 
                 ReportPrinter.WriteRow( _
-                    "", 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
+                    "", 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _document)
 
             Else
                 ReportPrinter.WriteRow( _
-                    _rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
+                    _rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _document)
 
             End If
             ' Resetting the counter makes the next term start a new page with the title and
@@ -192,7 +192,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         Next _rowIndex2
 
-        ReportPrinter.WriteSectionBreaks(_headerType)
+        ReportPrinter.WriteSectionBreaks(_document)
 
     End Sub
 End Class

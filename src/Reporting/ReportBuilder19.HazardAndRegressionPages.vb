@@ -12,7 +12,7 @@ Namespace Reporting
             ' Starting at zero forces the headings before the first row.
             _linesOnPage = 0
             ReportPrinter.AddSectionEntry(8, 8, _activeSections, _sections)
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
             For _rowIndex = 1 To _analysisData.NrowsH0
                 ' Keeps the interface responsive every 10 rows without yielding on each row.
@@ -28,19 +28,19 @@ Namespace Reporting
                 End If
 
                 If _linesOnPage = 0 Then
-                    _headerType.TitleRuler = _rulers(9)
+                    _document.TitleRuler = _rulers(9)
                     ProgressReporter.DoEvents()
-                    ReportPrinter.WriteTitleBlock(_headerType)
-                    ReportPrinter.ApplyTabStops(_rulers(9), _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(654135), 0, _headerType)
+                    ReportPrinter.WriteTitleBlock(_document)
+                    ReportPrinter.ApplyTabStops(_rulers(9), _document)
+                    ReportPrinter.ApplyFormatting(_document, 1, 1)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(654135), 0, _document)
 
                     '***** write out the title line     """
-                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _headerType)
-                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(632602), 0, StringTable.GetString(958960), 0, StringTable.GetString(884549), 0, StringTable.GetString(912726), 0, StringTable.GetString(215447), 0, _headerType)
-                    ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.IDVariable, 0, StringTable.GetString(912726), 0, StringTable.GetString(660732), 0, StringTable.GetString(660737), 0, StringTable.GetString(958979), 0, StringTable.GetString(958992), 0, _headerType)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(802546), 0, StringTable.GetString(166081), 0, StringTable.GetString(100926), 0, StringTable.GetString(958939), 0, StringTable.GetString(802546), 0, _document)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(632602), 0, StringTable.GetString(958960), 0, StringTable.GetString(884549), 0, StringTable.GetString(912726), 0, StringTable.GetString(215447), 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.IDVariable, 0, StringTable.GetString(912726), 0, StringTable.GetString(660732), 0, StringTable.GetString(660737), 0, StringTable.GetString(958979), 0, StringTable.GetString(958992), 0, _document)
 
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
 
 
@@ -67,7 +67,7 @@ Namespace Reporting
                     _hazardValue = Math.Exp(-_hazardValue)
                     _rowValues(7) = ValueFormatter.FormatValue(_hazardValue, _formatStrings(7))
 
-                    ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
+                    ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _document)
                 End With
 
                 'Are we at the end of a group
@@ -78,7 +78,7 @@ Namespace Reporting
 
             Next _rowIndex
 
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
         End Sub
 
         Private Sub BuildRegressionPages()
@@ -91,7 +91,7 @@ Namespace Reporting
             ReportSettings.PageLayout.OutputWidth = _baseOffset + 9
             _linesOnPage = 0
             _exposureCount = 0
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
             For _currentRow = 1 To _analysisData.NrowsH0
                 ' Yields every 50 rows; this loop writes fewer cells per row.
@@ -105,27 +105,27 @@ Namespace Reporting
                     ' the tracker starts at 0, a leading row with Row1 = 0 is skipped too.
                     If _exposureCount <> .Row1 And .DT > 0 Then
                         If _linesOnPage = 0 Then
-                            _headerType.TitleRuler = _rulers(6)
-                            ReportPrinter.WriteTitleBlock(_headerType)
-                            ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                            ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+                            _document.TitleRuler = _rulers(6)
+                            ReportPrinter.WriteTitleBlock(_document)
+                            ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                            ReportPrinter.ApplyFormatting(_document, 1, 1)
                             PF = _notesPanel
                             NoteWriter.AppendText(PF.RichTextBox_Notes, StringTable.GetString(867555))
-                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867555), 0, _headerType) 'Title
-                            ReportPrinter.WriteBlankLine(_headerType)
-                            ReportPrinter.ApplyTabStops(_rulers(15), _headerType)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867555), 0, _document) 'Title
+                            ReportPrinter.WriteBlankLine(_document)
+                            ReportPrinter.ApplyTabStops(_rulers(15), _document)
                             ' The extra heading line appears only when NF is 1.
                             If _analysisData.NF = 1 Then
-                                ReportPrinter.ApplyFormatting(_headerType, 1, 0)
-                                ReportPrinter.WriteRow("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _headerType)
-                                ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+                                ReportPrinter.ApplyFormatting(_document, 1, 0)
+                                ReportPrinter.WriteRow("", 0, StringTable.GetString(959005), 0, StringTable.GetString(959005), 0, "", 0, StringTable.GetString(959005), 0, _document)
+                                ReportPrinter.ApplyFormatting(_document, 1, 1)
                             End If
 
-                            ReportPrinter.WriteRow("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _headerType)
-                            ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _headerType)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(632602), 0, StringTable.GetString(632602), 0, "", 0, StringTable.GetString(632602), 0, _document)
+                            ReportPrinter.WriteRow("", 0, StringTable.GetString(802546), 0, StringTable.GetString(802546), 0, "", 0, StringTable.GetString(912726), 0, _document)
 
-                            ReportPrinter.WriteRow(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _headerType)
-                            ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                            ReportPrinter.WriteRow(StringTable.GetString(423290), 0, StringTable.GetString(215447), 0, StringTable.GetString(912726), 0, StringTable.GetString(576102), 0, StringTable.GetString(942393), 0, _document)
+                            ReportPrinter.ApplyFormatting(_document, 0, 0)
                         End If
 
 
@@ -141,7 +141,7 @@ Namespace Reporting
                             ' Prints the complement of Alpha: 0.95 gives 0.05.
                             _rowValues(5) = ValueFormatter.FormatValue(1 - .Alpha, _formatStrings(5))
                         End If
-                        ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
+                        ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _document)
 
                         'Are we at the end of a group
                         If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Or _currentRow = _analysisData.NrowsH0 Then
@@ -157,7 +157,7 @@ Namespace Reporting
                 End With
             Next _currentRow
 
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
         End Sub
 
     End Class

@@ -2,33 +2,33 @@ Namespace Reporting
 Partial Friend NotInheritable Class ReportBuilder19
 
     Private Sub SetTitleLines()
-        _headerType.Ptt.Title = StringTable.GetString(867403)
-        _headerType.Ptt.Line1a = StringTable.GetString(423290)
+        _document.Ptt.Title = StringTable.GetString(867403)
+        _document.Ptt.Line1a = StringTable.GetString(423290)
         ' ModelType 0 selects the survival wording, and any other value selects the hazard
         ' wording.
         If _analysisData.ModelType = 0 Then
-            _headerType.Ptt.Line1b = _analysisData.TimeLabel _
+            _document.Ptt.Line1b = _analysisData.TimeLabel _
                 & StringTable.GetString(960258)
         Else 'hazard
-            _headerType.Ptt.Line1b = _analysisData.TimeLabel _
+            _document.Ptt.Line1b = _analysisData.TimeLabel _
                 & StringTable.GetString(960305)
         End If
         'see if stratify
         If _analysisData.Strata > 0 Then
-            _headerType.Ptt.Line2a = StringTable.GetString(569377)
-            _headerType.Ptt.Line2b = _analysisData.VariableStrata
+            _document.Ptt.Line2a = StringTable.GetString(569377)
+            _document.Ptt.Line2b = _analysisData.VariableStrata
         Else
             ' The lines are cleared rather than left alone, so that titles from an earlier report
             ' do not carry over.
-            _headerType.Ptt.Line2a = ""
-            _headerType.Ptt.Line2b = ""
+            _document.Ptt.Line2a = ""
+            _document.Ptt.Line2b = ""
         End If
         If _analysisData.StrataAdj > 0 Then
-            _headerType.Ptt.Line3a = StringTable.GetString(960348)
-            _headerType.Ptt.Line3b = _analysisData.StrataSAdj
+            _document.Ptt.Line3a = StringTable.GetString(960348)
+            _document.Ptt.Line3b = _analysisData.StrataSAdj
         Else
-            _headerType.Ptt.Line3a = ""
-            _headerType.Ptt.Line3b = ""
+            _document.Ptt.Line3a = ""
+            _document.Ptt.Line3b = ""
         End If
         ' Resets the page-break flag each time the titles are set.
         ReportSettings.PageLayout.PageBreakFlag = 0

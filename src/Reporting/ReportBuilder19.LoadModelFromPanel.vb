@@ -12,7 +12,7 @@ Partial Friend NotInheritable Class ReportBuilder19
         _procedureId = procedureId
         _chartItems = cells
         _notesPanel = panel
-        ReportPrinter.InitializeRuler(_headerType.TitleRuler)
+        ReportPrinter.InitializeRuler(_document.TitleRuler)
 
         ReDim _sections(1)
 
@@ -481,15 +481,15 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         Call ProgressReporter.DoEvents()
 
-        ReportPrinter.ResetDocument(_headerType)
+        ReportPrinter.ResetDocument(_document)
 
         ' Set only when no interaction level is chosen and cell 197 or 198 is on, the same
         ' condition under which WriteReport or WriteTermSections run below.
         If _analysisData.InteractionLevel = 0 And _
            (_chartItems(197).Values(0) = 1 Or _chartItems(198).Values(0) = 1) Then _
-           _exportWidth = 1 _
+           _termTablesWanted = 1 _
         Else _
-           _exportWidth = 0
+           _termTablesWanted = 0
 
         InitializeRulers()
         ProgressReporter.DoEvents()
@@ -582,13 +582,13 @@ Partial Friend NotInheritable Class ReportBuilder19
         If _chartItems(48).Values(0) <> 0 Then BuildPlotData(0, 7, 64, 65, 14)
 
         If _pictureCount > 0 Then
-           _headerType.FirstSectionTitle = 1
-           ReportPrinter.WritePictureSection(_pictureCount, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _headerType)
+           _document.FirstSectionTitle = 1
+           ReportPrinter.WritePictureSection(_pictureCount, _categoryNames(13), 13, 13, 3, _columnHeaders, _activeSections, _categoryNames, _rulers, _sections, _document)
         End If
 
         ReportPrinter.ReserveSectionSlots(_exportFormat, _activeSections, _sections, _categoryNames)
 
-        _notesPanel.WriteProcSettingsReport(1, _headerType)
+        _notesPanel.WriteProcSettingsReport(1, _document)
 
 LeaveRtn:
 

@@ -15,22 +15,22 @@ Namespace Reporting
 
             _previousRSquared = 0.0#
 
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
             For _rowIndex2 = 0 To _analysisData.NumSSCurves
 
                 If _linesOnPage = 0 Then
-                    _headerType.TitleRuler = _rulers(1)
-                    Call ReportPrinter.WriteTitleBlock(_headerType)
+                    _document.TitleRuler = _rulers(1)
+                    Call ReportPrinter.WriteTitleBlock(_document)
                     Call ProgressReporter.DoEvents()
-                    Call ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                    Call ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _headerType)
-                    Call ReportPrinter.WriteBlankLine(_headerType)
-                    Call ReportPrinter.ApplyTabStops(_rulers(8), _headerType)
-                    Call ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _headerType)
-                    Call ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _headerType)
-                    Call ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                    Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                    Call ReportPrinter.ApplyFormatting(_document, 1, 1)
+                    Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867281), 0, _document)
+                    Call ReportPrinter.WriteBlankLine(_document)
+                    Call ReportPrinter.ApplyTabStops(_rulers(8), _document)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(840588), 0, StringTable.GetString(840588), 0, StringTable.GetString(843027), 0, StringTable.GetString(650404), 0, StringTable.GetString(650404), 0, _document)
+                    Call ReportPrinter.WriteRow(StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(340963), 0, StringTable.GetString(247822), 0, _document)
+                    Call ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
 
                 _linesOnPage = _linesOnPage + 1
@@ -51,16 +51,16 @@ Namespace Reporting
 
                 Else
 
-                    _rowValues(2) = _poissonSummaries(_rowIndex2).NumXs
-                    _rowValues(3) = ValueFormatter.FormatValue(_poissonSummaries(_rowIndex2).LogLike, _formatStrings(6))
+                    _rowValues(2) = _stepwiseSummaries(_rowIndex2).NumXs
+                    _rowValues(3) = ValueFormatter.FormatValue(_stepwiseSummaries(_rowIndex2).LogLike, _formatStrings(6))
 
-                    If _analysisData.BaseLogLike < _poissonSummaries(_rowIndex2).LogLike Then
+                    If _analysisData.BaseLogLike < _stepwiseSummaries(_rowIndex2).LogLike Then
                         ' Pseudo R-squared: 1 - exp(2/(NumRows+NumEvents) * (BaseLogLike -
                         ' LogLike)). For example, with NumRows+NumEvents = 100, BaseLogLike = -100
                         ' and LogLike = -90, this is 1 - exp(-0.2), about 0.181. It is computed
                         ' only when the step beats the base log-likelihood, so the value stays in
                         ' [0, 1).
-                        _rSquared = 1.0# - Math.Exp(2.0# / (_analysisData.NumRows + _analysisData.NumEvents) * (_analysisData.BaseLogLike - _poissonSummaries(_rowIndex2).LogLike))
+                        _rSquared = 1.0# - Math.Exp(2.0# / (_analysisData.NumRows + _analysisData.NumEvents) * (_analysisData.BaseLogLike - _stepwiseSummaries(_rowIndex2).LogLike))
                     Else
                         _rSquared = 0.0#
                     End If
@@ -73,7 +73,7 @@ Namespace Reporting
                 ' zero.
                 _rowValues(5) = ValueFormatter.FormatValue(_rSquared - _previousRSquared, _formatStrings(13))
                 _previousRSquared = _rSquared
-                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _headerType)
+                Call ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _document)
 
                 ' Resetting the line count makes the next row reprint the title block and column
                 ' headings first.
@@ -85,7 +85,7 @@ Namespace Reporting
 
             Next
 
-            Call ReportPrinter.WriteSectionBreaks(_headerType)
+            Call ReportPrinter.WriteSectionBreaks(_document)
 
         End Sub
 
@@ -112,27 +112,27 @@ Namespace Reporting
 
             ReportSettings.PageLayout.OutputWidth = 7
 
-            _headerType.TitleRuler = _rulers(4)
-            Call ReportPrinter.WriteTitleBlock(_headerType)
-            Call ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-            Call ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+            _document.TitleRuler = _rulers(4)
+            Call ReportPrinter.WriteTitleBlock(_document)
+            Call ReportPrinter.ApplyTabStops(_rulers(1), _document)
+            Call ReportPrinter.ApplyFormatting(_document, 1, 1)
 
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
-            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _headerType)
-            Call ReportPrinter.WriteBlankLine(_headerType)
-            Call ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+            Call ReportPrinter.WriteSectionTitle(StringTable.GetString(867446), 0, _document)
+            Call ReportPrinter.WriteBlankLine(_document)
+            Call ReportPrinter.ApplyFormatting(_document, 0, 0)
 
             ' _modelEquation is reused as the equation buffer here.
             _modelEquation = StringTable.GetString(959490) & _modelEquation & StringTable.GetString(561758)
-            Call ReportPrinter.WriteCells(_modelEquation, 0, _headerType)
-            Call ReportPrinter.WriteBlankLine(_headerType)
-            Call ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _headerType)
-            Call ReportPrinter.WriteCells(StringTable.GetString(959542), 0, _headerType)
-            Call ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _headerType)
-            Call ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _headerType)
+            Call ReportPrinter.WriteCells(_modelEquation, 0, _document)
+            Call ReportPrinter.WriteBlankLine(_document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(959501), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(959542), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(959754), 0, _document)
+            Call ReportPrinter.WriteCells(StringTable.GetString(959952), 0, _document)
 
-            Call ReportPrinter.WriteSectionBreaks(_headerType)
+            Call ReportPrinter.WriteSectionBreaks(_document)
 
             _modelEquation = ""
 

@@ -23,20 +23,20 @@ Namespace Reporting
             ' 10000 instead, and later cells print the StringTable 951562 text in its place.
             _logCap = Math.Log(10000)
 
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
             ' Every statistic in this section comes from the first coefficient of _model.
             _rowIndex2 = 1
 
             'Setup Section Title
-            _headerType.TitleRuler = _rulers(1)
+            _document.TitleRuler = _rulers(1)
 
             'Increment Report Title Level
-            ReportPrinter.WriteTitleBlock(_headerType)
+            ReportPrinter.WriteTitleBlock(_document)
 
             ProgressReporter.DoEvents()
 
-            ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-            ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+            ReportPrinter.ApplyTabStops(_rulers(1), _document)
+            ReportPrinter.ApplyFormatting(_document, 1, 1)
 
             alphaText = StringTable.GetString(913744) & Format(_analysisData.Alpha, "") & StringTable.GetString(233983)
 
@@ -50,86 +50,86 @@ Namespace Reporting
 
             Select Case _procedureId
                 Case 421
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(662225), 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
-                    ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(662225), 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
+                    ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _document)
                     ' These lines appear only when _tableColumns is nonzero. The _chartItems(9)
                     ' line also needs at least one frequency, and the _chartItems(10) line needs
                     ' more than one group.
                     If _tableColumns <> 0 Then
                         If _analysisData.NumCovariates > 0 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _document)
                         End If
                         If _analysisData.NumFactors > 1 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _document)
                         End If
                     End If
                     Select Case _alternativeHypothesis
                         Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                            ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(961812) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _document)
+                            ReportPrinter.WriteCells(StringTable.GetString(961812) & Format(_hypothesizedRatio, ""), 0, _document)
                             nullText = StringTable.GetString(961879) & Format(_hypothesizedRatio, "")
                         Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                            ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(961939) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _document)
+                            ReportPrinter.WriteCells(StringTable.GetString(961939) & Format(_hypothesizedRatio, ""), 0, _document)
                             nullText = StringTable.GetString(962006) & Format(_hypothesizedRatio, "")
                     End Select
                     testLabel = StringTable.GetString(962017)
 
                 Case 422
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962048), 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
-                    ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962048), 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
+                    ReportPrinter.WriteCells(StringTable.GetString(961614) & solvingText, 0, _document)
                     If _tableColumns <> 0 Then
                         If _analysisData.NumCovariates > 0 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _document)
                         End If
                         If _analysisData.NumFactors > 1 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _document)
                         End If
                     End If
                     Select Case _alternativeHypothesis
                         Case FENBEFEN.Enums._AlternativeHypo.GreaterThan
-                            ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(962204) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961761), 0, _document)
+                            ReportPrinter.WriteCells(StringTable.GetString(962204) & Format(_hypothesizedRatio, ""), 0, _document)
                             nullText = StringTable.GetString(961879) & Format(_hypothesizedRatio, "")
                         Case FENBEFEN.Enums._AlternativeHypo.LessThan
-                            ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _headerType)
-                            ReportPrinter.WriteCells(StringTable.GetString(962263) & Format(_hypothesizedRatio, ""), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961890), 0, _document)
+                            ReportPrinter.WriteCells(StringTable.GetString(962263) & Format(_hypothesizedRatio, ""), 0, _document)
                             nullText = StringTable.GetString(962006) & Format(_hypothesizedRatio, "")
                     End Select
                     testLabel = StringTable.GetString(962322)
 
                 Case 423
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962345), 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
-                    ReportPrinter.WriteCells(StringTable.GetString(962507) & solvingText, 0, _headerType)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(962345), 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
+                    ReportPrinter.WriteCells(StringTable.GetString(962507) & solvingText, 0, _document)
                     If _tableColumns <> 0 Then
                         If _analysisData.NumCovariates > 0 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961655) & Trim(CStr(_chartItems(9).ParagraphValues(0))), 0, _document)
                         End If
                         If _analysisData.NumFactors > 1 Then
-                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _headerType)
+                            ReportPrinter.WriteCells(StringTable.GetString(961704) & Trim(CStr(_chartItems(10).ParagraphValues(0))), 0, _document)
                         End If
                     End If
                     ' The equivalence bounds are printed in the same order that the result rows
                     ' later test them: delta first, then beta.
-                    ReportPrinter.WriteCells(StringTable.GetString(962518) & Format(_lowerRatioBound, "") & StringTable.GetString(962567) & Format(_upperRatioBound, ""), 0, _headerType)
+                    ReportPrinter.WriteCells(StringTable.GetString(962518) & Format(_lowerRatioBound, "") & StringTable.GetString(962567) & Format(_upperRatioBound, ""), 0, _document)
                     testLabel = StringTable.GetString(796544)
             End Select
 
-            ReportPrinter.WriteBlankLine(_headerType)
-            ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+            ReportPrinter.WriteBlankLine(_document)
+            ReportPrinter.ApplyFormatting(_document, 1, 1)
 
             ' The equivalence table has eight columns, with a leading column naming each test. The
             ' one-sided tables use seven, so every header row here carries one extra leading cell.
             If _procedureId = 423 Then
                 ReportPrinter.SetRulerSevenTabStops(ruler, 8, 0.5, 1.7, 3.4, 4.2, 5, 5.8, 6.5, 6.7, 0, 0, 1, 1, 1, 1, 1, 0)
-                ReportPrinter.ApplyTabStops(ruler, _headerType)
+                ReportPrinter.ApplyTabStops(ruler, _document)
 
-                ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, "", 0, _headerType)
-                ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _headerType)
-                ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _headerType)
+                ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, "", 0, _document)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(348075), 0, StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _document)
 
                 If _model.B(_rowIndex2) < _logCap Then
                     _expValue = Math.Exp(_model.B(_rowIndex2))
@@ -177,7 +177,7 @@ Namespace Reporting
                     _upperPValue = -1.7E+308
                 End If
 
-                ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                ReportPrinter.ApplyFormatting(_document, 0, 0)
                 ' Cells are numbered from 1; index 0 is unused. Cells 3 to 5 hold the estimate and
                 ' its limits. They are filled once and repeated on all three rows, while cells 1,
                 ' 2 and 6 to 8 are overwritten for each row.
@@ -221,7 +221,7 @@ Namespace Reporting
                     _rowValues(7) = ""
                     _rowValues(8) = ""
                 End If
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
 
                 _rowValues(1) = StringTable.GetString(962631)
                 _rowValues(2) = StringTable.GetString(962006) & Format(_upperRatioBound, "")
@@ -241,7 +241,7 @@ Namespace Reporting
                     _rowValues(7) = ""
                     _rowValues(8) = ""
                 End If
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
 
                 ' The cell in the second column lists both bounds together, since this row covers
                 ' the two one-sided tests at once.
@@ -261,20 +261,20 @@ Namespace Reporting
                     _rowValues(7) = ""
                     _rowValues(8) = ""
                 End If
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
             Else
                 ReportPrinter.SetRulerSixTabStops(ruler, 7, 0.5, 2.2, 3.2, 4.2, 5, 5.8, 6, 0, 1, 1, 1, 1, 1, 0)
-                ReportPrinter.ApplyTabStops(ruler, _headerType)
+                ReportPrinter.ApplyTabStops(ruler, _document)
 
                 Select Case _procedureId
                     Case 421
-                        ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(962683), 0, _headerType)
-                        ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _headerType)
-                        ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _headerType)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(962683), 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _document)
                     Case 422
-                        ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(962683), 0, _headerType)
-                        ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _headerType)
-                        ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _headerType)
+                        ReportPrinter.WriteRow("", 0, StringTable.GetString(912726), 0, StringTable.GetString(84070), 0, StringTable.GetString(84133), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(962683), 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(797597), 0, StringTable.GetString(824648), 0, _hypothesisLabel & StringTable.GetString(912713), 0, _hypothesisLabel & StringTable.GetString(912713), 0, StringTable.GetString(960001), 0, StringTable.GetString(892861), 0, testLabel, 0, _document)
+                        ReportPrinter.WriteRow(StringTable.GetString(797620), 0, StringTable.GetString(962584), 0, StringTable.GetString(962591), 0, StringTable.GetString(962591), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, alphaText, 0, _document)
                 End Select
 
                 If _model.B(_rowIndex2) < _logCap Then
@@ -315,7 +315,7 @@ Namespace Reporting
                     _ratioTestPValue = -1.7E+308
                 End If
 
-                ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                ReportPrinter.ApplyFormatting(_document, 0, 0)
                 ' ReDim leaves every cell as Nothing. When the standard error is not positive,
                 ' cells 5 to 7 are never assigned and are written that way.
                 ReDim _rowValues(7)
@@ -347,14 +347,14 @@ Namespace Reporting
                         _rowValues(7) = StringTable.GetString(199621)
                     End If
                 End If
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _document)
             End If
 
-            ReportPrinter.WriteBlankLine(_headerType)
-            ReportPrinter.WriteCells(StringTable.GetString(962700), 0, _headerType)
-            ReportPrinter.WriteCells(StringTable.GetString(962918), 0, _headerType)
+            ReportPrinter.WriteBlankLine(_document)
+            ReportPrinter.WriteCells(StringTable.GetString(962700), 0, _document)
+            ReportPrinter.WriteCells(StringTable.GetString(962918), 0, _document)
             ' The section breaks close the section, after the two trailing note lines.
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
         End Sub
 
     End Class

@@ -15,7 +15,7 @@ Namespace Reporting
 
 			_linesOnPage = 0
 
-			_headerType.FirstSectionTitle = 1
+			_document.FirstSectionTitle = 1
 
 			For _rowIndex = 1 To _analysisData.RecordCount
 				' Called only on every 10th row (10, 20, 30...), not on every row.
@@ -53,27 +53,27 @@ Namespace Reporting
 				'********************* V A R I A B L E *********************************
 
 				If _linesOnPage = 0 Then
-					_headerType.TitleRuler = _rulers(6)
+					_document.TitleRuler = _rulers(6)
 
-					ReportPrinter.WriteTitleBlock(_headerType)
+					ReportPrinter.WriteTitleBlock(_document)
 
-					ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
+					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					'========================================================================
-					ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+					ReportPrinter.ApplyFormatting(_document, 1, 1)
 
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659918))
-					ReportPrinter.WriteSectionTitle(StringTable.GetString(659918), 0, _headerType)
-					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
-					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _headerType)
-					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _headerType)
-					ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _headerType)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(659918), 0, _document)
+					ReportPrinter.ApplyTabStops(_rulers(16), _document)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958769), 0, "", 0, "", 0, "", 0, _document)
+					ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(958778), 0, "", 0, StringTable.GetString(958778), 0, "", 0, _document)
+					ReportPrinter.WriteRow(StringTable.GetString(553675), 0, _analysisData.TimeLabel, 0, StringTable.GetString(57007), 0, "", 0, StringTable.GetString(57007), 0, "", 0, _document)
 
-					ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+					ReportPrinter.ApplyFormatting(_document, 0, 0)
 
 				End If
 				' _columnGap goes only on the row number and magnitude columns. The heading rows
 				' use 0.
-				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _document)
 				_linesOnPage += 1
 				' Resetting the counter makes the next row start with the heading again.
 				If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
@@ -81,7 +81,7 @@ Namespace Reporting
 				End If
 			Next
 			' Written once, after all rows.
-			ReportPrinter.WriteSectionBreaks(_headerType)
+			ReportPrinter.WriteSectionBreaks(_document)
 		End Sub
 
 		''' <summary>
@@ -97,7 +97,7 @@ Namespace Reporting
 
 			_linesOnPage = 0
 
-			_headerType.FirstSectionTitle = 1
+			_document.FirstSectionTitle = 1
 
 			For _rowIndex = 1 To _analysisData.RecordCount
 				If _rowIndex Mod 10 = 0 Then
@@ -133,17 +133,17 @@ Namespace Reporting
 				'********************* V A R I A B L E *********************************
 
 				If _linesOnPage = 0 Then
-					_headerType.TitleRuler = _rulers(6)
+					_document.TitleRuler = _rulers(6)
 
-					ReportPrinter.WriteTitleBlock(_headerType)
+					ReportPrinter.WriteTitleBlock(_document)
 
-					ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
+					ReportPrinter.ApplyTabStops(_rulers(1), _document)
 					'========================================================================
-					ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+					ReportPrinter.ApplyFormatting(_document, 1, 1)
 
 					NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(960361))
-					ReportPrinter.WriteSectionTitle(StringTable.GetString(960361), 0, _headerType)
-					ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
+					ReportPrinter.WriteSectionTitle(StringTable.GetString(960361), 0, _document)
+					ReportPrinter.ApplyTabStops(_rulers(16), _document)
 
 					' ReDim clears both arrays on every page. Columns 4, 6 and 8 and
 					' _formattedValues(1) are never set, so they print as empty titles above the
@@ -162,20 +162,20 @@ Namespace Reporting
 
 					' The first title row comes from _formattedValues and the second from
 					' _labelValues.
-					ReportPrinter.WriteRow(_formattedValues(1), 0, _formattedValues(2), 0, _formattedValues(3), 0, _formattedValues(4), 0, _formattedValues(5), 0, _formattedValues(6), 0, _formattedValues(7), 0, _formattedValues(8), 0, _headerType)
-					ReportPrinter.WriteRow(_labelValues(1), 0, _labelValues(2), 0, _labelValues(3), 0, _labelValues(4), 0, _labelValues(5), 0, _labelValues(6), 0, _labelValues(7), 0, _labelValues(8), 0, _headerType)
+					ReportPrinter.WriteRow(_formattedValues(1), 0, _formattedValues(2), 0, _formattedValues(3), 0, _formattedValues(4), 0, _formattedValues(5), 0, _formattedValues(6), 0, _formattedValues(7), 0, _formattedValues(8), 0, _document)
+					ReportPrinter.WriteRow(_labelValues(1), 0, _labelValues(2), 0, _labelValues(3), 0, _labelValues(4), 0, _labelValues(5), 0, _labelValues(6), 0, _labelValues(7), 0, _labelValues(8), 0, _document)
 
-					ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+					ReportPrinter.ApplyFormatting(_document, 0, 0)
 				End If
 
-				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+				ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
 
 				_linesOnPage += 1
 				If ReportSettings.PageLayout.CurrentPage >= ReportSettings.PageLayout.PageLimit Then
 					_linesOnPage = 0
 				End If
 			Next
-			ReportPrinter.WriteSectionBreaks(_headerType)
+			ReportPrinter.WriteSectionBreaks(_document)
 		End Sub
 	End Class
 End Namespace

@@ -65,19 +65,19 @@ Namespace Reporting
                     ' The title, notes and two heading lines are written before the first row, and
                     ' again after each reset at the page limit.
                     If _linesOnPage = 0 Then
-                        _headerType.TitleRuler = _rulers(6)
-                        ReportPrinter.WriteTitleBlock(_headerType)
-                        ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                        ReportPrinter.ApplyFormatting(_headerType, 1, 1)
+                        _document.TitleRuler = _rulers(6)
+                        ReportPrinter.WriteTitleBlock(_document)
+                        ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                        ReportPrinter.ApplyFormatting(_document, 1, 1)
 
                         If _layoutVariant = 1 Then
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(659959))
-                            ReportPrinter.WriteSectionTitle(StringTable.GetString(659959), 0, _headerType)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(659959), 0, _document)
                         Else
                             NoteWriter.AppendText(_notesPanel.RichTextBox_Notes, StringTable.GetString(867712))
-                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867712), 0, _headerType)
+                            ReportPrinter.WriteSectionTitle(StringTable.GetString(867712), 0, _document)
                         End If
-                        ReportPrinter.ApplyTabStops(_rulers(16), _headerType)
+                        ReportPrinter.ApplyTabStops(_rulers(16), _document)
 
                         ReDim _formattedValues(0 To 8)
                         ReDim _labelValues(0 To 8)
@@ -98,12 +98,12 @@ Namespace Reporting
                             End If
                         Next
 
-                        ReportPrinter.WriteRow(_formattedValues(1), 0, _formattedValues(2), 0, _formattedValues(3), 0, _formattedValues(4), 0, _formattedValues(5), 0, _formattedValues(6), 0, _formattedValues(7), 0, _formattedValues(8), 0, _headerType)
-                        ReportPrinter.WriteRow(_labelValues(1), 0, _labelValues(2), 0, _labelValues(3), 0, _labelValues(4), 0, _labelValues(5), 0, _labelValues(6), 0, _labelValues(7), 0, _labelValues(8), 0, _headerType)
-                        ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                        ReportPrinter.WriteRow(_formattedValues(1), 0, _formattedValues(2), 0, _formattedValues(3), 0, _formattedValues(4), 0, _formattedValues(5), 0, _formattedValues(6), 0, _formattedValues(7), 0, _formattedValues(8), 0, _document)
+                        ReportPrinter.WriteRow(_labelValues(1), 0, _labelValues(2), 0, _labelValues(3), 0, _labelValues(4), 0, _labelValues(5), 0, _labelValues(6), 0, _labelValues(7), 0, _labelValues(8), 0, _document)
+                        ReportPrinter.ApplyFormatting(_document, 0, 0)
                     End If
 
-                    ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                    ReportPrinter.WriteRow(_rowValues(1), _columnGap, _rowValues(2), 0, _rowValues(3), 0, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
                     _linesOnPage = _linesOnPage + 1
                     ' Once the current page reaches PageLimit, the line count goes back to zero,
                     ' so the next printed row repeats the headings.
@@ -114,7 +114,7 @@ Namespace Reporting
             Next
 
             ' Section breaks are written once, after every row of this covariate group.
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
 
         End Sub
 
@@ -126,7 +126,7 @@ Namespace Reporting
             End If
 
             _blockSize = 3
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
             ' Covariates are reported three per table. For example, NumActiveXs = 7 gives the
             ' groups 1-3, 4-6 and 7-7, and the last group is clipped to the covariate count.
             For _blockStart = 1 To _model.NumActiveXs Step _blockSize

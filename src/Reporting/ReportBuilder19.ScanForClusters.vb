@@ -7,7 +7,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 			ReDim _analysisData.InModel(_analysisData.DataSet.NumXs)
 
 			_model.NumActiveXs = _analysisData.DataSet.NumXs
-			If _exportWidth <> 0 Then
+			If _termTablesWanted <> 0 Then
 				For _termIndex = 1 To _analysisData.DataSet.NumTerms
 					ProgressReporter.DoEvents()
 
@@ -71,16 +71,16 @@ Partial Friend NotInheritable Class ReportBuilder19
 			_logCapacity = 100
 
 			_sectionCount = 0
-			ReDim _poissonDetails(_logCapacity)
-			ReDim _poissonSummaries(_analysisData.MaxTerms + 1)
+			ReDim _stepwiseDetails(_logCapacity)
+			ReDim _stepwiseSummaries(_analysisData.MaxTerms + 1)
 
 			_fullModel = DirectCast(_model.Clone(), Cox.CoxModelType)
 
 			' Lowest-value start, so the first fitted candidate always becomes the best. It is not
 			' reset between steps, so a term is added only if its fit beats every earlier best.
-			_meanResponse = -1.7E+308
+			_bestLogLikelihood = -1.7E+308
 
-			For _covariateCount = 1 To _analysisData.MaxTerms
+			For _stepIndex = 1 To _analysisData.MaxTerms
 				_groupCount = 0
 
 				LogLinearModelHelpers.CollectDfVariables(_analysisData.DataSet, _fullModel.XDNum, _analysisData.InModel, _includedXCount)
@@ -111,27 +111,27 @@ Partial Friend NotInheritable Class ReportBuilder19
 						' The first fit of the search also logs the null model as step 1.
 						If (_sectionCount = 0) Then
 							_sectionCount = 1
-							_poissonDetails(_sectionCount).Action = 0
-							_poissonDetails(_sectionCount).Varin = 0
-							_poissonDetails(_sectionCount).LogLike = _fullModel.LogLike0
-							_poissonDetails(_sectionCount).MX = 0
-							_poissonDetails(_sectionCount).NumTerms = 0
+							_stepwiseDetails(_sectionCount).Action = 0
+							_stepwiseDetails(_sectionCount).Varin = 0
+							_stepwiseDetails(_sectionCount).LogLike = _fullModel.LogLike0
+							_stepwiseDetails(_sectionCount).MX = 0
+							_stepwiseDetails(_sectionCount).NumTerms = 0
 							' zero explicitly
-							_poissonSummaries(1).LogLike = _fullModel.LogLike0
-							_poissonSummaries(1).NumTerms = 0
-							_poissonSummaries(1).NumXs = 0
+							_stepwiseSummaries(1).LogLike = _fullModel.LogLike0
+							_stepwiseSummaries(1).NumTerms = 0
+							_stepwiseSummaries(1).NumXs = 0
 
 						End If
 
 						' find variable with largest LL
-						If (_meanResponse < _fullModel.LogLike) Then
-							_meanResponse = _fullModel.LogLike
+						If (_bestLogLikelihood < _fullModel.LogLike) Then
+							_bestLogLikelihood = _fullModel.LogLike
 							_groupCount = _termIndex
 
 							' store best
-							_poissonSummaries(_covariateCount).LogLike = _fullModel.LogLike
-							_poissonSummaries(_covariateCount).NumTerms = _covariateCount
-							_poissonSummaries(_covariateCount).NumXs = _fullModel.NumActiveXs
+							_stepwiseSummaries(_stepIndex).LogLike = _fullModel.LogLike
+							_stepwiseSummaries(_stepIndex).NumTerms = _stepIndex
+							_stepwiseSummaries(_stepIndex).NumXs = _fullModel.NumActiveXs
 
 							_reducedModel = DirectCast(_fullModel.Clone(), Cox.CoxModelType)
 						End If
@@ -147,14 +147,14 @@ Partial Friend NotInheritable Class ReportBuilder19
 				' The step log starts with 100 entries and grows by 50 when full.
 				If (_sectionCount > _logCapacity) Then
 					_logCapacity = _logCapacity + 50
-					ReDim Preserve _poissonDetails(_logCapacity)
+					ReDim Preserve _stepwiseDetails(_logCapacity)
 				End If
-				_poissonDetails(_sectionCount).Action = 1
+				_stepwiseDetails(_sectionCount).Action = 1
 				' add
-				_poissonDetails(_sectionCount).Varin = _groupCount
-				_poissonDetails(_sectionCount).LogLike = _meanResponse
-				_poissonDetails(_sectionCount).MX = _reducedModel.NumActiveXs
-				_poissonDetails(_sectionCount).NumTerms = _covariateCount
+				_stepwiseDetails(_sectionCount).Varin = _groupCount
+				_stepwiseDetails(_sectionCount).LogLike = _bestLogLikelihood
+				_stepwiseDetails(_sectionCount).MX = _reducedModel.NumActiveXs
+				_stepwiseDetails(_sectionCount).NumTerms = _stepIndex
 				_sampleSizeN = _groupCount
 				_analysisData.InModel(_groupCount) = 1
 				_fullModel = DirectCast(_reducedModel.Clone(), Cox.CoxModelType)
@@ -179,28 +179,28 @@ Partial Friend NotInheritable Class ReportBuilder19
 										' A swap is kept only if it beats the best log-likelihood
 										' so far, so every accepted swap raises it strictly and
 										' the repeat loop ends once a full pass finds none.
-										If (_meanResponse < _fullModel.LogLike) Then
+										If (_bestLogLikelihood < _fullModel.LogLike) Then
 											_reducedModel = DirectCast(_fullModel.Clone(), Cox.CoxModelType)
-											_meanResponse = _fullModel.LogLike
+											_bestLogLikelihood = _fullModel.LogLike
 											_replacementTerm = _addedTerm
 											_swapMade = 1
-											_poissonSummaries(_covariateCount).LogLike = _fullModel.LogLike
-											_poissonSummaries(_covariateCount).NumTerms = _covariateCount
-											_poissonSummaries(_covariateCount).NumXs = _fullModel.NumActiveXs
+											_stepwiseSummaries(_stepIndex).LogLike = _fullModel.LogLike
+											_stepwiseSummaries(_stepIndex).NumTerms = _stepIndex
+											_stepwiseSummaries(_stepIndex).NumXs = _fullModel.NumActiveXs
 											_sectionCount = _sectionCount + 1
 											If (_sectionCount > _logCapacity) Then
 												_logCapacity = _logCapacity + 50
-												ReDim Preserve _poissonDetails(_logCapacity)
+												ReDim Preserve _stepwiseDetails(_logCapacity)
 											End If
 											' Keep if improve
-											_poissonDetails(_sectionCount).Action = 2
+											_stepwiseDetails(_sectionCount).Action = 2
 
 											' these are in and out
-											_poissonDetails(_sectionCount).Varin = _addedTerm
-											_poissonDetails(_sectionCount).VarOut = _removedTerm
-											_poissonDetails(_sectionCount).LogLike = _fullModel.LogLike
-											_poissonDetails(_sectionCount).MX = _fullModel.NumActiveXs
-											_poissonDetails(_sectionCount).NumTerms = _covariateCount
+											_stepwiseDetails(_sectionCount).Varin = _addedTerm
+											_stepwiseDetails(_sectionCount).VarOut = _removedTerm
+											_stepwiseDetails(_sectionCount).LogLike = _fullModel.LogLike
+											_stepwiseDetails(_sectionCount).MX = _fullModel.NumActiveXs
+											_stepwiseDetails(_sectionCount).NumTerms = _stepIndex
 											Exit For
 										Else
 											_analysisData.InModel(_addedTerm) = 0
@@ -218,7 +218,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 						Next
 					Loop Until (_swapMade <> 1)
 				End If
-				_fullModel.LLBest = _meanResponse
+				_fullModel.LLBest = _bestLogLikelihood
 
 			Next
 			' Refit the best model found to get its final estimates and iteration count.

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 
         _linesOnPage = 0
         _catVarIndex = 0
-        _headerType.FirstSectionTitle = 1
+        _document.FirstSectionTitle = 1
         For _rowIndex2 = 1 To _analysisData.StoreVars.NumSV
             With _analysisData.StoreVars.SV(_rowIndex2)
                 If .Active = 1 Then
@@ -46,19 +46,19 @@ Partial Friend NotInheritable Class ReportBuilder19
                         ' The width grows with the number of stored variables. For example, 3
                         ' active variables give 10.
                         ReportSettings.PageLayout.OutputWidth = 7 + _analysisData.StoreVars.NumSVC
-                        _headerType.TitleRuler = _rulers(4)
-                        ReportPrinter.WriteTitleBlock(_headerType)
-                        ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                        ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                        ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, _headerType)
-                        ReportPrinter.WriteBlankLine(_headerType)
+                        _document.TitleRuler = _rulers(4)
+                        ReportPrinter.WriteTitleBlock(_document)
+                        ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                        ReportPrinter.ApplyFormatting(_document, 1, 1)
+                        ReportPrinter.WriteSectionTitle(StringTable.GetString(582578), 0, _document)
+                        ReportPrinter.WriteBlankLine(_document)
                         ReportPrinter.AddSectionEntry(16, 16, _activeSections, _sections)
-                        ReportPrinter.ApplyTabStops(_rulers(12), _headerType)
-                        ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, _headerType)
-                        ReportPrinter.WriteCells(StringTable.GetString(485590), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, _headerType)
+                        ReportPrinter.ApplyTabStops(_rulers(12), _document)
+                        ReportPrinter.WriteCells(StringTable.GetString(895647), 0, StringTable.GetString(519933), 0, StringTable.GetString(329283), 0, _document)
+                        ReportPrinter.WriteCells(StringTable.GetString(485590), 0, StringTable.GetString(340341), 0, StringTable.GetString(340341), 0, _document)
                         ' The header counts as five lines toward PageLimit.
                         _linesOnPage = 5
-                        ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                        ReportPrinter.ApplyFormatting(_document, 0, 0)
                     End If
                     ' ReDim clears the array each time, so the third cell stays Nothing when a
                     ' variable spans a single column.
@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                     If .LCol > .FCol Then
                         _rowValues(3) = ReportSettings.Columns(.LCol)
                     End If
-                    ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _headerType)
+                    ReportPrinter.WriteCells(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), 0, _document)
                     _linesOnPage += 1
                     _catVarIndex += 1
                     ' Start a new page only if more active variables remain, so no header block
@@ -80,8 +80,8 @@ Partial Friend NotInheritable Class ReportBuilder19
             End With
         Next
 
-        ReportPrinter.WriteCells(StringTable.GetString(958593), 0, _headerType)
-        ReportPrinter.WriteSectionBreaks(_headerType)
+        ReportPrinter.WriteCells(StringTable.GetString(958593), 0, _document)
+        ReportPrinter.WriteSectionBreaks(_document)
 
         ' _recordIndex is the record index into _regData, running from 1 to RecordCount.
         For _recordIndex = 1 To _analysisData.RecordCount

@@ -11,22 +11,22 @@ Namespace Reporting
             ' The output width grows with the number of terms.
             ReportSettings.PageLayout.OutputWidth = 8 + _analysisData.Fit.NumTerms
             _linesOnPage = 0
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
             ' There are NumTerms + 2 rows. Row 0 is the null model, rows 1 to NumTerms are the
             ' terms, and the last row is the full model.
             For _termIndex = 0 To _analysisData.Fit.NumTerms + 1
                 If _linesOnPage = 0 Then
-                    _headerType.TitleRuler = _rulers(14)
-                    ReportPrinter.WriteTitleBlock(_headerType)
-                    ReportPrinter.ApplyTabStops(_rulers(14), _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _headerType)
-                    ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _headerType)
-                    ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                    _document.TitleRuler = _rulers(14)
+                    ReportPrinter.WriteTitleBlock(_document)
+                    ReportPrinter.ApplyTabStops(_rulers(14), _document)
+                    ReportPrinter.ApplyFormatting(_document, 1, 1)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867673), 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 1, 1)
+                    ReportPrinter.WriteRow("", 0, "", 0, "", 0, StringTable.GetString(650404), 0, StringTable.GetString(959441), 0, "", 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(950907), 0, "", 0, StringTable.GetString(843027), 0, StringTable.GetString(959460), 0, StringTable.GetString(959395), 0, "", 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(853160), 0, StringTable.GetString(797856), 0, StringTable.GetString(843034), 0, StringTable.GetString(950907), 0, StringTable.GetString(650404), 0, "", 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
 
                 _linesOnPage += 1
@@ -69,10 +69,10 @@ Namespace Reporting
                 ' A name longer than MaxNameLength gets a line of its own. The numbers then follow
                 ' on the next line with an empty first cell.
                 If Len(_rowValues(1)) > _analysisData.MaxNameLength Then
-                    ReportPrinter.WriteCells(_rowValues(1), 0, _headerType)
-                    ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                    ReportPrinter.WriteCells(_rowValues(1), 0, _document)
+                    ReportPrinter.WriteRow("", 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _document)
                 Else
-                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _headerType)
+                    ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _document)
                 End If
 
                 ' Resetting the counter makes the next pass print the title block again. The last
@@ -83,32 +83,32 @@ Namespace Reporting
                 End If
             Next
 
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
         End Sub
 
         ''' <summary>
-        ''' Writes one row per stepwise step, from 1 to _sectionCount. _poissonDetails is read from
+        ''' Writes one row per stepwise step, from 1 to _sectionCount. _stepwiseDetails is read from
         ''' index 1.
         ''' </summary>
         Private Sub WritePoissonSections()
             ReportSettings.PageLayout.OutputWidth = 7 + _sectionCount
             _linesOnPage = 0
             ReportPrinter.AddSectionEntry(15, 15, _activeSections, _sections)
-            _headerType.FirstSectionTitle = 1
+            _document.FirstSectionTitle = 1
 
             For _rowIndex2 = 1 To _sectionCount
                 If _linesOnPage = 0 Then
-                    _headerType.TitleRuler = _rulers(1)
-                    ReportPrinter.WriteTitleBlock(_headerType)
+                    _document.TitleRuler = _rulers(1)
+                    ReportPrinter.WriteTitleBlock(_document)
                     ProgressReporter.DoEvents()
-                    ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _headerType)
-                    ReportPrinter.WriteBlankLine(_headerType)
-                    ReportPrinter.ApplyTabStops(_rulers(10), _headerType)
-                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _headerType)
-                    ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _headerType)
-                    ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                    ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                    ReportPrinter.ApplyFormatting(_document, 1, 1)
+                    ReportPrinter.WriteSectionTitle(StringTable.GetString(867185), 0, _document)
+                    ReportPrinter.WriteBlankLine(_document)
+                    ReportPrinter.ApplyTabStops(_rulers(10), _document)
+                    ReportPrinter.WriteRow("", 0, "", 0, StringTable.GetString(808561), 0, StringTable.GetString(808561), 0, StringTable.GetString(843027), 0, "", 0, StringTable.GetString(799489), 0, StringTable.GetString(799489), 0, _document)
+                    ReportPrinter.WriteRow(StringTable.GetString(803426), 0, StringTable.GetString(830424), 0, StringTable.GetString(951249), 0, StringTable.GetString(951260), 0, StringTable.GetString(843034), 0, StringTable.GetString(650404), 0, StringTable.GetString(830499), 0, StringTable.GetString(830514), 0, _document)
+                    ReportPrinter.ApplyFormatting(_document, 0, 0)
                 End If
 
                 _linesOnPage += 1
@@ -118,33 +118,33 @@ Namespace Reporting
                 ' Step 1 always gets the first label, whatever its Action is.
                 If _rowIndex2 = 1 Then
                     _rowValues(2) = StringTable.GetString(570593)
-                ElseIf _poissonDetails(_rowIndex2).Action = 1 Then
+                ElseIf _stepwiseDetails(_rowIndex2).Action = 1 Then
                     _rowValues(2) = StringTable.GetString(521946)
                 Else
                     _rowValues(2) = StringTable.GetString(951267)
                 End If
-                _rowValues(3) = _poissonDetails(_rowIndex2).NumTerms
-                _rowValues(4) = _poissonDetails(_rowIndex2).MX
-                _rowValues(5) = ValueFormatter.FormatValue(_poissonDetails(_rowIndex2).LogLike, _formatStrings(6))
+                _rowValues(3) = _stepwiseDetails(_rowIndex2).NumTerms
+                _rowValues(4) = _stepwiseDetails(_rowIndex2).MX
+                _rowValues(5) = ValueFormatter.FormatValue(_stepwiseDetails(_rowIndex2).LogLike, _formatStrings(6))
                 ' Same pseudo R-squared as the term table, with 0 whenever the step does not
                 ' improve on the null log-likelihood.
-                If _analysisData.NullLogLike < _poissonDetails(_rowIndex2).LogLike Then
-                    _rSquared = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _poissonDetails(_rowIndex2).LogLike))
+                If _analysisData.NullLogLike < _stepwiseDetails(_rowIndex2).LogLike Then
+                    _rSquared = 1.0 - Math.Exp(2.0 / (_analysisData.NumEvents + _analysisData.NumCensored) * (_analysisData.NullLogLike - _stepwiseDetails(_rowIndex2).LogLike))
                 Else
                     _rSquared = 0.0
                 End If
                 _rowValues(6) = ValueFormatter.FormatValue(_rSquared, _formatStrings(13))
                 ' Varin and VarOut index into Fit.Terms, and 0 means no term.
-                If _poissonDetails(_rowIndex2).Varin > 0 Then
-                    _rowValues(7) = _analysisData.Fit.Terms(_poissonDetails(_rowIndex2).Varin).NameCase
+                If _stepwiseDetails(_rowIndex2).Varin > 0 Then
+                    _rowValues(7) = _analysisData.Fit.Terms(_stepwiseDetails(_rowIndex2).Varin).NameCase
                 End If
                 ' A removed variable is shown only for steps whose Action is not 1. A zero index
                 ' means no variable.
-                If _poissonDetails(_rowIndex2).Action <> 1 AndAlso _poissonDetails(_rowIndex2).VarOut > 0 Then
-                    _rowValues(8) = _analysisData.Fit.Terms(_poissonDetails(_rowIndex2).VarOut).NameCase
+                If _stepwiseDetails(_rowIndex2).Action <> 1 AndAlso _stepwiseDetails(_rowIndex2).VarOut > 0 Then
+                    _rowValues(8) = _analysisData.Fit.Terms(_stepwiseDetails(_rowIndex2).VarOut).NameCase
                 End If
 
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), 0, _rowValues(6), _columnGap, _rowValues(7), 0, _rowValues(8), 0, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), 0, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), 0, _rowValues(6), _columnGap, _rowValues(7), 0, _rowValues(8), 0, _document)
 
                 ' The final step also resets the counter, so the count is 0 once the loop ends.
                 If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _rowIndex2 = _sectionCount Then
@@ -152,7 +152,7 @@ Namespace Reporting
                 End If
             Next
 
-            ReportPrinter.WriteSectionBreaks(_headerType)
+            ReportPrinter.WriteSectionBreaks(_document)
         End Sub
 
     End Class

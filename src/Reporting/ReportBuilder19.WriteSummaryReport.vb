@@ -13,21 +13,21 @@ Partial Friend NotInheritable Class ReportBuilder19
             _effectiveCount = _analysisData.NumData + _analysisData.SumZ / (_analysisData.NumZ * _analysisData.MeanZ) * _analysisData.NumZ
         End If
 
-        _headerType.FirstSectionTitle = 1
+        _document.FirstSectionTitle = 1
         For _rowIndex2 = 1 To _model.NumActiveXs
             If _linesOnPage = 0 Then
-                _headerType.TitleRuler = _rulers(1)
-                ReportPrinter.WriteTitleBlock(_headerType)
+                _document.TitleRuler = _rulers(1)
+                ReportPrinter.WriteTitleBlock(_document)
                 ProgressReporter.DoEvents()
-                ReportPrinter.ApplyTabStops(_rulers(1), _headerType)
-                ReportPrinter.ApplyFormatting(_headerType, 1, 1)
-                ReportPrinter.WriteSectionTitle(StringTable.GetString(609790), 0, _headerType)
-                ReportPrinter.WriteBlankLine(_headerType)
-                ReportPrinter.ApplyTabStops(_rulers(3), _headerType)
-                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(884549), 0, "", 0, "", 0, StringTable.GetString(50054), 0, _headerType)
-                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(824648), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(799954), 0, StringTable.GetString(824216), 0, _headerType)
-                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(960010), 0, StringTable.GetString(960031), 0, StringTable.GetString(204463), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, StringTable.GetString(650404), 0, _headerType)
-                ReportPrinter.ApplyFormatting(_headerType, 0, 0)
+                ReportPrinter.ApplyTabStops(_rulers(1), _document)
+                ReportPrinter.ApplyFormatting(_document, 1, 1)
+                ReportPrinter.WriteSectionTitle(StringTable.GetString(609790), 0, _document)
+                ReportPrinter.WriteBlankLine(_document)
+                ReportPrinter.ApplyTabStops(_rulers(3), _document)
+                ReportPrinter.WriteRow("", 0, StringTable.GetString(201726), 0, "", 0, StringTable.GetString(884549), 0, "", 0, "", 0, StringTable.GetString(50054), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(830266), 0, StringTable.GetString(821983), 0, StringTable.GetString(128886), 0, StringTable.GetString(824648), 0, "", 0, StringTable.GetString(960001), 0, StringTable.GetString(799954), 0, StringTable.GetString(824216), 0, _document)
+                ReportPrinter.WriteRow(StringTable.GetString(340341), 0, StringTable.GetString(949562), 0, StringTable.GetString(960010), 0, StringTable.GetString(960031), 0, StringTable.GetString(204463), 0, StringTable.GetString(797137), 0, StringTable.GetString(799963), 0, StringTable.GetString(650404), 0, _document)
+                ReportPrinter.ApplyFormatting(_document, 0, 0)
             End If
             _linesOnPage = _linesOnPage + 1
             ' Indices 1 to 8 hold the eight columns; index 0 is unused.
@@ -71,10 +71,10 @@ Partial Friend NotInheritable Class ReportBuilder19
             ' A label longer than MaxLabelLength gets a line of its own, and the values follow on
             ' the next row with an empty first cell.
             If Len(_rowValues(1)) > _analysisData.MaxLabelLength Then
-                ReportPrinter.WriteCells(_rowValues(1), 0, _headerType)
-                ReportPrinter.WriteRow("", 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                ReportPrinter.WriteCells(_rowValues(1), 0, _document)
+                ReportPrinter.WriteRow("", 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
             Else
-                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _headerType)
+                ReportPrinter.WriteRow(_rowValues(1), 0, _rowValues(2), _columnGap, _rowValues(3), _columnGap, _rowValues(4), _columnGap, _rowValues(5), _columnGap, _rowValues(6), _columnGap, _rowValues(7), _columnGap, _rowValues(8), _columnGap, _document)
             End If
 
             ' Resetting the counter makes the next row reprint the header block.
@@ -82,7 +82,7 @@ Partial Friend NotInheritable Class ReportBuilder19
                 _linesOnPage = 0
             End If
         Next
-        ReportPrinter.WriteSectionBreaks(_headerType)
+        ReportPrinter.WriteSectionBreaks(_document)
     End Sub
 End Class
 End Namespace

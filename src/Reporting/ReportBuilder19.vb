@@ -17,7 +17,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _analysisData As Cox.RegressionProject
 	Dim _columnIndex2 As Integer
 	Dim _censorCode As Integer
-	Dim _hazardRatio As Double
+	Dim _chiSquare As Double
 	Dim _pValue As Double
 	Dim _eventCount As Integer
 	''' <summary>
@@ -51,7 +51,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _strataIndices() As Integer
 	Dim _hazardValue As Double
 	Dim _catType As CategoryModels.MLCatType
-	Dim _headerType As ReportTypes.HeType
+	Dim _document As ReportTypes.HeType
 	Dim _rowIndex2 As Integer
 	Dim _cellHeight As Integer
 	Dim _isCensored As Integer
@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _logCap As Double
 	Dim _previousRSquared As Double
 	Dim _linesOnPage As Integer
-	Dim _meanResponse As Double
+	Dim _bestLogLikelihood As Double
 	Dim _blockEnd As Integer
 	Dim _maxVarNo As Integer
 	Dim _logCapacity As Integer
@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _fullModel As Cox.CoxModelType
 	Dim _reducedModel As Cox.CoxModelType
 	Dim _recordCount As Integer
-	Dim _covariateCount As Integer
+	Dim _stepIndex As Integer
 	Dim _baseOffset As Integer
 	Dim _formatCount As Integer
 	Dim _smoothingWindow As Integer
@@ -96,10 +96,10 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _formattedValues() As Object
 	Dim _labelValues() As Object
 	Dim _addedTerm As Integer
-	Dim _poissonDetails() As PoissonModels.PoisSSDetType
+	Dim _stepwiseDetails() As PoissonModels.PoisSSDetType
 	Dim _poissonRunCount As Integer
 	Dim _pValue2 As Double
-	Dim _poissonSummaries() As PoissonModels.PoisSSSumType
+	Dim _stepwiseSummaries() As PoissonModels.PoisSSSumType
 	Dim _rSquared As Double
 	Dim _exposureTimes() As Double
 	Dim _exposureCount As Integer
@@ -117,7 +117,7 @@ Partial Friend NotInheritable Class ReportBuilder19
 	Dim _scatterPlots() As ScatterPlots.ScatterPlotType
 	Dim _chartCaption As String
 	Dim _exportFormat As Integer
-	Dim _exportWidth As Integer
+	Dim _termTablesWanted As Integer
 	Dim _swapMade As Integer
 	Dim _replacementTerm As Integer
 	Dim _startTime As Double
