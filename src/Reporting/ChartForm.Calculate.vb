@@ -29,26 +29,26 @@ Namespace Reporting
                 If FilterEngine.IsRowAllowed(_rowNumber) Then
                     CellWriter.ReadRecord(_rowNumber, _format.MaxVar, _values, _rowValues, _missingCount)
 
-                    ' _columnIndex is a drop flag, where 0 keeps the row and 1 drops it. Each
+                    ' _rejectRow is a drop flag, where 0 keeps the row and 1 drops it. Each
                     ' later check can only set it to 1.
-                    _columnIndex = 0
+                    _rejectRow = 0
                     ' A missing frequency, or one below 1, drops the row. Fractional frequencies
                     ' of 1 or more are kept. With no frequency variable every row weighs 1.
                     If _format.FreqVar > 0 Then
                         If _values(_format.FreqVar).IsMissing Then
-                            _columnIndex = 1
+                            _rejectRow = 1
                         Else
                             _frequency = CDbl(_rowValues(_values(_format.FreqVar).VarNo))
                             If _frequency < 1 Then
-                                _columnIndex = 1
+                                _rejectRow = 1
                             End If
                         End If
                     Else
                         _frequency = 1
                     End If
 
-                    If _values(_format.GroupVar).IsMissing Or _columnIndex = 1 Then
-                        _columnIndex = 1
+                    If _values(_format.GroupVar).IsMissing Or _rejectRow = 1 Then
+                        _rejectRow = 1
                     Else
                         Dim groupVarNo As Integer = _values(_format.GroupVar).VarNo
                         ' The value is passed by reference through late binding. Copy-back stores
@@ -69,7 +69,7 @@ Namespace Reporting
                         End If
                     End If
 
-                    If _columnIndex = 0 Then
+                    If _rejectRow = 0 Then
                         ReDim _weights(_format.ResponseCount)
                         _missingResponseCount = 0
                         For _columnCount = 1 To _format.ResponseCount
@@ -82,23 +82,23 @@ Namespace Reporting
                         Next
                         ' A row with every response missing is always dropped.
                         If _missingResponseCount = _format.ResponseCount Then
-                            _columnIndex = 1
+                            _rejectRow = 1
                         End If
                         ' Without a stratum variable and with several responses, a row missing any
                         ' response is dropped, so only complete cases are kept. With strata,
                         ' partly missing rows are kept and each pair of variables only counts rows
                         ' where both are present.
                         If _format.BlockVar = 0 And _format.ResponseCount > 1 AndAlso _missingResponseCount > 0 Then
-                            _columnIndex = 1
+                            _rejectRow = 1
                         End If
                     End If
 
-                    If _columnIndex = 0 And _format.BlockVar > 0 Then
+                    If _rejectRow = 0 And _format.BlockVar > 0 Then
                         ' A blank stratum name drops the row. Names match case-insensitively, and
                         ' the first spelling seen becomes the stored name.
                         _blockName = Trim(CStr(_rowValues(_values(_format.BlockVar).VarNo)))
                         If Len(_blockName) = 0 Then
-                            _columnIndex = 1
+                            _rejectRow = 1
                         Else
                             _matchedBlock = 0
                             For _blockIndex = 1 To _format.BlockCount
@@ -118,7 +118,7 @@ Namespace Reporting
                         _blockName = ""
                     End If
 
-                    If _columnIndex = 0 Then
+                    If _rejectRow = 0 Then
                         _format.ObsCount = _format.ObsCount + 1
                         With _entries(_format.ObsCount)
                             ReDim .Values(_format.ResponseCount)
@@ -174,8 +174,8 @@ Namespace Reporting
             Next
 
             ReDim _seriesData(_format.BlockCount)
-            For _rowIndex = 1 To _format.BlockCount
-                With _seriesData(_rowIndex)
+            For _currentBlock = 1 To _format.BlockCount
+                With _seriesData(_currentBlock)
                     ReDim .UStat(_format.ResponseCount)
                     ReDim .Covariance(_format.ResponseCount, _format.ResponseCount)
                     ReDim .N0(_format.ResponseCount, _format.ResponseCount)
@@ -187,10 +187,10 @@ Namespace Reporting
                 End With
             Next
 
-            For _rowIndex = 1 To _format.BlockCount
-                ReDim _seriesData(_rowIndex).Responses(_format.ResponseCount)
+            For _currentBlock = 1 To _format.BlockCount
+                ReDim _seriesData(_currentBlock).Responses(_format.ResponseCount)
                 For _columnCount = 1 To _format.ResponseCount
-                    With _seriesData(_rowIndex).Responses(_columnCount)
+                    With _seriesData(_currentBlock).Responses(_columnCount)
                         ReDim .AllValues(_format.ObsCount)
                         ReDim .Values0(_format.ObsCount)
                         ReDim .Values1(_format.ObsCount)
@@ -204,8 +204,8 @@ Namespace Reporting
                             .Label = _format.ResponseVars(_columnCount).VarName
                             .ShortLabel = .Label
                         Else
-                            .Label = _format.ResponseVars(_columnCount).VarName & StringTable.GetString(926351) & _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_rowIndex)
-                            .ShortLabel = _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_rowIndex)
+                            .Label = _format.ResponseVars(_columnCount).VarName & StringTable.GetString(926351) & _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_currentBlock)
+                            .ShortLabel = _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_currentBlock)
                         End If
                     End With
                 Next
@@ -214,10 +214,10 @@ Namespace Reporting
             ' Per-response arrays hold only non-missing values. Because of this, Count, Count0 and
             ' Count1 can differ between responses in the same stratum.
             For _rowNumber = 1 To _format.ObsCount
-                _rowIndex = _entries(_rowNumber).BlockIndex
+                _currentBlock = _entries(_rowNumber).BlockIndex
                 For _columnCount = 1 To _format.ResponseCount
                     If _entries(_rowNumber).Values(_columnCount) <> -1.7E+308 Then
-                        With _seriesData(_rowIndex).Responses(_columnCount)
+                        With _seriesData(_currentBlock).Responses(_columnCount)
                             .Count = .Count + 1
                             .AllValues(.Count) = _entries(_rowNumber).Values(_columnCount)
                             .Groups(.Count) = _entries(_rowNumber).Group
@@ -236,9 +236,9 @@ Namespace Reporting
                 Next
             Next
 
-            For _rowIndex = 1 To _format.BlockCount
+            For _currentBlock = 1 To _format.BlockCount
                 For _columnCount = 1 To _format.ResponseCount
-                    With _seriesData(_rowIndex).Responses(_columnCount)
+                    With _seriesData(_currentBlock).Responses(_columnCount)
                         ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .TotalN, .Sorted, .SortedFreqs, .Descriptives)
                         ProgressReporter.TabulateValues(.Count0, .Values0, .Freqs0, .TotalN0, .Sorted0, .SortedFreqs0, .Descriptives0)
                         ProgressReporter.TabulateValues(.Count1, .Values1, .Freqs1, .TotalN1, .Sorted1, .SortedFreqs1, .Descriptives1)
@@ -268,19 +268,19 @@ Namespace Reporting
             ' N0 and N1 (i, j) are weighted group counts of rows where responses i and j are both
             ' present. Their diagonals are the per-variable group sizes used as divisors below.
             For _entryIndex = 1 To _format.ObsCount
-                _rowIndex = _entries(_entryIndex).BlockIndex
+                _currentBlock = _entries(_entryIndex).BlockIndex
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
                         If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
                             If _entries(_entryIndex).Group = 0 Then
-                                _seriesData(_rowIndex).N0(_rowResponse, _columnResponse) = _seriesData(_rowIndex).N0(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
+                                _seriesData(_currentBlock).N0(_rowResponse, _columnResponse) = _seriesData(_currentBlock).N0(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
                                 If _rowResponse <> _columnResponse Then
-                                    _seriesData(_rowIndex).N0(_columnResponse, _rowResponse) = _seriesData(_rowIndex).N0(_rowResponse, _columnResponse)
+                                    _seriesData(_currentBlock).N0(_columnResponse, _rowResponse) = _seriesData(_currentBlock).N0(_rowResponse, _columnResponse)
                                 End If
                             Else
-                                _seriesData(_rowIndex).N1(_rowResponse, _columnResponse) = _seriesData(_rowIndex).N1(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
+                                _seriesData(_currentBlock).N1(_rowResponse, _columnResponse) = _seriesData(_currentBlock).N1(_rowResponse, _columnResponse) + _entries(_entryIndex).Freq
                                 If _rowResponse <> _columnResponse Then
-                                    _seriesData(_rowIndex).N1(_columnResponse, _rowResponse) = _seriesData(_rowIndex).N1(_rowResponse, _columnResponse)
+                                    _seriesData(_currentBlock).N1(_columnResponse, _rowResponse) = _seriesData(_currentBlock).N1(_rowResponse, _columnResponse)
                                 End If
                             End If
                         End If
@@ -293,11 +293,11 @@ Namespace Reporting
                 ' pairing makes the cost grow with ObsCount squared.
                 If _entries(_entryIndex).Group = 1 Then
                     For _otherEntryIndex = 1 To _format.ObsCount
-                        If _entries(_otherEntryIndex).Group = 0 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
+                        If _entries(_otherEntryIndex).Group = 0 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
                                 _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
                                 If _comparison <> -1.7E+308 Then
-                                    _seriesData(_rowIndex).UStat(_columnCount) = _seriesData(_rowIndex).UStat(_columnCount) + _comparison * _entries(_entryIndex).Freq * _entries(_otherEntryIndex).Freq
+                                    _seriesData(_currentBlock).UStat(_columnCount) = _seriesData(_currentBlock).UStat(_columnCount) + _comparison * _entries(_entryIndex).Freq * _entries(_otherEntryIndex).Freq
                                 End If
                             Next
                         End If
@@ -308,9 +308,9 @@ Namespace Reporting
             ' Turns the pair-score sum into an average per weighted pair. For example, a sum of 12
             ' with N0 = 4 and N1 = 6 gives 12 / 4 / 6 = 0.5. If either group has no data for the
             ' variable in a stratum, UStat is 0.
-            For _rowIndex = 1 To _format.BlockCount
+            For _currentBlock = 1 To _format.BlockCount
                 For _columnCount = 1 To _format.ResponseCount
-                    With _seriesData(_rowIndex)
+                    With _seriesData(_currentBlock)
                         If .N0(_columnCount, _columnCount) > 0 And .N1(_columnCount, _columnCount) > 0 Then
                             .UStat(_columnCount) = .UStat(_columnCount) / .N0(_columnCount, _columnCount) / .N1(_columnCount, _columnCount)
                         Else
@@ -325,25 +325,25 @@ Namespace Reporting
             ' group-1 row is scored against group 0 and divided by N0. Argument order matches the
             ' U sum, so group 0 always comes first.
             For _entryIndex = 1 To _format.ObsCount
-                _rowIndex = _entries(_entryIndex).BlockIndex
+                _currentBlock = _entries(_entryIndex).BlockIndex
                 If _entries(_entryIndex).Group = 0 Then
                     For _otherEntryIndex = 1 To _format.ObsCount
-                        If _entries(_otherEntryIndex).Group = 1 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
+                        If _entries(_otherEntryIndex).Group = 1 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
                                 _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_entryIndex).Values(_columnCount), _entries(_otherEntryIndex).Values(_columnCount))
                                 If _comparison <> -1.7E+308 Then
-                                    _entries(_entryIndex).Placement0(_columnCount) = _entries(_entryIndex).Placement0(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_rowIndex).N1(_columnCount, _columnCount)
+                                    _entries(_entryIndex).Placement0(_columnCount) = _entries(_entryIndex).Placement0(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N1(_columnCount, _columnCount)
                                 End If
                             Next
                         End If
                     Next
                 Else
                     For _otherEntryIndex = 1 To _format.ObsCount
-                        If _entries(_otherEntryIndex).Group = 0 And _rowIndex = _entries(_otherEntryIndex).BlockIndex Then
+                        If _entries(_otherEntryIndex).Group = 0 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
                             For _columnCount = 1 To _format.ResponseCount
                                 _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
                                 If _comparison <> -1.7E+308 Then
-                                    _entries(_entryIndex).Placement1(_columnCount) = _entries(_entryIndex).Placement1(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_rowIndex).N0(_columnCount, _columnCount)
+                                    _entries(_entryIndex).Placement1(_columnCount) = _entries(_entryIndex).Placement1(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N0(_columnCount, _columnCount)
                                 End If
                             Next
                         End If
@@ -355,11 +355,11 @@ Namespace Reporting
             ' to means, and the third accumulates centred squares and cross-products. Only the
             ' upper triangle (i <= j) is built.
             For _entryIndex = 1 To _format.ObsCount
-                _rowIndex = _entries(_entryIndex).BlockIndex
+                _currentBlock = _entries(_entryIndex).BlockIndex
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
                         If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
-                            With _seriesData(_rowIndex)
+                            With _seriesData(_currentBlock)
                                 If _entries(_entryIndex).Group = 0 Then
                                     .Corr0(_rowResponse, _columnResponse).N = .Corr0(_rowResponse, _columnResponse).N + _entries(_entryIndex).Freq
                                     .Corr0(_rowResponse, _columnResponse).MeanX = .Corr0(_rowResponse, _columnResponse).MeanX + _entries(_entryIndex).Freq * _entries(_entryIndex).Values(_rowResponse)
@@ -375,16 +375,16 @@ Namespace Reporting
                 Next
             Next
 
-            For _rowIndex = 1 To _format.BlockCount
+            For _currentBlock = 1 To _format.BlockCount
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
-                        With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
+                        With _seriesData(_currentBlock).Corr0(_rowResponse, _columnResponse)
                             If .N > 0 Then
                                 .MeanX = .MeanX / .N
                                 .MeanY = .MeanY / .N
                             End If
                         End With
-                        With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
+                        With _seriesData(_currentBlock).Corr1(_rowResponse, _columnResponse)
                             If .N > 0 Then
                                 .MeanX = .MeanX / .N
                                 .MeanY = .MeanY / .N
@@ -396,12 +396,12 @@ Namespace Reporting
 
             ' Uses the means from the previous pass, so this loop must stay after it.
             For _entryIndex = 1 To _format.ObsCount
-                _rowIndex = _entries(_entryIndex).BlockIndex
+                _currentBlock = _entries(_entryIndex).BlockIndex
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
                         If Not (_entries(_entryIndex).Values(_rowResponse) = -1.7E+308) And Not (_entries(_entryIndex).Values(_columnResponse) = -1.7E+308) Then
                             If _entries(_entryIndex).Group = 0 Then
-                                With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
+                                With _seriesData(_currentBlock).Corr0(_rowResponse, _columnResponse)
                                     _xDeviation = _entries(_entryIndex).Values(_rowResponse) - .MeanX
                                     _yDeviation = _entries(_entryIndex).Values(_columnResponse) - .MeanY
                                     .SDX = .SDX + _xDeviation * _xDeviation * _entries(_entryIndex).Freq
@@ -409,7 +409,7 @@ Namespace Reporting
                                     .SXY = .SXY + _xDeviation * _yDeviation * _entries(_entryIndex).Freq
                                 End With
                             Else
-                                With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
+                                With _seriesData(_currentBlock).Corr1(_rowResponse, _columnResponse)
                                     _xDeviation = _entries(_entryIndex).Values(_rowResponse) - .MeanX
                                     _yDeviation = _entries(_entryIndex).Values(_columnResponse) - .MeanY
                                     .SDX = .SDX + _xDeviation * _xDeviation * _entries(_entryIndex).Freq
@@ -422,10 +422,10 @@ Namespace Reporting
                 Next
             Next
 
-            For _rowIndex = 1 To _format.BlockCount
+            For _currentBlock = 1 To _format.BlockCount
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
-                        With _seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse)
+                        With _seriesData(_currentBlock).Corr0(_rowResponse, _columnResponse)
                             ' r = SXY / sqrt(SDX * SDY), left at 0 when either sum of squares is
                             ' 0. For example, SDX = 4, SDY = 9 and SXY = 3 give r = 0.5. The sums
                             ' then become standard deviations with N - 1, but only when N > 1.
@@ -442,7 +442,7 @@ Namespace Reporting
                                 .SDY = Math.Sqrt(Math.Abs(.SDY / (.N - 1)))
                             End If
                         End With
-                        With _seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse)
+                        With _seriesData(_currentBlock).Corr1(_rowResponse, _columnResponse)
                             .r = Math.Sqrt(Math.Abs(.SDX * .SDY))
                             If .r > 0 Then
                                 .r = .SXY / .r
@@ -457,8 +457,8 @@ Namespace Reporting
                         ' The lower triangle is filled from the finished upper cell. Finishing the
                         ' upper cell first keeps both halves the same.
                         If _rowResponse <> _columnResponse Then
-                            _seriesData(_rowIndex).Corr0(_columnResponse, _rowResponse) = CType(_seriesData(_rowIndex).Corr0(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
-                            _seriesData(_rowIndex).Corr1(_columnResponse, _rowResponse) = CType(_seriesData(_rowIndex).Corr1(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
+                            _seriesData(_currentBlock).Corr0(_columnResponse, _rowResponse) = CType(_seriesData(_currentBlock).Corr0(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
+                            _seriesData(_currentBlock).Corr1(_columnResponse, _rowResponse) = CType(_seriesData(_currentBlock).Corr1(_rowResponse, _columnResponse).Clone(), SectionVariable.CorrType)
                         End If
                     Next
                 Next
@@ -467,10 +467,10 @@ Namespace Reporting
             ' Needs UStat already divided and every placement complete. Accumulates weighted
             ' cross-products of placement deviations from UStat, kept separately for each group.
             For _entryIndex = 1 To _format.ObsCount
-                _rowIndex = _entries(_entryIndex).BlockIndex
+                _currentBlock = _entries(_entryIndex).BlockIndex
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
-                        With _seriesData(_rowIndex)
+                        With _seriesData(_currentBlock)
                             If _entries(_entryIndex).Group = 0 Then
                                 .Var0(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) + (_entries(_entryIndex).Placement0(_rowResponse) - .UStat(_rowResponse)) * (_entries(_entryIndex).Placement0(_columnResponse) - .UStat(_columnResponse)) * _entries(_entryIndex).Freq
                             Else
@@ -485,10 +485,10 @@ Namespace Reporting
             ' the two group terms are added. For example, a sum of 6 with N0 = 4 gives 2 and then
             ' 0.5. A sum of 10 with N1 = 6 gives 2 and then 0.333, so Covariance is 0.833. When a
             ' group's N is 1 or less, its term is left out and its Var keeps the raw sum.
-            For _rowIndex = 1 To _format.BlockCount
+            For _currentBlock = 1 To _format.BlockCount
                 For _rowResponse = 1 To _format.ResponseCount
                     For _columnResponse = _rowResponse To _format.ResponseCount
-                        With _seriesData(_rowIndex)
+                        With _seriesData(_currentBlock)
                             If .N0(_rowResponse, _columnResponse) > 1 Then
                                 .Var0(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) / (.N0(_rowResponse, _columnResponse) - 1)
                                 .Covariance(_rowResponse, _columnResponse) = .Var0(_rowResponse, _columnResponse) / .N0(_rowResponse, _columnResponse)

@@ -96,8 +96,8 @@ Partial Friend NotInheritable Class ChartForm
     Private _seriesNames() As String
 
     'state variables
-    Private _rowIndex As Integer 'Main loop variable-i.e., current main section number
-    Private _columnIndex As Integer 'Current variable in the lstVar
+    Private _currentBlock As Integer 'Main loop variable-i.e., current main section number
+    Private _rejectRow As Integer 'Current variable in the lstVar
     Private _groupIndex As Integer 'Text list index
 
     Private _blockName As String 'Temporary storage
