@@ -315,9 +315,9 @@ Namespace Reporting
             _format.AllFactors(_format.FactorCount) = CType(_format.ResponseFactors(1).Clone(), Factors.FactorType)
             _format.ResponseName = _format.ResponseFactors(1).VarName
 
-            For _columnCount = 1 To _format.GroupCount
+            For _loopIndex = 1 To _format.GroupCount
                 _format.FactorCount = _format.FactorCount + 1
-                _format.AllFactors(_format.FactorCount) = CType(_format.GroupFactors(_columnCount).Clone(), Factors.FactorType)
+                _format.AllFactors(_format.FactorCount) = CType(_format.GroupFactors(_loopIndex).Clone(), Factors.FactorType)
             Next
 
             If _format.SecondCount > 0 Then
@@ -336,11 +336,11 @@ Namespace Reporting
             ReDim _seriesNames(_format.FactorCount)
             ReDim _values(_format.FactorCount)
             _maxVarNo = 0
-            For _columnCount = 1 To _format.FactorCount
-                _seriesNames(_columnCount) = ColumnWriter.FormatFactor(_format.AllFactors(_columnCount), _format.NameFormat, 0)
-                _values(_columnCount) = CType(_format.AllFactors(_columnCount).Var.Clone(), DataTypes.ValueType)
-                If _maxVarNo < _format.AllFactors(_columnCount).Var.VarNo Then
-                    _maxVarNo = _format.AllFactors(_columnCount).Var.VarNo
+            For _loopIndex = 1 To _format.FactorCount
+                _seriesNames(_loopIndex) = ColumnWriter.FormatFactor(_format.AllFactors(_loopIndex), _format.NameFormat, 0)
+                _values(_loopIndex) = CType(_format.AllFactors(_loopIndex).Var.Clone(), DataTypes.ValueType)
+                If _maxVarNo < _format.AllFactors(_loopIndex).Var.VarNo Then
+                    _maxVarNo = _format.AllFactors(_loopIndex).Var.VarNo
                 End If
             Next
 

@@ -10,8 +10,8 @@ Namespace Reporting
         Private Sub Calculate()
 
             ReDim _values(_format.MaxVar)
-            For _columnCount = 1 To _format.MaxVar
-                _values(_columnCount) = CType(_format.Data(_columnCount).Var.Clone(), DataTypes.ValueType)
+            For _loopIndex = 1 To _format.MaxVar
+                _values(_loopIndex) = CType(_format.Data(_loopIndex).Var.Clone(), DataTypes.ValueType)
             Next
 
             ' Sized for every row. Only the first ObsCount slots are filled because rows can be
@@ -72,13 +72,13 @@ Namespace Reporting
                     If _rejectRow = 0 Then
                         ReDim _weights(_format.ResponseCount)
                         _missingResponseCount = 0
-                        For _columnCount = 1 To _format.ResponseCount
-                            _labelCount = _format.FirstResponseVar + _columnCount - 1
+                        For _loopIndex = 1 To _format.ResponseCount
+                            _labelCount = _format.FirstResponseVar + _loopIndex - 1
                             ' -1.7E+308 marks a missing value throughout this routine.
                             If _rowValues(_values(_labelCount).VarNo) = -1.7E+308 Then
                                 _missingResponseCount = _missingResponseCount + 1
                             End If
-                            _weights(_columnCount) = CDbl(_rowValues(_values(_labelCount).VarNo))
+                            _weights(_loopIndex) = CDbl(_rowValues(_values(_labelCount).VarNo))
                         Next
                         ' A row with every response missing is always dropped.
                         If _missingResponseCount = _format.ResponseCount Then
@@ -127,8 +127,8 @@ Namespace Reporting
                             .BlockName = _blockName
                             .Freq = _frequency
                             .Group = _rowGroup
-                            For _columnCount = 1 To _format.ResponseCount
-                                .Values(_columnCount) = _weights(_columnCount)
+                            For _loopIndex = 1 To _format.ResponseCount
+                                .Values(_loopIndex) = _weights(_loopIndex)
                             Next
                         End With
                     End If
@@ -189,8 +189,8 @@ Namespace Reporting
 
             For _currentBlock = 1 To _format.BlockCount
                 ReDim _seriesData(_currentBlock).Responses(_format.ResponseCount)
-                For _columnCount = 1 To _format.ResponseCount
-                    With _seriesData(_currentBlock).Responses(_columnCount)
+                For _loopIndex = 1 To _format.ResponseCount
+                    With _seriesData(_currentBlock).Responses(_loopIndex)
                         ReDim .AllValues(_format.ObsCount)
                         ReDim .Values0(_format.ObsCount)
                         ReDim .Values1(_format.ObsCount)
@@ -201,10 +201,10 @@ Namespace Reporting
                         ' With a single stratum, labels are the plain variable names. Otherwise
                         ' the label also carries the stratum variable and the stratum name.
                         If _format.BlockCount <= 1 Then
-                            .Label = _format.ResponseVars(_columnCount).VarName
+                            .Label = _format.ResponseVars(_loopIndex).VarName
                             .ShortLabel = .Label
                         Else
-                            .Label = _format.ResponseVars(_columnCount).VarName & StringTable.GetString(926351) & _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_currentBlock)
+                            .Label = _format.ResponseVars(_loopIndex).VarName & StringTable.GetString(926351) & _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_currentBlock)
                             .ShortLabel = _format.BlockVars(1).VarName & StringTable.GetString(567839) & _format.BlockNames(_currentBlock)
                         End If
                     End With
@@ -215,20 +215,20 @@ Namespace Reporting
             ' Count1 can differ between responses in the same stratum.
             For _rowNumber = 1 To _format.ObsCount
                 _currentBlock = _entries(_rowNumber).BlockIndex
-                For _columnCount = 1 To _format.ResponseCount
-                    If _entries(_rowNumber).Values(_columnCount) <> -1.7E+308 Then
-                        With _seriesData(_currentBlock).Responses(_columnCount)
+                For _loopIndex = 1 To _format.ResponseCount
+                    If _entries(_rowNumber).Values(_loopIndex) <> -1.7E+308 Then
+                        With _seriesData(_currentBlock).Responses(_loopIndex)
                             .Count = .Count + 1
-                            .AllValues(.Count) = _entries(_rowNumber).Values(_columnCount)
+                            .AllValues(.Count) = _entries(_rowNumber).Values(_loopIndex)
                             .Groups(.Count) = _entries(_rowNumber).Group
                             .Freqs(.Count) = _entries(_rowNumber).Freq
                             If _entries(_rowNumber).Group = 0 Then
                                 .Count0 = .Count0 + 1
-                                .Values0(.Count0) = _entries(_rowNumber).Values(_columnCount)
+                                .Values0(.Count0) = _entries(_rowNumber).Values(_loopIndex)
                                 .Freqs0(.Count0) = _entries(_rowNumber).Freq
                             Else
                                 .Count1 = .Count1 + 1
-                                .Values1(.Count1) = _entries(_rowNumber).Values(_columnCount)
+                                .Values1(.Count1) = _entries(_rowNumber).Values(_loopIndex)
                                 .Freqs1(.Count1) = _entries(_rowNumber).Freq
                             End If
                         End With
@@ -237,8 +237,8 @@ Namespace Reporting
             Next
 
             For _currentBlock = 1 To _format.BlockCount
-                For _columnCount = 1 To _format.ResponseCount
-                    With _seriesData(_currentBlock).Responses(_columnCount)
+                For _loopIndex = 1 To _format.ResponseCount
+                    With _seriesData(_currentBlock).Responses(_loopIndex)
                         ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .TotalN, .Sorted, .SortedFreqs, .Descriptives)
                         ProgressReporter.TabulateValues(.Count0, .Values0, .Freqs0, .TotalN0, .Sorted0, .SortedFreqs0, .Descriptives0)
                         ProgressReporter.TabulateValues(.Count1, .Values1, .Freqs1, .TotalN1, .Sorted1, .SortedFreqs1, .Descriptives1)
@@ -294,10 +294,10 @@ Namespace Reporting
                 If _entries(_entryIndex).Group = 1 Then
                     For _otherEntryIndex = 1 To _format.ObsCount
                         If _entries(_otherEntryIndex).Group = 0 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
-                            For _columnCount = 1 To _format.ResponseCount
-                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
+                            For _loopIndex = 1 To _format.ResponseCount
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_loopIndex), _entries(_entryIndex).Values(_loopIndex))
                                 If _comparison <> -1.7E+308 Then
-                                    _seriesData(_currentBlock).UStat(_columnCount) = _seriesData(_currentBlock).UStat(_columnCount) + _comparison * _entries(_entryIndex).Freq * _entries(_otherEntryIndex).Freq
+                                    _seriesData(_currentBlock).UStat(_loopIndex) = _seriesData(_currentBlock).UStat(_loopIndex) + _comparison * _entries(_entryIndex).Freq * _entries(_otherEntryIndex).Freq
                                 End If
                             Next
                         End If
@@ -309,12 +309,12 @@ Namespace Reporting
             ' with N0 = 4 and N1 = 6 gives 12 / 4 / 6 = 0.5. If either group has no data for the
             ' variable in a stratum, UStat is 0.
             For _currentBlock = 1 To _format.BlockCount
-                For _columnCount = 1 To _format.ResponseCount
+                For _loopIndex = 1 To _format.ResponseCount
                     With _seriesData(_currentBlock)
-                        If .N0(_columnCount, _columnCount) > 0 And .N1(_columnCount, _columnCount) > 0 Then
-                            .UStat(_columnCount) = .UStat(_columnCount) / .N0(_columnCount, _columnCount) / .N1(_columnCount, _columnCount)
+                        If .N0(_loopIndex, _loopIndex) > 0 And .N1(_loopIndex, _loopIndex) > 0 Then
+                            .UStat(_loopIndex) = .UStat(_loopIndex) / .N0(_loopIndex, _loopIndex) / .N1(_loopIndex, _loopIndex)
                         Else
-                            .UStat(_columnCount) = 0
+                            .UStat(_loopIndex) = 0
                         End If
                     End With
                 Next
@@ -329,10 +329,10 @@ Namespace Reporting
                 If _entries(_entryIndex).Group = 0 Then
                     For _otherEntryIndex = 1 To _format.ObsCount
                         If _entries(_otherEntryIndex).Group = 1 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
-                            For _columnCount = 1 To _format.ResponseCount
-                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_entryIndex).Values(_columnCount), _entries(_otherEntryIndex).Values(_columnCount))
+                            For _loopIndex = 1 To _format.ResponseCount
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_entryIndex).Values(_loopIndex), _entries(_otherEntryIndex).Values(_loopIndex))
                                 If _comparison <> -1.7E+308 Then
-                                    _entries(_entryIndex).Placement0(_columnCount) = _entries(_entryIndex).Placement0(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N1(_columnCount, _columnCount)
+                                    _entries(_entryIndex).Placement0(_loopIndex) = _entries(_entryIndex).Placement0(_loopIndex) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N1(_loopIndex, _loopIndex)
                                 End If
                             Next
                         End If
@@ -340,10 +340,10 @@ Namespace Reporting
                 Else
                     For _otherEntryIndex = 1 To _format.ObsCount
                         If _entries(_otherEntryIndex).Group = 0 And _currentBlock = _entries(_otherEntryIndex).BlockIndex Then
-                            For _columnCount = 1 To _format.ResponseCount
-                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_columnCount), _entries(_entryIndex).Values(_columnCount))
+                            For _loopIndex = 1 To _format.ResponseCount
+                                _comparison = CrossProducts.ScoreDifference(_format.CompareMethod, _entries(_otherEntryIndex).Values(_loopIndex), _entries(_entryIndex).Values(_loopIndex))
                                 If _comparison <> -1.7E+308 Then
-                                    _entries(_entryIndex).Placement1(_columnCount) = _entries(_entryIndex).Placement1(_columnCount) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N0(_columnCount, _columnCount)
+                                    _entries(_entryIndex).Placement1(_loopIndex) = _entries(_entryIndex).Placement1(_loopIndex) + _comparison * _entries(_otherEntryIndex).Freq / _seriesData(_currentBlock).N0(_loopIndex, _loopIndex)
                                 End If
                             Next
                         End If

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class ChartForm
     Private _axisIndex As Integer
     Private _selectedIndex As Integer
     Private _maxVarNo As Integer
-    Private _columnCount As Integer
+    Private _loopIndex As Integer
     Private _sectionIndex As Integer
     Private _sectionCount As Integer
     Private _pageIndex As Integer

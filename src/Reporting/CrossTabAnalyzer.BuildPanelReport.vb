@@ -338,9 +338,9 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
         _lineStyle.AllFactors(_lineStyle.FactorCount) = CType(_lineStyle.XFactors(1).Clone(), Factors.FactorType)
         _lineStyle.XVarName = _lineStyle.XFactors(1).VarName
 
-        For _precision = 1 To _lineStyle.GroupCount
+        For _loopIndex = 1 To _lineStyle.GroupCount
             _lineStyle.FactorCount += 1
-            _lineStyle.AllFactors(_lineStyle.FactorCount) = CType(_lineStyle.GroupFactors(_precision).Clone(), Factors.FactorType)
+            _lineStyle.AllFactors(_lineStyle.FactorCount) = CType(_lineStyle.GroupFactors(_loopIndex).Clone(), Factors.FactorType)
         Next
         If _lineStyle.WeightCount > 0 Then
             _lineStyle.FactorCount += 1
@@ -357,11 +357,11 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
 
         'Set the maximum variable number to read.
         _maxVarNo = 0
-        For _precision = 1 To _lineStyle.FactorCount
-            _rowHeaders(_precision) = ColumnWriter.FormatFactor(_lineStyle.AllFactors(_precision), _lineStyle.Option14, 0)
-            _values(_precision) = CType(_lineStyle.AllFactors(_precision).Var.Clone(), DataTypes.ValueType)
-            If _maxVarNo < _lineStyle.AllFactors(_precision).Var.VarNo Then
-                _maxVarNo = _lineStyle.AllFactors(_precision).Var.VarNo
+        For _loopIndex = 1 To _lineStyle.FactorCount
+            _rowHeaders(_loopIndex) = ColumnWriter.FormatFactor(_lineStyle.AllFactors(_loopIndex), _lineStyle.Option14, 0)
+            _values(_loopIndex) = CType(_lineStyle.AllFactors(_loopIndex).Var.Clone(), DataTypes.ValueType)
+            If _maxVarNo < _lineStyle.AllFactors(_loopIndex).Var.VarNo Then
+                _maxVarNo = _lineStyle.AllFactors(_loopIndex).Var.VarNo
             End If
         Next
 

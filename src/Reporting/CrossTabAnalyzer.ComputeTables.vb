@@ -14,8 +14,8 @@ Namespace Reporting
             ' Works on clones of the variable definitions; ReadRecord refills _values for every
             ' row instead of the entries held in _lineStyle.Variables. Arrays here and below are
             ' 1-based, and index 0 is never used.
-            For _precision = 1 To _lineStyle.VarCount
-                _values(_precision) = CType(_lineStyle.Variables(_precision).Var.Clone(), DataTypes.ValueType)
+            For _loopIndex = 1 To _lineStyle.VarCount
+                _values(_loopIndex) = CType(_lineStyle.Variables(_loopIndex).Var.Clone(), DataTypes.ValueType)
             Next
 
             ' Sized for every row, but only entries 1 to ValidRowCount are filled, and only rows
@@ -87,14 +87,14 @@ Namespace Reporting
                         ' _responseValues holds this row's response values, not frequencies.
                         ReDim _responseValues(_lineStyle.ResponseCount)
                         _missingResponseCount = 0
-                        For _precision = 1 To _lineStyle.ResponseCount
-                            _responseColumn = _lineStyle.FirstResponse + _precision - 1
+                        For _loopIndex = 1 To _lineStyle.ResponseCount
+                            _responseColumn = _lineStyle.FirstResponse + _loopIndex - 1
                             ' Counts the responses equal to -1.7E+308. If all of them match, the
                             ' row is rejected.
                             If _cachedObjects(_values(_responseColumn).VarNo) = -1.7E+308 Then
                                 _missingResponseCount = _missingResponseCount + 1
                             End If
-                            _responseValues(_precision) = CDbl(_cachedObjects(_values(_responseColumn).VarNo))
+                            _responseValues(_loopIndex) = CDbl(_cachedObjects(_values(_responseColumn).VarNo))
                         Next
                         If _missingResponseCount = _lineStyle.ResponseCount Then
                             _rejectRow = 1
@@ -148,8 +148,8 @@ Namespace Reporting
                             .Label = _breakLabel
                             .Frequency = _frequency
                             .Group = _rowGroup
-                            For _precision = 1 To _lineStyle.ResponseCount
-                                .Values(_precision) = _responseValues(_precision)
+                            For _loopIndex = 1 To _lineStyle.ResponseCount
+                                .Values(_loopIndex) = _responseValues(_loopIndex)
                             Next
                         End With
                     End If
@@ -214,8 +214,8 @@ Namespace Reporting
 
             For _groupIndex = 1 To _lineStyle.GroupCount
                 _rulerItems(_groupIndex).Records = New SectionVariable.CellRecord(_lineStyle.ResponseCount) {}
-                For _precision = 1 To _lineStyle.ResponseCount
-                    With _rulerItems(_groupIndex).Records(_precision)
+                For _loopIndex = 1 To _lineStyle.ResponseCount
+                    With _rulerItems(_groupIndex).Records(_loopIndex)
                         ' Sized by ValidRowCount so that even a group holding every row fits.
                         .AllValues = New Double(_lineStyle.ValidRowCount) {}
                         .ValuesX = New Double(_lineStyle.ValidRowCount) {}
@@ -225,12 +225,12 @@ Namespace Reporting
                         .FreqsX = New Double(_lineStyle.ValidRowCount) {}
                         .FreqsY = New Double(_lineStyle.ValidRowCount) {}
                         If _lineStyle.GroupCount <= 1 Then
-                            .Title = _lineStyle.Responses(_precision).VarName
+                            .Title = _lineStyle.Responses(_loopIndex).VarName
                             .ShortTitle = .Title
                         Else
                             ' With several groups, titles carry the break variable name and the
                             ' group label to tell the groups apart.
-                            .Title = _lineStyle.Responses(_precision).VarName & StringTable.GetString(926351) & _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_groupIndex)
+                            .Title = _lineStyle.Responses(_loopIndex).VarName & StringTable.GetString(926351) & _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_groupIndex)
                             .ShortTitle = _lineStyle.BreakVars(1).VarName & StringTable.GetString(567839) & _lineStyle.GroupLabels(_groupIndex)
                         End If
                     End With
@@ -240,22 +240,22 @@ Namespace Reporting
             REM * Distribute the values into the groups *
             For _rowIndex = 1 To _lineStyle.ValidRowCount
                 _groupIndex = _cellItems(_rowIndex).GroupIndex
-                For _precision = 1 To _lineStyle.ResponseCount
+                For _loopIndex = 1 To _lineStyle.ResponseCount
                     ' Values equal to -1.7E+308 are skipped for that response only, so Count,
                     ' CountX and CountY can differ between responses of the same group.
-                    If _cellItems(_rowIndex).Values(_precision) <> -1.7E+308 Then
-                        With _rulerItems(_groupIndex).Records(_precision)
+                    If _cellItems(_rowIndex).Values(_loopIndex) <> -1.7E+308 Then
+                        With _rulerItems(_groupIndex).Records(_loopIndex)
                             .Count = .Count + 1
-                            .AllValues(.Count) = _cellItems(_rowIndex).Values(_precision)
+                            .AllValues(.Count) = _cellItems(_rowIndex).Values(_loopIndex)
                             .Groups(.Count) = _cellItems(_rowIndex).Group
                             .Freqs(.Count) = _cellItems(_rowIndex).Frequency
                             If _cellItems(_rowIndex).Group = 0 Then
                                 .CountX = .CountX + 1
-                                .ValuesX(.CountX) = _cellItems(_rowIndex).Values(_precision)
+                                .ValuesX(.CountX) = _cellItems(_rowIndex).Values(_loopIndex)
                                 .FreqsX(.CountX) = _cellItems(_rowIndex).Frequency
                             Else
                                 .CountY = .CountY + 1
-                                .ValuesY(.CountY) = _cellItems(_rowIndex).Values(_precision)
+                                .ValuesY(.CountY) = _cellItems(_rowIndex).Values(_loopIndex)
                                 .FreqsY(.CountY) = _cellItems(_rowIndex).Frequency
                             End If
                         End With
@@ -265,8 +265,8 @@ Namespace Reporting
 
             REM * Summaries, means and standard deviations *
             For _groupIndex = 1 To _lineStyle.GroupCount
-                For _precision = 1 To _lineStyle.ResponseCount
-                    With _rulerItems(_groupIndex).Records(_precision)
+                For _loopIndex = 1 To _lineStyle.ResponseCount
+                    With _rulerItems(_groupIndex).Records(_loopIndex)
                         ' Each summary also yields the sorted values and frequencies that the
                         ' moment calls below read, so it must run first.
                         ProgressReporter.TabulateValues(.Count, .AllValues, .Freqs, .AllSortedCount, .AllSortedValues, .AllSortedFreqs, .AllSummary)
@@ -327,11 +327,11 @@ Namespace Reporting
                 If _cellItems(_itemIndex).Group = 1 Then
                     For _otherItemIndex = 1 To _lineStyle.ValidRowCount
                         If _cellItems(_otherItemIndex).Group = 0 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
-                            For _precision = 1 To _lineStyle.ResponseCount
-                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_precision), _cellItems(_itemIndex).Values(_precision))
+                            For _loopIndex = 1 To _lineStyle.ResponseCount
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_loopIndex), _cellItems(_itemIndex).Values(_loopIndex))
                                 ' Comparisons that return -1.7E+308 add nothing.
                                 If _comparison <> -1.7E+308 Then
-                                    _rulerItems(_groupIndex).Theta(_precision) = _rulerItems(_groupIndex).Theta(_precision) + _comparison * _cellItems(_itemIndex).Frequency * _cellItems(_otherItemIndex).Frequency
+                                    _rulerItems(_groupIndex).Theta(_loopIndex) = _rulerItems(_groupIndex).Theta(_loopIndex) + _comparison * _cellItems(_itemIndex).Frequency * _cellItems(_otherItemIndex).Frequency
                                 End If
                             Next
                         End If
@@ -340,16 +340,16 @@ Namespace Reporting
             Next
 
             For _groupIndex = 1 To _lineStyle.GroupCount
-                For _precision = 1 To _lineStyle.ResponseCount
+                For _loopIndex = 1 To _lineStyle.ResponseCount
                     With _rulerItems(_groupIndex)
-                        If .WeightX(_precision, _precision) > 0 And .WeightY(_precision, _precision) > 0 Then
+                        If .WeightX(_loopIndex, _loopIndex) > 0 And .WeightY(_loopIndex, _loopIndex) > 0 Then
                             ' Theta becomes the weighted mean comparison over all X-Y pairs. For
                             ' example, two X rows of frequency 1 and one Y row of frequency 2 with
                             ' results 1 and 0 give (1*2*1 + 0) / 2 / 2 = 0.5. If either side has
                             ' no weight for the response, Theta is 0.
-                            .Theta(_precision) = .Theta(_precision) / .WeightX(_precision, _precision) / .WeightY(_precision, _precision)
+                            .Theta(_loopIndex) = .Theta(_loopIndex) / .WeightX(_loopIndex, _loopIndex) / .WeightY(_loopIndex, _loopIndex)
                         Else
-                            .Theta(_precision) = 0
+                            .Theta(_loopIndex) = 0
                         End If
                     End With
                 Next
@@ -364,10 +364,10 @@ Namespace Reporting
                 If _cellItems(_itemIndex).Group = 0 Then
                     For _otherItemIndex = 1 To _lineStyle.ValidRowCount
                         If _cellItems(_otherItemIndex).Group = 1 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
-                            For _precision = 1 To _lineStyle.ResponseCount
-                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_itemIndex).Values(_precision), _cellItems(_otherItemIndex).Values(_precision))
+                            For _loopIndex = 1 To _lineStyle.ResponseCount
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_itemIndex).Values(_loopIndex), _cellItems(_otherItemIndex).Values(_loopIndex))
                                 If _comparison <> -1.7E+308 Then
-                                    _cellItems(_itemIndex).PlacementX(_precision) = _cellItems(_itemIndex).PlacementX(_precision) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightY(_precision, _precision)
+                                    _cellItems(_itemIndex).PlacementX(_loopIndex) = _cellItems(_itemIndex).PlacementX(_loopIndex) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightY(_loopIndex, _loopIndex)
                                 End If
                             Next
                         End If
@@ -375,10 +375,10 @@ Namespace Reporting
                 Else
                     For _otherItemIndex = 1 To _lineStyle.ValidRowCount
                         If _cellItems(_otherItemIndex).Group = 0 And _groupIndex = _cellItems(_otherItemIndex).GroupIndex Then
-                            For _precision = 1 To _lineStyle.ResponseCount
-                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_precision), _cellItems(_itemIndex).Values(_precision))
+                            For _loopIndex = 1 To _lineStyle.ResponseCount
+                                _comparison = CrossProducts.CompareValues(_lineStyle.DifferenceType, _cellItems(_otherItemIndex).Values(_loopIndex), _cellItems(_itemIndex).Values(_loopIndex))
                                 If _comparison <> -1.7E+308 Then
-                                    _cellItems(_itemIndex).PlacementY(_precision) = _cellItems(_itemIndex).PlacementY(_precision) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightX(_precision, _precision)
+                                    _cellItems(_itemIndex).PlacementY(_loopIndex) = _cellItems(_itemIndex).PlacementY(_loopIndex) + _comparison * _cellItems(_otherItemIndex).Frequency / _rulerItems(_groupIndex).WeightX(_loopIndex, _loopIndex)
                                 End If
                             Next
                         End If

@@ -24,7 +24,7 @@ Partial Friend NotInheritable Class CrossTabAnalyzer
     Private _markerStyle As Integer
     Private _pictureCount As Integer
     Private _maxVarNo As Integer
-    Private _precision As Integer
+    Private _loopIndex As Integer
     Private _chosenSectionCount As Integer
     Private _selectedSection As Integer
     Private _zoomLevel As Integer
