@@ -296,62 +296,62 @@ Namespace Reporting
             ReDim _observations(_dataSet.Nobs)
             'Computation of Frequency Count Section
             _columnWidth = 0
-            _skewness = 0
+            _patternWeight = 0
 
             Do
                 _columnWidth = _columnWidth + 1
                 _obsIndex = _rankOrder(_columnWidth)
-                _skewness = _primaryObservations(_obsIndex).Weight
-                _printCopies = _columnWidth
+                _patternWeight = _primaryObservations(_obsIndex).Weight
+                _runEnd = _columnWidth
 
                 ' This finds the run of ranked rows that share the current key and sums their
                 ' weights.
-                For _decimalPlaces = _columnWidth + 1 To _dataSet.Nobs
-                    _plottedCount = _rankOrder(_decimalPlaces)
-                    If _quantiles(_obsIndex) <> _quantiles(_plottedCount) Then Exit For
+                For _runIndex = _columnWidth + 1 To _dataSet.Nobs
+                    _runObs = _rankOrder(_runIndex)
+                    If _quantiles(_obsIndex) <> _quantiles(_runObs) Then Exit For
 
                     'sum case frequencies
-                    _skewness = _skewness + _primaryObservations(_plottedCount).Weight
+                    _patternWeight = _patternWeight + _primaryObservations(_runObs).Weight
                     'get current stop case
-                    _printCopies = _decimalPlaces
-                Next _decimalPlaces
+                    _runEnd = _runIndex
+                Next _runIndex
 
                 'Shift cases if necessary
-                If _printCopies > _columnWidth Then
-                    _iterationLimit = _printCopies - _columnWidth + 1
-                    ReDim groupKeys(_iterationLimit)
-                    ReDim groupOrder(_iterationLimit)
+                If _runEnd > _columnWidth Then
+                    _runLength = _runEnd - _columnWidth + 1
+                    ReDim groupKeys(_runLength)
+                    ReDim groupOrder(_runLength)
 
-                    For _rowHeight = 1 To _iterationLimit
+                    For _rowHeight = 1 To _runLength
                         ' Within a run, the rows are ordered by outcome level, so rows that share
                         ' both a pattern and an outcome become adjacent for the merge below.
                         groupKeys(_rowHeight) = _primaryObservations(_rankOrder(_rowHeight + _columnWidth - 1)).CI(0)
                     Next _rowHeight
 
-                    Call ArraySorter.SortIndices(0, _iterationLimit, groupKeys, groupOrder)
+                    Call ArraySorter.SortIndices(0, _runLength, groupKeys, groupOrder)
 
                     ' groupKeys is reused to hold a copy of the run's rank entries, so the
                     ' permutation reads from the copy and not from the slots it overwrites.
-                    For _rowHeight = _columnWidth To _printCopies
+                    For _rowHeight = _columnWidth To _runEnd
                         groupKeys(_rowHeight - _columnWidth + 1) = _rankOrder(_rowHeight)
                     Next _rowHeight
 
-                    For _rowHeight = _columnWidth To _printCopies
-                        _topMargin = _rowHeight - _columnWidth + 1
-                        _rankOrder(_rowHeight) = groupKeys(groupOrder(_topMargin))
+                    For _rowHeight = _columnWidth To _runEnd
+                        _runPosition = _rowHeight - _columnWidth + 1
+                        _rankOrder(_rowHeight) = groupKeys(groupOrder(_runPosition))
                     Next _rowHeight
                 End If
 
                 'Assign frequency counts for current cases
-                For _decimalPlaces = _columnWidth To _printCopies
-                    _plottedCount = _rankOrder(_decimalPlaces)
+                For _runIndex = _columnWidth To _runEnd
+                    _runObs = _rankOrder(_runIndex)
                     ' Mj is the total weight of the covariate pattern across all outcome levels.
                     ' Every row in the run gets the same value.
-                    _primaryObservations(_plottedCount).Mj = _skewness
-                Next _decimalPlaces
+                    _primaryObservations(_runObs).Mj = _patternWeight
+                Next _runIndex
 
-                _skewness = 0
-                _columnWidth = _printCopies
+                _patternWeight = 0
+                _columnWidth = _runEnd
             Loop While _columnWidth < _dataSet.Nobs
 
             'reorder cases based on rank vector
@@ -361,53 +361,53 @@ Namespace Reporting
             ' above.
             For _columnWidth = 1 To _dataSet.Nobs
 
-                _plottedCount = _rankOrder(_columnWidth)
+                _runObs = _rankOrder(_columnWidth)
 
                 If _columnWidth = 1 Then
                     _obsIndex = 1
-                    _observations(_obsIndex) = _primaryObservations(_plottedCount)
+                    _observations(_obsIndex) = _primaryObservations(_runObs)
                     With _observations(_obsIndex)
                         .Nrows = 1
                         ReDim .Rows(.Nrows)
                         ReDim .Weights(.Nrows)
                         ReDim .Vld(.Nrows)
-                        .Rows(.Nrows) = _primaryObservations(_plottedCount).Row
-                        .Weights(.Nrows) = _primaryObservations(_plottedCount).Weight
-                        .Vld(.Nrows) = _primaryObservations(_plottedCount).Validate
-                        .Mj = _primaryObservations(_plottedCount).Mj
+                        .Rows(.Nrows) = _primaryObservations(_runObs).Row
+                        .Weights(.Nrows) = _primaryObservations(_runObs).Weight
+                        .Vld(.Nrows) = _primaryObservations(_runObs).Validate
+                        .Mj = _primaryObservations(_runObs).Mj
                     End With
-                    _endColumn = _plottedCount
-                ElseIf _quantiles(_plottedCount) = _quantiles(_endColumn) And _primaryObservations(_plottedCount).CI(0) = _primaryObservations(_endColumn).CI(0) Then
+                    _endColumn = _runObs
+                ElseIf _quantiles(_runObs) = _quantiles(_endColumn) And _primaryObservations(_runObs).CI(0) = _primaryObservations(_endColumn).CI(0) Then
                     'If case vector same as previous case vector
                     'increment cases and frequency
                     With _observations(_obsIndex)
                         ' The first row's weight was copied with the record, so the sum starts
                         ' from it.
-                        .Weight = .Weight + _primaryObservations(_plottedCount).Weight
+                        .Weight = .Weight + _primaryObservations(_runObs).Weight
                         .Nrows = .Nrows + 1
                         ReDim Preserve .Rows(.Nrows)
                         ReDim Preserve .Weights(.Nrows)
                         ReDim Preserve .Vld(.Nrows)
-                        .Rows(.Nrows) = _primaryObservations(_plottedCount).Row
-                        .Weights(.Nrows) = _primaryObservations(_plottedCount).Weight
-                        .Vld(.Nrows) = _primaryObservations(_plottedCount).Validate
-                        .Mj = _primaryObservations(_plottedCount).Mj
+                        .Rows(.Nrows) = _primaryObservations(_runObs).Row
+                        .Weights(.Nrows) = _primaryObservations(_runObs).Weight
+                        .Vld(.Nrows) = _primaryObservations(_runObs).Validate
+                        .Mj = _primaryObservations(_runObs).Mj
                     End With
                 Else
                     'Else case vector not same as previous case vector
                     _obsIndex = _obsIndex + 1
-                    _observations(_obsIndex) = _primaryObservations(_plottedCount)
+                    _observations(_obsIndex) = _primaryObservations(_runObs)
                     With _observations(_obsIndex)
                         .Nrows = 1
                         ReDim .Rows(.Nrows)
                         ReDim .Weights(.Nrows)
                         ReDim .Vld(.Nrows)
-                        .Rows(.Nrows) = _primaryObservations(_plottedCount).Row
-                        .Weights(.Nrows) = _primaryObservations(_plottedCount).Weight
-                        .Vld(.Nrows) = _primaryObservations(_plottedCount).Validate
-                        .Mj = _primaryObservations(_plottedCount).Mj
+                        .Rows(.Nrows) = _primaryObservations(_runObs).Row
+                        .Weights(.Nrows) = _primaryObservations(_runObs).Weight
+                        .Vld(.Nrows) = _primaryObservations(_runObs).Validate
+                        .Mj = _primaryObservations(_runObs).Mj
                     End With
-                    _endColumn = _plottedCount
+                    _endColumn = _runObs
                 End If
 
             Next _columnWidth

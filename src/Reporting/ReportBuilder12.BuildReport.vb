@@ -83,10 +83,10 @@ Namespace Reporting
                     _rawWeights(2) = StringTable.GetString(804620)
                     _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     ' Starting at 2 puts the first category in column 3. With an upper bound of 7,
-                    ' _burnInCount.._zoomLevel may span at most five values. For example, 1..5
+                    ' _firstBlockGroup.._lastBlockGroup may span at most five values. For example, 1..5
                     ' fills columns 3..7, while a sixth value would index 8 and throw.
                     _replicateCount = 2
-                    For _rowCount = _burnInCount To _zoomLevel
+                    For _rowCount = _firstBlockGroup To _lastBlockGroup
                         _replicateCount = _replicateCount + 1
                         _rawNotes(_replicateCount) = ""
                         ' This test is what separates models 4–6 from 14–16 within the shared
@@ -132,10 +132,10 @@ Namespace Reporting
                     _rawWeights(2) = StringTable.GetString(804620)
                     _rawCodes(2) = _dataSet.ReportData.VLab(_dataSet.ResponseIndex)
                     ' Starting at 1 and stepping by 2 puts items in columns 3, 5 and 7. With an
-                    ' upper bound of 8, the range _blockSize.._seriesCount may hold at most three
+                    ' upper bound of 8, the range _firstBlockX.._lastBlockX may hold at most three
                     ' values, because a fourth would index 9 and raise IndexOutOfRangeException.
                     _replicateCount = 1
-                    For _rowCount = _blockSize To _seriesCount
+                    For _rowCount = _firstBlockX To _lastBlockX
                         _replicateCount = _replicateCount + 2
                         _rawNotes(_replicateCount) = ""
                         _rawLabels(_replicateCount) = ""

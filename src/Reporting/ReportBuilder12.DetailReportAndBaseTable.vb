@@ -5,21 +5,21 @@ Namespace Reporting
 
 
         ''' <summary>
-        ''' Prints one row per entry of _detailTerms, indices 1 through _plotWidth, and repeats the
+        ''' Prints one row per entry of _detailTerms, indices 1 through _detailTermCount, and repeats the
         ''' column headings at the top of each page.
         ''' </summary>
         Private Sub WriteDetailReport()
 
-            ' The output width grows with the row count, for example 7 + 25 = 32 when _plotWidth
+            ' The output width grows with the row count, for example 7 + 25 = 32 when _detailTermCount
             ' is 25.
-            ReportSettings.PageLayout.OutputWidth = 7 + _plotWidth
+            ReportSettings.PageLayout.OutputWidth = 7 + _detailTermCount
 
             _linesOnPage = 0
 
             Call ReportPrinter.AddSectionEntry(40, 40, _sectionCount, _sectionList)
 
             _report.FirstSectionTitle = 1
-            For _precisionDigits = 1 To _plotWidth
+            For _precisionDigits = 1 To _detailTermCount
                 ' A zero line count marks a new page, so the title block and both heading rows
                 ' print again before the next row.
                 If _linesOnPage = 0 Then
@@ -65,7 +65,7 @@ Namespace Reporting
 
                 ' The blank line and counter reset also run after the final row, which closes the
                 ' table the same way as a full page.
-                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _precisionDigits = _plotWidth Then
+                If _linesOnPage = ReportSettings.PageLayout.PageLimit Or _precisionDigits = _detailTermCount Then
                     _linesOnPage = 0
                     Call ReportPrinter.WriteBlankLine(_report)
                 End If

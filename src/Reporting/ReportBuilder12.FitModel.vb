@@ -76,7 +76,7 @@ Namespace Reporting
                 End If
                 ' The step log starts with 100 entries and grows by 50 whenever it fills.
                 _categoryCount = 100
-                _plotWidth = 0
+                _detailTermCount = 0
                 _detailTerms = New PoissonModels.PoisSSDetType(_categoryCount) {}
                 ' Summaries are indexed by step number, from 1 to MaxTerms.
                 _poissonSummaries = New PoissonModels.PoisSSSumType(_dataSet.MaxTerms + 1) {}
@@ -123,13 +123,13 @@ Namespace Reporting
                             LogLinearModelHelpers.FitModel(_observations, _dataSet, _secondarySubModel, _panelForm)
                             ' The intercept-only model is logged once, at the first candidate
                             ' tried, using the null log-likelihood.
-                            If _dataSet.ReportData.Intercept = 1 AndAlso _plotWidth = 0 Then
-                                _plotWidth = 1
-                                _detailTerms(_plotWidth).Action = 1
-                                _detailTerms(_plotWidth).Varin = 1
-                                _detailTerms(_plotWidth).LogLike = _dataSet.LogLikeNull
-                                _detailTerms(_plotWidth).MX = 1
-                                _detailTerms(_plotWidth).NumTerms = 1
+                            If _dataSet.ReportData.Intercept = 1 AndAlso _detailTermCount = 0 Then
+                                _detailTermCount = 1
+                                _detailTerms(_detailTermCount).Action = 1
+                                _detailTerms(_detailTermCount).Varin = 1
+                                _detailTerms(_detailTermCount).LogLike = _dataSet.LogLikeNull
+                                _detailTerms(_detailTermCount).MX = 1
+                                _detailTerms(_detailTermCount).NumTerms = 1
                                 _poissonSummaries(1).LogLike = _dataSet.LogLikeNull
                                 _poissonSummaries(1).NumTerms = 1
                                 _poissonSummaries(1).NumXs = 1
@@ -152,16 +152,16 @@ Namespace Reporting
                         Exit For
                     End If
 
-                    _plotWidth = _plotWidth + 1
-                    If _plotWidth > _categoryCount Then
+                    _detailTermCount = _detailTermCount + 1
+                    If _detailTermCount > _categoryCount Then
                         _categoryCount = _categoryCount + 50
                         ReDim Preserve _detailTerms(_categoryCount)
                     End If
-                    _detailTerms(_plotWidth).Action = 1
-                    _detailTerms(_plotWidth).Varin = _sampleSize
-                    _detailTerms(_plotWidth).LogLike = _minValue
-                    _detailTerms(_plotWidth).MX = _tertiarySubModel.NumActiveXs
-                    _detailTerms(_plotWidth).NumTerms = _repeatCount
+                    _detailTerms(_detailTermCount).Action = 1
+                    _detailTerms(_detailTermCount).Varin = _sampleSize
+                    _detailTerms(_detailTermCount).LogLike = _minValue
+                    _detailTerms(_detailTermCount).MX = _tertiarySubModel.NumActiveXs
+                    _detailTerms(_detailTermCount).NumTerms = _repeatCount
                     _dataSet.ActiveTerms(_sampleSize) = 1
                     _secondarySubModel = CType(_tertiarySubModel.Clone(), ModelTypes.MLSubModelType)
 
@@ -173,14 +173,14 @@ Namespace Reporting
                         ' the best log-likelihood, so no model can recur and the loop ends.
                         Do
                             _lagCount = 0
-                            For _legendPosition = _dataSet.ReportData.Intercept + 1 To _dataSet.ReportData.NumTerms
-                                If LogLinearModelHelpers.IsTermSplittable(_legendPosition, _dataSet.Hierarchy, _dataSet.ReportData, _dataSet.ActiveTerms) = 1 Then
+                            For _candidateTerm = _dataSet.ReportData.Intercept + 1 To _dataSet.ReportData.NumTerms
+                                If LogLinearModelHelpers.IsTermSplittable(_candidateTerm, _dataSet.Hierarchy, _dataSet.ReportData, _dataSet.ActiveTerms) = 1 Then
                                     _seedOffset = 0
                                     ' The term is dropped before the hierarchy checks below, so
                                     ' those checks see the reduced set.
-                                    _dataSet.ActiveTerms(_legendPosition) = 0
+                                    _dataSet.ActiveTerms(_candidateTerm) = 0
                                     For _poissonCount = _dataSet.ReportData.Intercept + 1 To _dataSet.ReportData.NumTerms
-                                        If LogLinearModelHelpers.IsTermReadyToAdd(_poissonCount, _dataSet.Hierarchy, _dataSet.ReportData, _dataSet.ActiveTerms) = 1 And Not (_poissonCount = _legendPosition) Then
+                                        If LogLinearModelHelpers.IsTermReadyToAdd(_poissonCount, _dataSet.Hierarchy, _dataSet.ReportData, _dataSet.ActiveTerms) = 1 And Not (_poissonCount = _candidateTerm) Then
                                             _dataSet.ActiveTerms(_poissonCount) = 1
                                             LogLinearModelHelpers.CollectDfVariables(_dataSet.ReportData, _secondarySubModel.IXD, _dataSet.ActiveTerms, _startRow)
                                             _secondarySubModel.NumActiveXs = _startRow
@@ -193,17 +193,17 @@ Namespace Reporting
                                                 _poissonSummaries(_repeatCount).LogLike = _secondarySubModel.LogLike
                                                 _poissonSummaries(_repeatCount).NumTerms = _repeatCount
                                                 _poissonSummaries(_repeatCount).NumXs = _secondarySubModel.NumActiveXs
-                                                _plotWidth = _plotWidth + 1
-                                                If _plotWidth > _categoryCount Then
+                                                _detailTermCount = _detailTermCount + 1
+                                                If _detailTermCount > _categoryCount Then
                                                     _categoryCount = _categoryCount + 50
                                                     ReDim Preserve _detailTerms(_categoryCount)
                                                 End If
-                                                _detailTerms(_plotWidth).Action = 2
-                                                _detailTerms(_plotWidth).Varin = _poissonCount
-                                                _detailTerms(_plotWidth).VarOut = _legendPosition
-                                                _detailTerms(_plotWidth).LogLike = _secondarySubModel.LogLike
-                                                _detailTerms(_plotWidth).MX = _secondarySubModel.NumActiveXs
-                                                _detailTerms(_plotWidth).NumTerms = _repeatCount
+                                                _detailTerms(_detailTermCount).Action = 2
+                                                _detailTerms(_detailTermCount).Varin = _poissonCount
+                                                _detailTerms(_detailTermCount).VarOut = _candidateTerm
+                                                _detailTerms(_detailTermCount).LogLike = _secondarySubModel.LogLike
+                                                _detailTerms(_detailTermCount).MX = _secondarySubModel.NumActiveXs
+                                                _detailTerms(_detailTermCount).NumTerms = _repeatCount
                                                 ' The first swap that improves the fit is taken, not
                                                 ' the best one. Later terms in this pass are judged
                                                 ' against the new model.
@@ -219,7 +219,7 @@ Namespace Reporting
                                     ' No replacement improved the fit, so the removed term goes
                                     ' back in.
                                     If _seedOffset = 0 Then
-                                        _dataSet.ActiveTerms(_legendPosition) = 1
+                                        _dataSet.ActiveTerms(_candidateTerm) = 1
                                     End If
                                 End If
                             Next

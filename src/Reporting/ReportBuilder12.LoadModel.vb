@@ -45,8 +45,8 @@ Namespace Reporting
 
             _dataSet.ManualOverride = CInt(MathHelper.ReadDouble(_bandItems(125).ParagraphValues(0)))
             _dataSet.NullsOption = CInt(MathHelper.ReadDouble(_bandItems(7).ParagraphValues(0)))
-            MathHelper.ParseConfidence(_bandItems(169).ParagraphValues(0), _dataSet.AltAlpha, _fontSize)
-            MathHelper.ParseConfidence(_bandItems(19).ParagraphValues(0), _dataSet.Alpha, _fontSize)
+            MathHelper.ParseConfidence(_bandItems(169).ParagraphValues(0), _dataSet.AltAlpha, _parseStatus)
+            MathHelper.ParseConfidence(_bandItems(19).ParagraphValues(0), _dataSet.Alpha, _parseStatus)
             ' For example, Alpha 0.05 gives the quantile of 0.025, about -1.96, and the absolute
             ' value gives ZValue 1.96.
             _dataSet.ZValue = System.Math.Abs(NormalDistribution.ComputeNormalQuantile(_dataSet.Alpha / 2.0#))
@@ -58,10 +58,10 @@ Namespace Reporting
             YFormat = ValueFormatter.GetFormat(_bandItems(27).ParagraphValues(0), DoubleFlag)
             _outputPath = ValueFormatter.GetFormat(_bandItems(28).ParagraphValues(0), DoubleFlag)
             _formatCode = ValueFormatter.GetFormat(_bandItems(29).ParagraphValues(0), DoubleFlag)
-            _languageCode = ValueFormatter.GetFormat(_bandItems(30).ParagraphValues(0), DoubleFlag)
+            _percentFormat = ValueFormatter.GetFormat(_bandItems(30).ParagraphValues(0), DoubleFlag)
             XFormat = ValueFormatter.GetFormat(_bandItems(31).ParagraphValues(0), DoubleFlag)
             _yLabel = ValueFormatter.GetFormat(_bandItems(32).ParagraphValues(0), DoubleFlag)
-            _titleText = ValueFormatter.GetFormat(_bandItems(44).ParagraphValues(0), DoubleFlag)
+            _dfBetaFormat = ValueFormatter.GetFormat(_bandItems(44).ParagraphValues(0), DoubleFlag)
             HeaderLevels = _bandItems(9).ParagraphValues(0)
             _trialIndex = _bandItems(10).ParagraphValues(0)
             _pivotColumn = _bandItems(4).ParagraphValues(0)
@@ -153,14 +153,14 @@ Namespace Reporting
             End If
             _tableColumns = _dataSet.ReportData.NumXVars + 1
 
-            _pageHeight = 0
+            _responseIsX = 0
             ' Rejects a model whose response variable, matched by VarNo, is also listed among the
-            ' X variables. _pageHeight serves as the found flag.
+            ' X variables. _responseIsX serves as the found flag.
             For _chartRows = 1 To _dataSet.ReportData.NumXVars
                 If _blockFactors(1).Var.VarNo =
-                _dataSet.ReportData.Vars(_chartRows).Var.VarNo Then _pageHeight = 1
+                _dataSet.ReportData.Vars(_chartRows).Var.VarNo Then _responseIsX = 1
             Next
-            If _pageHeight = 1 Then
+            If _responseIsX = 1 Then
                 _dataSet.ErrorMessage =
                 StringTable.GetString(1108065)
                 GoTo WarningTooFewFactors
@@ -385,8 +385,8 @@ Namespace Reporting
             _bootstrapCount = 0
 
             If (_bandItems(50).ParagraphValues(0) = 1) Then
-                For _colorIndex = 1 To _subModel.NumActiveXs
-                    _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
+                For _activeXIndex = 1 To _subModel.NumActiveXs
+                    _dataSet.CurrentX = _subModel.ActiveIndex(_activeXIndex)
                     ' Active index 1 is skipped when the model has an intercept.
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ' Lets the form process pending events between plots.
@@ -399,8 +399,8 @@ Namespace Reporting
             If (_bandItems(47).ParagraphValues(0) = 1) Then
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1108240))
                 _dataSet.ModelType = 0
-                For _colorIndex = 1 To _subModel.NumActiveXs
-                    _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
+                For _activeXIndex = 1 To _subModel.NumActiveXs
+                    _dataSet.CurrentX = _subModel.ActiveIndex(_activeXIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
                         WritePredictionPlot(_dataSet.CurrentX, 0, 108, 109, 9)
@@ -411,8 +411,8 @@ Namespace Reporting
             If (_bandItems(51).ParagraphValues(0) = 1) Then
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1108293))
                 _dataSet.ModelType = 1
-                For _colorIndex = 1 To _subModel.NumActiveXs
-                    _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
+                For _activeXIndex = 1 To _subModel.NumActiveXs
+                    _dataSet.CurrentX = _subModel.ActiveIndex(_activeXIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
                         WritePredictionPlot(_dataSet.CurrentX, 1, 108, 109, 9)
@@ -423,8 +423,8 @@ Namespace Reporting
             If (_bandItems(52).ParagraphValues(0) = 1) Then
                 _dataSet.ModelType = 2
                 NoteWriter.AppendText(_panelForm.RichTextBox_Notes, StringTable.GetString(1108364))
-                For _colorIndex = 1 To _subModel.NumActiveXs
-                    _dataSet.CurrentX = _subModel.ActiveIndex(_colorIndex)
+                For _activeXIndex = 1 To _subModel.NumActiveXs
+                    _dataSet.CurrentX = _subModel.ActiveIndex(_activeXIndex)
                     If Not (_dataSet.ReportData.Intercept = 1 And _dataSet.CurrentX = 1) Then
                         ProgressReporter.DoEvents()
                         WritePredictionPlot(_dataSet.CurrentX, 2, 108, 109, 9)

@@ -7,16 +7,16 @@ Partial Friend NotInheritable Class ReportBuilder12
     '==============================================================================
     Private Sub ProcessInBlocks()
 
-        _rightMargin = 5
+        _groupBlockSize = 5
 
-        For _sortOrder = 1 To _dataSet.GroupCount Step _rightMargin
+        For _sortOrder = 1 To _dataSet.GroupCount Step _groupBlockSize
 
-            _burnInCount = _sortOrder
+            _firstBlockGroup = _sortOrder
             ' The last block is clamped to the group count: 12 groups give blocks 1–5, 6–10 and
             ' 11–12.
-            _zoomLevel = _burnInCount + _rightMargin - 1
-            If _zoomLevel > _dataSet.GroupCount Then
-                _zoomLevel = _dataSet.GroupCount
+            _lastBlockGroup = _firstBlockGroup + _groupBlockSize - 1
+            If _lastBlockGroup > _dataSet.GroupCount Then
+                _lastBlockGroup = _dataSet.GroupCount
             End If
 
             WriteInfluenceDiagnostics()
@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class ReportBuilder12
 
             ' The reference group gets no section of its own.
             If _sortOrder <> _dataSet.ReferenceGroup Then
-                _burnInCount = _sortOrder
-                _zoomLevel = _sortOrder
+                _firstBlockGroup = _sortOrder
+                _lastBlockGroup = _sortOrder
                 WriteInfluenceDiagnostics()
             End If
 
@@ -45,20 +45,20 @@ Partial Friend NotInheritable Class ReportBuilder12
     '==============================================================================
     Private Sub ProcessActiveXBlocks()
 
-        _bottomMargin = 3
+        _xBlockSize = 3
 
         For _sortOrder = 1 To _dataSet.GroupCount
 
             If _sortOrder <> _dataSet.ReferenceGroup Then
 
-                For _chartColumns = 1 To _subModel.NumActiveXs Step _bottomMargin
+                For _xBlockStart = 1 To _subModel.NumActiveXs Step _xBlockSize
 
-                    _blockSize = _chartColumns
+                    _firstBlockX = _xBlockStart
                     ' The same clamp applies to blocks of three: 7 variables give 1–3, 4–6 and
                     ' 7–7.
-                    _seriesCount = _blockSize + _bottomMargin - 1
-                    If _seriesCount > _subModel.NumActiveXs Then
-                        _seriesCount = _subModel.NumActiveXs
+                    _lastBlockX = _firstBlockX + _xBlockSize - 1
+                    If _lastBlockX > _subModel.NumActiveXs Then
+                        _lastBlockX = _subModel.NumActiveXs
                     End If
 
                     WriteInfluenceDiagnostics()

@@ -38,7 +38,7 @@ Namespace Reporting
                 If _dataSet.Weights(_rowIndex) > 0 Then
                     ' Percent correct is 100 × correct / group weight, so 45 of 60 gives 75. A
                     ' group with zero weight gets a blank cell, which avoids dividing by zero.
-                    _accuracyText = ValueFormatter.FormatValue(100 * _subModel.Classified(_rowIndex, _rowIndex) / _dataSet.Weights(_rowIndex), _languageCode)
+                    _accuracyText = ValueFormatter.FormatValue(100 * _subModel.Classified(_rowIndex, _rowIndex) / _dataSet.Weights(_rowIndex), _percentFormat)
                 Else
                     _accuracyText = ""
                 End If
@@ -47,7 +47,7 @@ Namespace Reporting
 
             ' Index 0 of Weights and Counts holds the overall totals, so 90 correct of a total
             ' weight of 120 gives 75.
-            _accuracyText = ValueFormatter.FormatValue(100 * _classifiedTotal / _dataSet.Weights(0), _languageCode)
+            _accuracyText = ValueFormatter.FormatValue(100 * _classifiedTotal / _dataSet.Weights(0), _percentFormat)
             ReportPrinter.WriteRow(StringTable.GetString(553682), 0, _dataSet.Weights(0), 0, _dataSet.Counts(0), 0, "", 0, "", 0, _accuracyText, 0, _report)
             ReportPrinter.WriteSectionBreaks(_report)
         End Sub

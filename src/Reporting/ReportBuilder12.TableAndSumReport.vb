@@ -107,14 +107,14 @@ Partial Friend NotInheritable Class ReportBuilder12
 
         CellGrid(1, 1 - 1) = StringTable.GetString(804620)
 
-        _offsetValue = 0.0#
+        _classifiedCount = 0.0#
         ' Sums the diagonal for groups 1 to GroupCount only and skips index 0.
         For _precisionDigits = 1 To _dataSet.GroupCount
 
             If _dataSet.ModelType = 1 Then
-                _offsetValue = _offsetValue + _dataSet.ClassificationTable1(_precisionDigits, _precisionDigits)
+                _classifiedCount = _classifiedCount + _dataSet.ClassificationTable1(_precisionDigits, _precisionDigits)
             Else
-                _offsetValue = _offsetValue + _dataSet.ClassificationTable2(_precisionDigits, _precisionDigits)
+                _classifiedCount = _classifiedCount + _dataSet.ClassificationTable2(_precisionDigits, _precisionDigits)
             End If
         Next _precisionDigits
 
@@ -122,17 +122,17 @@ Partial Friend NotInheritable Class ReportBuilder12
         ' divisor gives 0 instead of a division.
         If _dataSet.ModelType = 1 Then
             If _dataSet.ClassificationTable1(0, 0) > 0 Then
-                _chiSquare = _offsetValue / _dataSet.ClassificationTable1(0, 0)
+                _classifiedFraction = _classifiedCount / _dataSet.ClassificationTable1(0, 0)
             Else
-                _chiSquare = 0
+                _classifiedFraction = 0
             End If
         ElseIf _dataSet.ClassificationTable2(0, 0) > 0 Then
-            _chiSquare = _offsetValue / _dataSet.ClassificationTable2(0, 0)
+            _classifiedFraction = _classifiedCount / _dataSet.ClassificationTable2(0, 0)
         Else
-            _chiSquare = 0
+            _classifiedFraction = 0
         End If
 
-        MatrixPrinter.Footer1 = StringTable.GetString(1112971) & ValueFormatter.FormatValue(_chiSquare, StringTable.GetString(1018856))
+        MatrixPrinter.Footer1 = StringTable.GetString(1112971) & ValueFormatter.FormatValue(_classifiedFraction, StringTable.GetString(1018856))
 
     End Sub
 

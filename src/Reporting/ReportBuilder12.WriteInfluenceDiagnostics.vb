@@ -87,16 +87,16 @@ Namespace Reporting
                     If _dataSet.flags(_obsIndex) = 0 Then
                         _rowValues(1) &= StringTable.GetString(352845)
                     End If
-                    _leftMargin = 0
+                    _isMisclassified = 0
                     With _observations(_columnWidth)
                         If .CI(0) > 0 Then
                             _rowValues(2) = _dataSet.ReportData.Cat(0).C(.CI(0))
                             ' An observed category that differs from the predicted group marks the
-                            ' row and sets _leftMargin. Types 2, 5 and 15 later use _leftMargin to
+                            ' row and sets _isMisclassified. Types 2, 5 and 15 later use _isMisclassified to
                             ' print only these rows.
                             If .CI(0) <> .PredGroup Then
                                 _rowValues(1) &= StringTable.GetString(193246)
-                                _leftMargin = 1
+                                _isMisclassified = 1
                             End If
                         End If
                         If .PredGroup > 0 Then
@@ -115,13 +115,13 @@ Namespace Reporting
                                     ' Each group index takes one column, starting at column 3. For
                                     ' example, a range of 1 to 4 fills columns 3 to 6, and at most
                                     ' six groups fit.
-                                    For _rowCount = _burnInCount To _zoomLevel
+                                    For _rowCount = _firstBlockGroup To _lastBlockGroup
                                         _replicateCount = _replicateCount + 1
                                         _rowValues(_replicateCount) = ValueFormatter.FormatValue(.Pred(_rowCount).Value, YFormat)
                                     Next _rowCount
                                 Case 14, 15, 16
                                     _replicateCount = 2
-                                    For _rowCount = _burnInCount To _zoomLevel
+                                    For _rowCount = _firstBlockGroup To _lastBlockGroup
                                         _replicateCount = _replicateCount + 1
                                         ' Residual is the observed indicator minus the predicted
                                         ' probability. For example, with a prediction of 0.8 the
@@ -156,9 +156,9 @@ Namespace Reporting
                                     ' at column 3. Only three indices fit in columns 3 to 8 before
                                     ' the array bound is reached.
                                     _replicateCount = 1
-                                    For _rowCount = _blockSize To _seriesCount
+                                    For _rowCount = _firstBlockX To _lastBlockX
                                         _replicateCount = _replicateCount + 2
-                                        _rowValues(_replicateCount) = ValueFormatter.FormatValue(.DFBeta(_sortOrder, _rowCount), _titleText)
+                                        _rowValues(_replicateCount) = ValueFormatter.FormatValue(.DFBeta(_sortOrder, _rowCount), _dfBetaFormat)
                                         _rowValues(_replicateCount + 1) = ValueFormatter.FormatBar(Abs(.DFBeta(_sortOrder, _rowCount)), _dataSet.DFBetaMinMax(_rowCount), 15)
                                     Next _rowCount
                                 Case 9
@@ -192,14 +192,14 @@ Namespace Reporting
                         ' frequency.
                         Select Case _dataSet.ModelType
                             Case 1, 4, 7, 8, 9, 10, 14
-                                _markerSize = 1
+                                _printsRow = 1
                             Case 2, 5, 15
-                                _markerSize = _leftMargin
+                                _printsRow = _isMisclassified
                             Case 3, 6, 16
-                                If .YMissing = 1 Then _markerSize = 1 Else _markerSize = 0
+                                If .YMissing = 1 Then _printsRow = 1 Else _printsRow = 0
                         End Select
                     End With
-                    If _markerSize = 1 Then
+                    If _printsRow = 1 Then
                         If _linesOnPage = 0 Then
                             BuildReport()
                         End If

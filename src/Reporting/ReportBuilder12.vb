@@ -42,12 +42,12 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' on them.
     ''' </summary>
     Private _outputPath As String
-    Private _titleText As String
+    Private _dfBetaFormat As String
     Private XFormat As String
     Private _yLabel As String
     Private YFormat As String
     Private _formatCode As String
-    Private _languageCode As String
+    Private _percentFormat As String
     Private _maxIterations As Integer
     Private _minIterations As Integer
     ''' <summary>
@@ -57,12 +57,12 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private _degreesOfFreedom As Double
     Private _dfNumerator As Integer
     Private _dfDenominator As Integer
-    Private _burnInCount As Integer
+    Private _firstBlockGroup As Integer
     Private _thinInterval As Integer
     Private _exportFileName As String
     Private _panelForm As FENBEFEN.PanelFrm
     Private Factors() As Factors.FactorType
-    Private _blockSize As Integer
+    Private _firstBlockX As Integer
     ''' <summary>
     ''' Separate from RowIndex below; the two are not kept in step.
     ''' </summary>
@@ -75,42 +75,42 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private _categoryType As CategoryModels.MLCatType
     Private _report As ReportTypes.HeType
     Private _precisionDigits As Integer
-    Private _colorIndex As Integer
+    Private _activeXIndex As Integer
     Private _lineWidth As Integer
-    Private _markerSize As Integer
-    Private _fontSize As Integer
-    Private _leftMargin As Integer
-    Private _topMargin As Integer
-    Private _rightMargin As Integer
-    Private _bottomMargin As Integer
+    Private _printsRow As Integer
+    Private _parseStatus As Integer
+    Private _isMisclassified As Integer
+    Private _runPosition As Integer
+    Private _groupBlockSize As Integer
+    Private _xBlockSize As Integer
     Private _primaryPlotStyle As ReportTypes.ScatPlotInType
     Private _secondaryPlotStyle As ReportTypes.ScatPlotInType
     Private _axisTickCount As Integer
     Private _gridLines As Integer
-    Private _legendPosition As Integer
-    Private _plotWidth As Integer
+    Private _candidateTerm As Integer
+    Private _detailTermCount As Integer
     Private _plotHeight As Integer
-    Private _chartColumns As Integer
+    Private _xBlockStart As Integer
     Private _chartRows As Integer
     Private _pageWidth As Integer
-    Private _pageHeight As Integer
+    Private _responseIsX As Integer
     Private _startRow As Integer
     Private _endRow As Integer
     Private _obsIndex As Integer
     Private _endColumn As Integer
-    Private _plottedCount As Integer
+    Private _runObs As Integer
     Private _visibleCount As Integer
     Private _rowHeight As Integer
     Private _columnWidth As Integer
-    Private _decimalPlaces As Integer
-    Private _printCopies As Integer
+    Private _runIndex As Integer
+    Private _runEnd As Integer
     Private _scaleFactor As Double
-    Private _zoomLevel As Integer
+    Private _lastBlockGroup As Integer
     Private _linesOnPage As Integer
     Private _strokeWidth As Integer
     Private _minValue As Double
     Private _maxValue As Double
-    Private _seriesCount As Integer
+    Private _lastBlockX As Integer
     Private _dataSet As Cox.InputData
     Private _upperRange As Cox.InputData
     Private _sampleStart As Integer
@@ -123,10 +123,10 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private _secondarySubModel As ModelTypes.MLSubModelType
     Private _tertiarySubModel As ModelTypes.MLSubModelType
     Private MatrixPrinter As MatrixPrinter.MatPrintType
-    Private _iterationLimit As Integer
+    Private _runLength As Integer
     Private Ratio As Double
     Private _repeatCount As Integer
-    Private _offsetValue As Double
+    Private _classifiedCount As Double
     Private FactorMissingCount As Integer
     Private _bootstrapCount As Integer
     Private _tableRows As Integer
@@ -178,7 +178,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     Private _currentY As Double
     Private _bitMask As Integer
     Private _resultCode As Integer
-    Private _skewness As Double
+    Private _patternWeight As Double
     Private _classifiedTotal As Double
     Private _quantiles() As Double
     Private _rankOrder() As Integer
@@ -188,7 +188,7 @@ Partial Friend NotInheritable Class ReportBuilder12
     ''' Short holds only 16 bits, so a value above 32767 overflows.
     ''' </summary>
     Private _flagBits As Short
-    Private _chiSquare As Double
+    Private _classifiedFraction As Double
     Private _fitted() As Double
     Private _lineNumber As Integer
     Private _rawCells() As Object
