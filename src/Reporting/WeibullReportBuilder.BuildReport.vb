@@ -96,12 +96,12 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                                 Col_Head_Name = _titlePrefix & StringTable.GetString(912614)
                                 Temp_Name = StringTable.GetString(1019203)
                                 Call WeibullCalculations.SetTitleWords(J, Col_Head_Name, Temp_Name, _distTitleBottom, _footerTexts)
-                                For _colorIndex = 1 To _lineCount
+                                For _titleLineIndex = 1 To _lineCount
                                     ' Skip heading lines where all four parts are empty.
-                                    If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex)) > 0 Then
-                                        Call ReportPrinter.WriteCells(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _heSection)
+                                    If Len(_groupTitles(_titleLineIndex) & _groupLabels2(_titleLineIndex) & _axisLabels(_titleLineIndex) & _footerTexts(_titleLineIndex)) > 0 Then
+                                        Call ReportPrinter.WriteCells(_groupTitles(_titleLineIndex), 0, _groupLabels2(_titleLineIndex), 0, _axisLabels(_titleLineIndex), 0, _footerTexts(_titleLineIndex), 0, _heSection)
                                     End If
-                                Next _colorIndex
+                                Next _titleLineIndex
 
                                 ReportPrinter.ApplyFormatting(_heSection, 0, 0)
                                 _pageCounter = ReportSettings.PageLayout.CurrentPage
@@ -124,24 +124,24 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     _scaleParam = -1.7E+308
                     _shapeParam = -1.7E+308
                 End If
-                If _printEnabled <> 0 Then
+                If _boundsColumnsChosen <> 0 Then
 
                     ' Each variable takes the next sheet row. The margin is incremented first, so
                     ' a starting value of 0 writes the first variable to row 1.
-                    _leftMargin = _leftMargin + 1
+                    _boundsStorageRow = _boundsStorageRow + 1
                     ' Columns 1, 24, 25, 26 and 6 receive the estimate, the three bounds and the
                     ' group's cell value.
-                    Call CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _boundsStorageRow, _counters, _decimalPlaces)
 
-                    Call CellWriter.WriteStorageValue(_scaleParam, 24, 1, _leftMargin, _counters, _decimalPlaces)
-
-
-                    Call CellWriter.WriteStorageValue(_firstValue, 25, 1, _leftMargin, _counters, _decimalPlaces)
-
-                    Call CellWriter.WriteStorageValue(_shapeParam, 26, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_scaleParam, 24, 1, _boundsStorageRow, _counters, _decimalPlaces)
 
 
-                    Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _leftMargin, _counters, _decimalPlaces)
+                    Call CellWriter.WriteStorageValue(_firstValue, 25, 1, _boundsStorageRow, _counters, _decimalPlaces)
+
+                    Call CellWriter.WriteStorageValue(_shapeParam, 26, 1, _boundsStorageRow, _counters, _decimalPlaces)
+
+
+                    Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _boundsStorageRow, _counters, _decimalPlaces)
 
 
                 End If

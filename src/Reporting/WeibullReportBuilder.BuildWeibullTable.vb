@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' The limits use the wMLE threshold, while the point value above used the wPP
                 ' threshold.
                 _lowerCi = _dataSet.P1DX(_rowIndex2) - .wMLE.Threshold.Value
-                WeibullCalculations.ComputeBoundsOnY(1, _lowerCi, _dataSet.P1DL, _dataSet.P1DP, _mleCount, .wMLE.B(1, 1), .wMLE.B(1, 2), .wMLE.Vc, _cdfValue, _hazardRatio, _failureProbability, _upperCi)
+                WeibullCalculations.ComputeBoundsOnY(1, _lowerCi, _dataSet.P1DL, _dataSet.P1DP, _mleCount, .wMLE.B(1, 1), .wMLE.B(1, 2), .wMLE.Vc, _cdfValue, _lowerConfidenceLimit, _failureProbability, _upperCi)
                 If _shapeColumn <> 0 Then
                     _rowCells(1) = ValueFormatter.FormatValue(_dataSet.P1DX(_rowIndex2), _dataSet.P1MaxDec)
                     ' When _noteCount is nonzero, each value is shown as 1 minus itself (survival
@@ -71,12 +71,12 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     If _noteCount = 0 Then
                         If _logLikelihood <> -1.7E+308 Then _rowCells(2) = ValueFormatter.FormatValue(_logLikelihood, _numberFormat)
                         If _failureProbability <> -1.7E+308 Then _rowCells(3) = ValueFormatter.FormatValue(_failureProbability, _numberFormat)
-                        If _hazardRatio <> -1.7E+308 Then _rowCells(4) = ValueFormatter.FormatValue(_hazardRatio, _numberFormat)
+                        If _lowerConfidenceLimit <> -1.7E+308 Then _rowCells(4) = ValueFormatter.FormatValue(_lowerConfidenceLimit, _numberFormat)
                         If _upperCi <> -1.7E+308 Then _rowCells(5) = ValueFormatter.FormatValue(_upperCi, _numberFormat)
                     Else
                         If _logLikelihood <> -1.7E+308 Then _rowCells(2) = ValueFormatter.FormatValue(1 - _logLikelihood, _numberFormat)
                         If _failureProbability <> -1.7E+308 Then _rowCells(3) = ValueFormatter.FormatValue(1 - _failureProbability, _numberFormat)
-                        If _hazardRatio <> -1.7E+308 Then _rowCells(4) = ValueFormatter.FormatValue(1 - _hazardRatio, _numberFormat)
+                        If _lowerConfidenceLimit <> -1.7E+308 Then _rowCells(4) = ValueFormatter.FormatValue(1 - _lowerConfidenceLimit, _numberFormat)
                         If _upperCi <> -1.7E+308 Then _rowCells(5) = ValueFormatter.FormatValue(1 - _upperCi, _numberFormat)
                     End If
 
@@ -120,11 +120,11 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             WeibullCalculations.SetTitleWords(3, _titlePrefix & StringTable.GetString(912614), StringTable.GetString(1019203), _topTitle, _footnotes)
                         End If
                         ' Title lines whose five parts are all empty are not printed.
-                        For _colorIndex = 1 To _lineCount
-                            If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then
-                                ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
+                        For _titleLineIndex = 1 To _lineCount
+                            If Len(_groupTitles(_titleLineIndex) & _groupLabels2(_titleLineIndex) & _axisLabels(_titleLineIndex) & _footerTexts(_titleLineIndex) & _footnotes(_titleLineIndex)) > 0 Then
+                                ReportPrinter.WriteRow(_groupTitles(_titleLineIndex), 0, _groupLabels2(_titleLineIndex), 0, _axisLabels(_titleLineIndex), 0, _footerTexts(_titleLineIndex), 0, _footnotes(_titleLineIndex), 0, _heSection)
                             End If
-                        Next _colorIndex
+                        Next _titleLineIndex
                         ReportPrinter.ApplyFormatting(_heSection, 0, 0)
                         ' The counter resumes from the current page value, so rows before the next
                         ' heading depend on where the table starts.
@@ -142,7 +142,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     CellWriter.WriteStorageValue(_dataSet.P1DX(_rowIndex2), 1, 1, _variableCount, _counters, _decimalPlaces)
                     If _logLikelihood <> -1.7E+308 Then CellWriter.WriteStorageValue(_logLikelihood, 2, 1, _variableCount, _counters, _decimalPlaces)
                     If _failureProbability <> -1.7E+308 Then CellWriter.WriteStorageValue(_failureProbability, 3, 1, _variableCount, _counters, _decimalPlaces)
-                    If _hazardRatio <> -1.7E+308 Then CellWriter.WriteStorageValue(_hazardRatio, 4, 1, _variableCount, _counters, _decimalPlaces)
+                    If _lowerConfidenceLimit <> -1.7E+308 Then CellWriter.WriteStorageValue(_lowerConfidenceLimit, 4, 1, _variableCount, _counters, _decimalPlaces)
                     If _upperCi <> -1.7E+308 Then CellWriter.WriteStorageValue(_upperCi, 5, 1, _variableCount, _counters, _decimalPlaces)
                     ' Column 6 holds the group's value, so each stored row can be traced to its
                     ' group.

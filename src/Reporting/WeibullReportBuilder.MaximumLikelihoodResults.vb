@@ -94,11 +94,11 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                             WeibullCalculations.SetTitleWords(3, _titlePrefix + StringTable.GetString(912599), StringTable.GetString(1019203), _distTitleBottom, _footerTexts)
                             WeibullCalculations.SetTitleWords(3, _titlePrefix + StringTable.GetString(912614), StringTable.GetString(1019203), _distTitleBottom, _footnotes)
 
-                            For _colorIndex = 1 To _lineCount
+                            For _titleLineIndex = 1 To _lineCount
                                 ' Skip a heading line when all five of its parts are empty, so no
                                 ' blank row is printed.
-                                If (Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0) Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
-                            Next _colorIndex
+                                If (Len(_groupTitles(_titleLineIndex) & _groupLabels2(_titleLineIndex) & _axisLabels(_titleLineIndex) & _footerTexts(_titleLineIndex) & _footnotes(_titleLineIndex)) > 0) Then ReportPrinter.WriteRow(_groupTitles(_titleLineIndex), 0, _groupLabels2(_titleLineIndex), 0, _axisLabels(_titleLineIndex), 0, _footerTexts(_titleLineIndex), 0, _footnotes(_titleLineIndex), 0, _heSection)
+                            Next _titleLineIndex
                             ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 
                             ' After the headings the counter starts from the current page number,
@@ -116,17 +116,17 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 End If
 
 
-                ' Export runs even when nothing is printed. _plotWidth is never reset here, so
+                ' Export runs even when nothing is printed. _mleStorageRow is never reset here, so
                 ' each item row takes the next export row, continuing after earlier calls.
-                If (_plotHeight <> 0) Then
-                    _plotWidth = _plotWidth + 1
-                    CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _plotWidth, _counters, _decimalPlaces)
-                    CellWriter.WriteStorageValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _plotWidth, _counters, _decimalPlaces)
+                If (_estimateColumnsChosen <> 0) Then
+                    _mleStorageRow = _mleStorageRow + 1
+                    CellWriter.WriteStorageValue(_estimateMatrix(0, _rowIndex2), 1, 1, _mleStorageRow, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_estimateMatrix(_groupIndex, _rowIndex2), 21, 1, _mleStorageRow, _counters, _decimalPlaces)
 
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _plotWidth, _counters, _decimalPlaces)
-                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _plotWidth, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_residualMatrix(_groupIndex, _rowIndex2), 22, 1, _mleStorageRow, _counters, _decimalPlaces)
+                    If (_estimateMatrix(_groupIndex, _rowIndex2) <> -1.7E+308) Then CellWriter.WriteStorageValue(_lowerMatrix(_groupIndex, _rowIndex2), 23, 1, _mleStorageRow, _counters, _decimalPlaces)
 
-                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _plotWidth, _counters, _decimalPlaces)
+                    CellWriter.WriteStorageValue(_cellValues(_groupIndex), 6, 1, _mleStorageRow, _counters, _decimalPlaces)
                 End If
             Next _rowIndex2
 

@@ -56,7 +56,7 @@ Partial NotInheritable Class WeibullReportBuilder
 				End Select
 
 				_initialValues(1) = 1
-				_rulerSpacing = 0
+				_percentileStdError = 0
 
 				_initialValues(2) = _residualValue
 
@@ -65,30 +65,30 @@ Partial NotInheritable Class WeibullReportBuilder
 						' Variance of the estimate is g'Vg with gradient g = (1, quantile).
 						' Element 3 is never assigned here, so it stays zero and a third parameter
 						' adds nothing.
-						_rulerSpacing = _rulerSpacing + _initialValues(_maxRow) * _initialValues(_rowOffset) * .wMLE.Vc(_maxRow, _rowOffset)
+						_percentileStdError = _percentileStdError + _initialValues(_maxRow) * _initialValues(_rowOffset) * .wMLE.Vc(_maxRow, _rowOffset)
 					Next _rowOffset
 				Next _maxRow
 				' Abs keeps a slightly negative variance from rounding out of Sqrt.
-				_rulerSpacing = Math.Sqrt(Math.Abs(_rulerSpacing))
-				_survivalProbability = .wMLE.B(1, 1) + _residualValue * .wMLE.B(1, 2)
+				_percentileStdError = Math.Sqrt(Math.Abs(_percentileStdError))
+				_percentileEstimate = .wMLE.B(1, 1) + _residualValue * .wMLE.B(1, 2)
 				' Lower and upper limits are symmetric in the transformed scale and become
 				' asymmetric after back-transforming.
-				_hazardRatio = _survivalProbability - _cdfValue * _rulerSpacing
-				_upperCi = _survivalProbability + _cdfValue * _rulerSpacing
+				_lowerConfidenceLimit = _percentileEstimate - _cdfValue * _percentileStdError
+				_upperCi = _percentileEstimate + _cdfValue * _percentileStdError
 				Select Case _dataSet.DistributionType
 					Case 2, 4, 6, 8
 						' Exponents of 300 or more are not converted; -1.7E+308 marks them so the
 						' grid write below skips those cells.
-						If _survivalProbability < 300 Then _survivalProbability = Math.Exp(_survivalProbability) + .wMLE.Threshold.Value Else _survivalProbability = -1.7E+308
-						If _hazardRatio < 300 Then _hazardRatio = Math.Exp(_hazardRatio) + .wMLE.Threshold.Value Else _hazardRatio = -1.7E+308
+						If _percentileEstimate < 300 Then _percentileEstimate = Math.Exp(_percentileEstimate) + .wMLE.Threshold.Value Else _percentileEstimate = -1.7E+308
+						If _lowerConfidenceLimit < 300 Then _lowerConfidenceLimit = Math.Exp(_lowerConfidenceLimit) + .wMLE.Threshold.Value Else _lowerConfidenceLimit = -1.7E+308
 						If _upperCi < 300 Then _upperCi = Math.Exp(_upperCi) + .wMLE.Threshold.Value Else _upperCi = -1.7E+308
 					Case 1
-						If _survivalProbability < 300 Then _survivalProbability = (10 ^ _survivalProbability) + .wMLE.Threshold.Value Else _survivalProbability = -1.7E+308
-						If _hazardRatio < 300 Then _hazardRatio = (10 ^ _hazardRatio) + .wMLE.Threshold.Value Else _hazardRatio = -1.7E+308
+						If _percentileEstimate < 300 Then _percentileEstimate = (10 ^ _percentileEstimate) + .wMLE.Threshold.Value Else _percentileEstimate = -1.7E+308
+						If _lowerConfidenceLimit < 300 Then _lowerConfidenceLimit = (10 ^ _lowerConfidenceLimit) + .wMLE.Threshold.Value Else _lowerConfidenceLimit = -1.7E+308
 						If _upperCi < 300 Then _upperCi = (10 ^ _upperCi) + .wMLE.Threshold.Value Else _upperCi = -1.7E+308
 					Case 3, 5, 7
-						_survivalProbability = _survivalProbability + .wMLE.Threshold.Value
-						_hazardRatio = _hazardRatio + .wMLE.Threshold.Value
+						_percentileEstimate = _percentileEstimate + .wMLE.Threshold.Value
+						_lowerConfidenceLimit = _lowerConfidenceLimit + .wMLE.Threshold.Value
 						_upperCi = _upperCi + .wMLE.Threshold.Value
 				End Select
 
@@ -120,10 +120,10 @@ Partial NotInheritable Class WeibullReportBuilder
 						WeibullCalculations.SetTitleWords(3, _titlePrefix + StringTable.GetString(912599), StringTable.GetString(1019203), _bottomTitle, _footerTexts)
 						WeibullCalculations.SetTitleWords(3, _titlePrefix + StringTable.GetString(912614), StringTable.GetString(1019203), _bottomTitle, _footnotes)
 
-						For _colorIndex = 1 To _lineCount
+						For _titleLineIndex = 1 To _lineCount
 							' Title rows whose five parts are all empty are not printed.
-							If Len(_groupTitles(_colorIndex) & _groupLabels2(_colorIndex) & _axisLabels(_colorIndex) & _footerTexts(_colorIndex) & _footnotes(_colorIndex)) > 0 Then ReportPrinter.WriteRow(_groupTitles(_colorIndex), 0, _groupLabels2(_colorIndex), 0, _axisLabels(_colorIndex), 0, _footerTexts(_colorIndex), 0, _footnotes(_colorIndex), 0, _heSection)
-						Next _colorIndex
+							If Len(_groupTitles(_titleLineIndex) & _groupLabels2(_titleLineIndex) & _axisLabels(_titleLineIndex) & _footerTexts(_titleLineIndex) & _footnotes(_titleLineIndex)) > 0 Then ReportPrinter.WriteRow(_groupTitles(_titleLineIndex), 0, _groupLabels2(_titleLineIndex), 0, _axisLabels(_titleLineIndex), 0, _footerTexts(_titleLineIndex), 0, _footnotes(_titleLineIndex), 0, _heSection)
+						Next _titleLineIndex
 						ReportPrinter.ApplyFormatting(_heSection, 0, 0)
 						_pageCounter = ReportSettings.PageLayout.CurrentPage
 
@@ -132,8 +132,8 @@ Partial NotInheritable Class WeibullReportBuilder
 					' Percentiles are held as fractions, so 0.1 prints as 10.
 					_rowCells(1) = ValueFormatter.FormatValue(_dataSet.Percentiles(_rowIndex2) * 100, _numberFormat)
 					_rowCells(2) = ValueFormatter.FormatValue(_convergenceTol, _dataSet.ValueFormat)
-					_rowCells(3) = ValueFormatter.FormatValue(_survivalProbability, _dataSet.ValueFormat)
-					_rowCells(4) = ValueFormatter.FormatValue(_hazardRatio, _dataSet.ValueFormat)
+					_rowCells(3) = ValueFormatter.FormatValue(_percentileEstimate, _dataSet.ValueFormat)
+					_rowCells(4) = ValueFormatter.FormatValue(_lowerConfidenceLimit, _dataSet.ValueFormat)
 					_rowCells(5) = ValueFormatter.FormatValue(_upperCi, _dataSet.ValueFormat)
 					ReportPrinter.WriteRow(_rowCells(1), _columnIndex2, _rowCells(2), _columnIndex2, _rowCells(3), _columnIndex2, _rowCells(4), _columnIndex2, _rowCells(5), _columnIndex2, _heSection)
 
@@ -149,8 +149,8 @@ Partial NotInheritable Class WeibullReportBuilder
 					_iterationCount = _iterationCount + 1
 					Call CellWriter.WriteStorageValue(_dataSet.Percentiles(_rowIndex2) * 100, 7, 1, _iterationCount, _counters, _decimalPlaces)
 					If _convergenceTol <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_convergenceTol, 8, 1, _iterationCount, _counters, _decimalPlaces)
-					If _survivalProbability <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_survivalProbability, 9, 1, _iterationCount, _counters, _decimalPlaces)
-					If _hazardRatio <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_hazardRatio, 10, 1, _iterationCount, _counters, _decimalPlaces)
+					If _percentileEstimate <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_percentileEstimate, 9, 1, _iterationCount, _counters, _decimalPlaces)
+					If _lowerConfidenceLimit <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_lowerConfidenceLimit, 10, 1, _iterationCount, _counters, _decimalPlaces)
 					If _upperCi <> -1.7E+308 Then Call CellWriter.WriteStorageValue(_upperCi, 11, 1, _iterationCount, _counters, _decimalPlaces)
 					Call CellWriter.WriteStorageValue(_cellValues(_groupIndex), 12, 1, _iterationCount, _counters, _decimalPlaces)
 				End If

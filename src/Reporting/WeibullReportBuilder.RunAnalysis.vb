@@ -31,8 +31,8 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         On Error GoTo L1
         ValueTools.LoadLabels(procedureId, _labels)
         _limitCounter = 0
-        _plotWidth = 0
-        _leftMargin = 0
+        _mleStorageRow = 0
+        _boundsStorageRow = 0
         _variableCount = 0
         _iterationCount = 0
 
@@ -232,7 +232,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                         _dataSet.ThresholdMode = 1
                     End If
                 Else
-                    _outputPath = _labels(23)
+                    _errorMessage = _labels(23)
                     GoTo L2
                 End If
             Case 2
@@ -241,15 +241,15 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     If IsNumeric(_rowLabels(2)) Then
                         _dataSet.ThresholdStart = MathHelper.ParseValue(_rowLabels(2))
                     Else
-                        _outputPath = _labels(23)
+                        _errorMessage = _labels(23)
                         GoTo L2
                     End If
                 Else
-                    _outputPath = _labels(23)
+                    _errorMessage = _labels(23)
                     GoTo L2
                 End If
             Case Else
-                _outputPath = _labels(23)
+                _errorMessage = _labels(23)
                 GoTo L2
         End Select
 
@@ -274,7 +274,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         CellWriter.ReadVariables(_plotSpecs(1).Values(0), 0, 0, _dataSet.NumVariables, _riskFactorTypes)
         ' A time variable is required. Without one the run stops with message 22.
         If _dataSet.NumVariables = 0 Then
-            _outputPath = _labels(22)
+            _errorMessage = _labels(22)
             GoTo L2
         End If
         _covariateTypes(1) = CType(_riskFactorTypes(1).Clone(), Factors.FactorType)
@@ -288,7 +288,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             ' The type is forced before cloning so the stored entry carries TextOrNumeric.
             _riskFactorTypes(1).Var.InternalType = FENBEFEN.Enums._InternalType.TextOrNumeric
             _covariateTypes(_dataSet.NumVariables) = CType(_riskFactorTypes(1).Clone(), Factors.FactorType)
-            _columnCount = _riskFactorTypes(1).Var.VarNo
+            _riskFactorVarNo = _riskFactorTypes(1).Var.VarNo
             ColumnWriter.ResolveVariable(_covariateTypes(_dataSet.NumVariables))
             _dataSet.StartTimeIndex = _dataSet.NumVariables
         Else
@@ -301,7 +301,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 _widthColumn = 0
             End If
             _dataSet.StartTimeIndex = 0
-            _columnCount = 0
+            _riskFactorVarNo = 0
         End If
 
         'Group variable
@@ -376,17 +376,17 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         _frequencyCount = ColumnIndexer.CountRange(1, 6, _counters, _decimalPlaces)
         _maxIterations = ColumnIndexer.CountRange(7, 12, _counters, _decimalPlaces)
         _hazardEnabled = ColumnIndexer.CountRange(13, 20, _counters, _decimalPlaces)
-        _plotHeight = ColumnIndexer.CountRange(21, 23, _counters, _decimalPlaces)
-        _printEnabled = ColumnIndexer.CountRange(24, 26, _counters, _decimalPlaces)
+        _estimateColumnsChosen = ColumnIndexer.CountRange(21, 23, _counters, _decimalPlaces)
+        _boundsColumnsChosen = ColumnIndexer.CountRange(24, 26, _counters, _decimalPlaces)
 
         ReportPrinter.ResetDocument(_heSection)
         InitializeRulers()
         SetPlotTitles()
         ProgressReporter.DoEvents()
-        ' LoadInputs reports problems through _outputPath. Any nonempty text there stops the run
+        ' LoadInputs reports problems through _errorMessage. Any nonempty text there stops the run
         ' with that message.
         LoadInputs()
-        If Len(_outputPath) > 0 Then
+        If Len(_errorMessage) > 0 Then
             GoTo L2
         End If
         ProgressReporter.DoEvents()
@@ -406,7 +406,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             WeibullFunctions.SetTransformMode(_dataSet)
             ' Row 0 of each matrix holds the time axis. Rows 1 to NumGroups are filled per group
             ' by ComputeConfidenceBounds.
-            If _numberColumn <> 0 Or _indexColumn <> 0 Or _plotHeight <> 0 Or _printEnabled <> 0 Or _hazardEnabled <> 0 Then
+            If _numberColumn <> 0 Or _indexColumn <> 0 Or _estimateColumnsChosen <> 0 Or _boundsColumnsChosen <> 0 Or _hazardEnabled <> 0 Then
                 ReDim _estimateMatrix(_dataSet.NumGroups, _dataSet.NumTimes)
                 ReDim _residualMatrix(_dataSet.NumGroups, _dataSet.NumTimes)
                 ReDim _lowerMatrix(_dataSet.NumGroups, _dataSet.NumTimes)
@@ -423,11 +423,11 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' Even survival grid from 0 to MaxTime inclusive with NumSurvivors points.
                 ' Example: MaxTime 50 and NumSurvivors 11 give a step of 5 and points 0, 5, ...,
                 ' 50.
-                _upperLimit = _dataSet.MaxTime / (_linePlotParms.NumSurvivors - 1.0)
-                _lowerTime = -_upperLimit
+                _survivalTimeStep = _dataSet.MaxTime / (_linePlotParms.NumSurvivors - 1.0)
+                _lowerTime = -_survivalTimeStep
                 _dataSet.MinTime = 0
                 For _groupIndex2 = 1 To _linePlotParms.NumSurvivors
-                    _lowerTime += _upperLimit
+                    _lowerTime += _survivalTimeStep
                     _tableA(0, _groupIndex2) = _lowerTime
                 Next
             End If
@@ -443,27 +443,27 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 ' the threshold stays below every observed time. Example: earliest time 200 and
                 ' requested 250 give 199.8. If no kind has rows, the cap stays at 1.7E+308 and the
                 ' requested value is kept.
-                _varianceValue = 1.7E+308
+                _earliestFailureTime = 1.7E+308
                 With _dataSet.Groups(_groupIndex)
-                    _baseSpacing = .NumFailCensorRows + .NumIntCensorRows + .NumLeftCensorRows
+                    _failureRowCount = .NumFailCensorRows + .NumIntCensorRows + .NumLeftCensorRows
                     If .TMinFCensor <> -1.7E+308 Then
-                        If .TMinFCensor < _varianceValue Then
-                            _varianceValue = .TMinFCensor
+                        If .TMinFCensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinFCensor
                         End If
                     End If
                     If .TMinLCensor <> -1.7E+308 Then
-                        If .TMinLCensor < _varianceValue Then
-                            _varianceValue = .TMinLCensor
+                        If .TMinLCensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinLCensor
                         End If
                     End If
                     If .TMinICensor <> -1.7E+308 Then
-                        If .TMinICensor < _varianceValue Then
-                            _varianceValue = .TMinICensor
+                        If .TMinICensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinICensor
                         End If
                     End If
-                    If _dataSet.ThresholdValue >= _varianceValue Then
-                        .wPP.Threshold.Value = _varianceValue * 0.999
-                        .wMLE.Threshold.Value = _varianceValue * 0.999
+                    If _dataSet.ThresholdValue >= _earliestFailureTime Then
+                        .wPP.Threshold.Value = _earliestFailureTime * 0.999
+                        .wMLE.Threshold.Value = _earliestFailureTime * 0.999
                     Else
                         .wPP.Threshold.Value = _dataSet.ThresholdValue
                         .wMLE.Threshold.Value = _dataSet.ThresholdValue
@@ -471,7 +471,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 End With
                 ' Groups with no failure, interval or left-censored rows are not fitted, but they
                 ' still get their report sections below.
-                If _baseSpacing > 0 Then
+                If _failureRowCount > 0 Then
                     WeibullCalculations.EstimateThreshold(_dataSet, _weibullRowsCopy, _panelForm)
                     For _groupIndex2 = 1 To _dataSet.Groups(_groupIndex).N
                         With _weibullRowsCopy(_groupIndex2)
@@ -492,7 +492,7 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     WeibullFunctions.FitWeibullModel(_dataSet, _weibullRowsCopy, _panelForm)
                     ' _estimateMatrix and its siblings always exist here, because the allocation
                     ' condition above includes both of these flags.
-                    If _numberColumn <> 0 Or _plotHeight <> 0 Then
+                    If _numberColumn <> 0 Or _estimateColumnsChosen <> 0 Then
                         WeibullCalculations.ComputeConfidenceBounds(_dataSet.NumTimes, _estimateMatrix, _residualMatrix, _lowerMatrix, _designMatrix, _weibullRowsCopy, _dataSet)
                     End If
                     ' The survival-grid matrices exist here, because the allocation condition
@@ -531,11 +531,11 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                     ReportPrinter.AddSectionEntry(68, 68, _sectionCount, _sectionList)
                     BuildSurvivalTable()
                 End If
-                If _numberColumn <> 0 Or _plotHeight <> 0 Then
+                If _numberColumn <> 0 Or _estimateColumnsChosen <> 0 Then
                     ReportPrinter.AddSectionEntry(82, 82, _sectionCount, _sectionList)
                     WriteEstimatesAtTimes()
                 End If
-                If _indexColumn <> 0 Or _printEnabled <> 0 Then
+                If _indexColumn <> 0 Or _boundsColumnsChosen <> 0 Then
                     ReportPrinter.AddSectionEntry(82, 82, _sectionCount, _sectionList)
                     BuildReport()
                 End If
@@ -592,33 +592,33 @@ Partial Friend NotInheritable Class WeibullReportBuilder
                 WeibullEstimators.SummarizeNonparametric(_dataSet, _weibullRows, _weibullRowsCopy)
                 ' Same threshold cap as in the single-method branch, applied once per group before
                 ' any method is fitted.
-                _varianceValue = 1.7E+308
+                _earliestFailureTime = 1.7E+308
                 With _dataSet.Groups(_groupIndex)
-                    _baseSpacing = .NumFailCensorRows + .NumIntCensorRows + .NumLeftCensorRows
+                    _failureRowCount = .NumFailCensorRows + .NumIntCensorRows + .NumLeftCensorRows
                     If .TMinFCensor <> -1.7E+308 Then
-                        If .TMinFCensor < _varianceValue Then
-                            _varianceValue = .TMinFCensor
+                        If .TMinFCensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinFCensor
                         End If
                     End If
                     If .TMinLCensor <> -1.7E+308 Then
-                        If .TMinLCensor < _varianceValue Then
-                            _varianceValue = .TMinLCensor
+                        If .TMinLCensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinLCensor
                         End If
                     End If
                     If .TMinICensor <> -1.7E+308 Then
-                        If .TMinICensor < _varianceValue Then
-                            _varianceValue = .TMinICensor
+                        If .TMinICensor < _earliestFailureTime Then
+                            _earliestFailureTime = .TMinICensor
                         End If
                     End If
-                    If _dataSet.ThresholdValue >= _varianceValue Then
-                        .wPP.Threshold.Value = _varianceValue * 0.999
-                        .wMLE.Threshold.Value = _varianceValue * 0.999
+                    If _dataSet.ThresholdValue >= _earliestFailureTime Then
+                        .wPP.Threshold.Value = _earliestFailureTime * 0.999
+                        .wMLE.Threshold.Value = _earliestFailureTime * 0.999
                     Else
                         .wPP.Threshold.Value = _dataSet.ThresholdValue
                         .wMLE.Threshold.Value = _dataSet.ThresholdValue
                     End If
                 End With
-                If _baseSpacing > 0 Then
+                If _failureRowCount > 0 Then
                     For _lastGroup = 1 To _maxIndex
                         ' Methods are visited in the order of the characters of this string table
                         ' entry. The first _maxIndex characters must each parse to a whole number
@@ -704,11 +704,11 @@ L1:
         Cursor.Current = Cursors.Default
         StringSplitter.ShowFatalError()
         Resume L0
-' Setting or data problems arrive here with the message in _outputPath. The sub ends after the
+' Setting or data problems arrive here with the message in _errorMessage. The sub ends after the
 ' message without refreshing the page display.
 L2:
         Cursor.Current = Cursors.Default
-        MsgBox(_outputPath, MsgBoxStyle.OkOnly)
+        MsgBox(_errorMessage, MsgBoxStyle.OkOnly)
     End Sub
 
 #End Region

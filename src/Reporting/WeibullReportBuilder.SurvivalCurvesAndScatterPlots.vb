@@ -3,11 +3,11 @@ Partial Friend NotInheritable Class WeibullReportBuilder
     Private Sub LoadInputs()
         ReDim _rowValues(_dataSet.NumVariables)
 
-        Call WeibullCalculations.PrepareDataRows(_dataSet, _groupLabels, _covariateTypes, _valueTypes, _labels, _cellValues, _linePlotParms, _weibullRows, _rowValues, _outputPath, _panelForm)
+        Call WeibullCalculations.PrepareDataRows(_dataSet, _groupLabels, _covariateTypes, _valueTypes, _labels, _cellValues, _linePlotParms, _weibullRows, _rowValues, _errorMessage, _panelForm)
 
         ' A non-empty output path after row preparation ends loading here, so the range spec is
         ' not parsed.
-        If Len(_outputPath) > 0 Then Exit Sub
+        If Len(_errorMessage) > 0 Then Exit Sub
 
         ProgressReporter.DoEvents()
         ' A blank range spec is replaced by the default and stored back, so later readers see the
@@ -29,8 +29,8 @@ Partial Friend NotInheritable Class WeibullReportBuilder
         ' Every probability slot starts at -1.7E+308, near the lowest Double, so a group and
         ' probability with no qualifying failure keep a value below any real time.
         For _groupIndex = 1 To _dataSet.NumGroups
-            For _colorIndex = 1 To _dataSet.NumProbabilities
-                _scatterPoints(_groupIndex, _colorIndex) = -1.7E+308
+            For _titleLineIndex = 1 To _dataSet.NumProbabilities
+                _scatterPoints(_groupIndex, _titleLineIndex) = -1.7E+308
             Next
         Next
 
@@ -40,9 +40,9 @@ Partial Friend NotInheritable Class WeibullReportBuilder
             ' Only rows with a nonzero Censor can set a time. Other rows leave the sentinel in
             ' place.
             If _weibullRows(_groupIndex2).Censor <> 0 Then
-                For _colorIndex = 1 To _dataSet.NumProbabilities
-                    If _weibullRows(_groupIndex2).SurvivalCL(1).Value < _dataSet.Probabilities(_colorIndex) Then
-                        _scatterPoints(_weibullRows(_groupIndex2).GroupNum, _colorIndex) = _weibullRows(_groupIndex2).Time
+                For _titleLineIndex = 1 To _dataSet.NumProbabilities
+                    If _weibullRows(_groupIndex2).SurvivalCL(1).Value < _dataSet.Probabilities(_titleLineIndex) Then
+                        _scatterPoints(_weibullRows(_groupIndex2).GroupNum, _titleLineIndex) = _weibullRows(_groupIndex2).Time
                     End If
                 Next
             End If

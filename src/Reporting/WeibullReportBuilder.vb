@@ -17,7 +17,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _timeValues() As Double
     Private _titlePrefix As String
     Private _xAxisMin As Double
-    Private _baseSpacing As Double
+    Private _failureRowCount As Double
     Private _axisTicks() As Double
     Private _yAxisMin As Double
     Private _yAxisMax As Double
@@ -29,7 +29,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _activeFlags() As Integer
     Private _survivalTimes() As Double
     Private _censorTimes() As Double
-    Private _outputPath As String
+    Private _errorMessage As String
     Private _panelForm As FENBEFEN.PanelFrm
     Private _factorTypes() As Factors.FactorType
     Private _groupIndex As Integer
@@ -37,7 +37,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _pageNumber As Integer
     Private _titleText As String
     Private _groupLabels() As String
-    Private _columnCount As Integer
+    Private _riskFactorVarNo As Integer
     Private _groupCodes() As Integer
     ''' <summary>
     ''' In this and the other multi-dimensional arrays, ReDim Preserve can change only the last
@@ -48,7 +48,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _cumulativeValues() As Double
     Private _lowerBoundTable(,,) As Double
     Private _lowerLimit As Double
-    Private _upperLimit As Double
+    Private _survivalTimeStep As Double
     Private _tableA(,) As Double
     Private _covarianceMatrix(,) As Double
     Private _confidenceMatrix(,) As Double
@@ -56,10 +56,10 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _survivorsByGroupB(,,) As Double
     Private _heSection As ReportTypes.HeType
     Private _firstValue As Double
-    Private _plotWidth As Integer
-    Private _plotHeight As Integer
-    Private _leftMargin As Integer
-    Private _printEnabled As Integer
+    Private _mleStorageRow As Integer
+    Private _estimateColumnsChosen As Integer
+    Private _boundsStorageRow As Integer
+    Private _boundsColumnsChosen As Integer
     Private _estimateMatrix(,) As Double
     Private _residualMatrix(,) As Double
     Private _lowerMatrix(,) As Double
@@ -73,7 +73,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _atRiskCounts() As Integer
     Private _columnIndex As Integer
     Private _labelOffsetB As Integer
-    Private _colorIndex As Integer
+    Private _titleLineIndex As Integer
     Private _groupIndex2 As Integer
     Private _rowIndex As Integer
     Private _limitCounter As Integer
@@ -98,7 +98,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _maxIndex As Integer
     Private _sumValue As Double
     Private _meanValue As Double
-    Private _varianceValue As Double
+    Private _earliestFailureTime As Double
     Private _stdDevValue As Double
     Private _rankCounts() As Integer
     Private _rankIndex As Integer
@@ -135,7 +135,7 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     ''' unsized arrays, it exists as soon as the instance does.
     ''' </summary>
     Private _rulers(10) As ReportTypes.RulerType
-    Private _rulerSpacing As Double
+    Private _percentileStdError As Double
     Private _sectionCount As Integer
     ''' <summary>
     ''' This holds two entries, indexes 0 and 1. Growing it past index 1 needs ReDim Preserve to
@@ -197,11 +197,11 @@ Friend NotInheritable Partial Class WeibullReportBuilder
     Private _pValueThreshold As Double
     Private _tableGrid(,) As Object
     Private _tableTitle As String
-    Private _hazardRatio As Double
+    Private _lowerConfidenceLimit As Double
     Private _inputValue As Double
     Private _lowerCi As Double
     Private _upperCi As Double
-    Private _survivalProbability As Double
+    Private _percentileEstimate As Double
     Private _failureProbability As Double
     Private _cdfValue As Double
     Private _residualValue As Double
