@@ -30,12 +30,12 @@ Namespace Reporting
             ReDim _chartParams.pBarLow(_flagOne)
             ReDim _chartParams.pBarUp(_flagOne)
             ReDim _valuesA(_chartParams.NumVars)
-            _meanValue = 1.7E+308
-            _deviationValue = -1.7E+308
-            _plotHeight = _meanValue
-            _plotWidth = _deviationValue
-            _plotY = 1.7E+308
-            _plotX = -1.7E+308
+            _minSampleSize = 1.7E+308
+            _maxSampleSize = -1.7E+308
+            _minXbar = _minSampleSize
+            _maxXbar = _maxSampleSize
+            _minDefectCount = 1.7E+308
+            _maxDefectCount = -1.7E+308
             Dim Seg, i, hold As Integer
             With _panelForm
                 NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(798081))
@@ -51,56 +51,56 @@ Namespace Reporting
             ReDim _xbarData(_chartParams.Last)
             ReDim _labelsA(_chartParams.Last)
             ReDim _keysB(_chartParams.Last)
-            For _tickCount = _chartParams.First To _chartParams.Last
-                If _tickCount Mod 100 = 0 Then ProgressReporter.DoEvents()
-                If FilterEngine.IsRowAllowed(_tickCount) Then
-                    _isReady = HasValidData(_tickCount)
+            For _dataRow = _chartParams.First To _chartParams.Last
+                If _dataRow Mod 100 = 0 Then ProgressReporter.DoEvents()
+                If FilterEngine.IsRowAllowed(_dataRow) Then
+                    _isReady = HasValidData(_dataRow)
                     If _isReady Then
 
-                        CellWriter.ReadRecord(_tickCount, _flagEight, _valueItems, _objectItemsA, _levelIndex)
-                        If _levelIndex Then
+                        CellWriter.ReadRecord(_dataRow, _flagEight, _valueItems, _objectItemsA, _missingCount)
+                        If _missingCount Then
                             If _chartParams.LabelVar > 0 Then
                                 ' A missing label or point label does not reject the row: its
-                                ' count is taken back off _levelIndex.
-                                If _valueItems(_cycleIndex).IsMissing Then _levelIndex = _levelIndex - 1
+                                ' count is taken back off _missingCount.
+                                If _valueItems(_cycleIndex).IsMissing Then _missingCount = _missingCount - 1
 
                             End If
 
                             If _chartParams.PointLabelVar > 0 Then
-                                If _valueItems(_cycleCount).IsMissing Then _levelIndex = _levelIndex - 1
+                                If _valueItems(_cycleCount).IsMissing Then _missingCount = _missingCount - 1
                             End If
                         End If
 
 
 
-                        If _levelIndex = 0 Then
-                            _thresholdValue = 0 : _ratioValue = 0
+                        If _missingCount = 0 Then
+                            _defectCount = 0 : _sampleSize = 0
 
-                            If _dimensionSix > 0 Then _thresholdValue = CDbl(_objectItemsA(_dimensionSix))
-                            If _columnCount > 0 Then _ratioValue = CDbl(_objectItemsA(_columnCount))
-                            If _thresholdValue < 0 Then _levelIndex = 1
-                            If _ratioValue < 0 OrElse (_ratioValue = 0 AndAlso _chartParams.ChartType <> 2) Then _levelIndex = 1
+                            If _dimensionSix > 0 Then _defectCount = CDbl(_objectItemsA(_dimensionSix))
+                            If _columnCount > 0 Then _sampleSize = CDbl(_objectItemsA(_columnCount))
+                            If _defectCount < 0 Then _missingCount = 1
+                            If _sampleSize < 0 OrElse (_sampleSize = 0 AndAlso _chartParams.ChartType <> 2) Then _missingCount = 1
 
 
                             ' For ChartType 2 the size is the count itself, with 0 mapped to 1, so
                             ' the division below never divides by zero.
-                            If _chartParams.ChartType = 2 Then _ratioValue = _thresholdValue
-                            If _chartParams.ChartType = 2 AndAlso _ratioValue = 0 Then _ratioValue = 1
+                            If _chartParams.ChartType = 2 Then _sampleSize = _defectCount
+                            If _chartParams.ChartType = 2 AndAlso _sampleSize = 0 Then _sampleSize = 1
 
                             ' Apart from ChartType 3, a count larger than its size is rejected.
-                            If _chartParams.ChartType <> 3 AndAlso _ratioValue < _thresholdValue Then _levelIndex = 1
+                            If _chartParams.ChartType <> 3 AndAlso _sampleSize < _defectCount Then _missingCount = 1
                         End If
-                        If _levelIndex = 0 Then
+                        If _missingCount = 0 Then
                             _chartParams.obscount = _chartParams.obscount + 1
-                            _xbarData(_chartParams.obscount).Row = _tickCount
+                            _xbarData(_chartParams.obscount).Row = _dataRow
                             _xbarData(_chartParams.obscount).Segment = -1
                             ' The last segment whose start is at or before the row wins. Inside
                             ' its range the row gets +segment; past its end it gets -segment;
                             ' before every start it keeps -1. Negative rows are charted but left
                             ' out of the segment sums.
                             For _bandCount = 1 To _chartParams.CalcRows.NumSegments
-                                If _chartParams.CalcRows.rFirst(_bandCount) <= _tickCount Then
-                                    If _tickCount <= _chartParams.CalcRows.RLast(_bandCount) Then
+                                If _chartParams.CalcRows.rFirst(_bandCount) <= _dataRow Then
+                                    If _dataRow <= _chartParams.CalcRows.RLast(_bandCount) Then
                                         _xbarData(_chartParams.obscount).Segment = _bandCount
                                     Else
                                         _xbarData(_chartParams.obscount).Segment = -_bandCount
@@ -110,29 +110,29 @@ Namespace Reporting
                             _rowIndex = _xbarData(_chartParams.obscount).Segment
                             ' For ChartType 2 this gives 1, or 0 when the count is 0, because the
                             ' size was set equal to the count.
-                            _xbarData(_chartParams.obscount).xbar = _thresholdValue / _ratioValue
-                            _xbarData(_chartParams.obscount).Range = _ratioValue
-                            _xbarData(_chartParams.obscount).Ewmaxbar = _thresholdValue
+                            _xbarData(_chartParams.obscount).xbar = _defectCount / _sampleSize
+                            _xbarData(_chartParams.obscount).Range = _sampleSize
+                            _xbarData(_chartParams.obscount).Ewmaxbar = _defectCount
 
                             If _rowIndex > 0 Then
-                                _chartParams.dsum(_rowIndex) = _chartParams.dsum(_rowIndex) + _thresholdValue
-                                _chartParams.nSum(_rowIndex) = _chartParams.nSum(_rowIndex) + _ratioValue
+                                _chartParams.dsum(_rowIndex) = _chartParams.dsum(_rowIndex) + _defectCount
+                                _chartParams.nSum(_rowIndex) = _chartParams.nSum(_rowIndex) + _sampleSize
                                 _chartParams.Count(_rowIndex) = _chartParams.Count(_rowIndex) + 1
                             End If
                             'compute global stats
-                            MathHelper.WidenRange(_ratioValue, _meanValue, _deviationValue)
-                            MathHelper.WidenRange(_xbarData(_chartParams.obscount).xbar, _plotHeight, _plotWidth)
-                            MathHelper.WidenRange(_thresholdValue, _plotY, _plotX)
+                            MathHelper.WidenRange(_sampleSize, _minSampleSize, _maxSampleSize)
+                            MathHelper.WidenRange(_xbarData(_chartParams.obscount).xbar, _minXbar, _maxXbar)
+                            MathHelper.WidenRange(_defectCount, _minDefectCount, _maxDefectCount)
                             ' get eventual point labels and labels
                             If _chartParams.LabelVar > 0 Then
-                                _noteText = CStr(_objectItemsA(_chartParams.LabelVar))
-                                If _noteText > "" Then _labelsA(_chartParams.obscount) = _noteText Else _labelsA(_chartParams.obscount) = Format(_tickCount, "")
+                                _recordLabel = CStr(_objectItemsA(_chartParams.LabelVar))
+                                If _recordLabel > "" Then _labelsA(_chartParams.obscount) = _recordLabel Else _labelsA(_chartParams.obscount) = Format(_dataRow, "")
                             Else
-                                _labelsA(_chartParams.obscount) = Format(_tickCount, "")
+                                _labelsA(_chartParams.obscount) = Format(_dataRow, "")
                             End If
                             If _chartParams.PointLabelVar > 0 Then
-                                _noteText = CStr(_objectItemsA(_chartParams.PointLabelVar))
-                                If _noteText > "" Then _keysB(_chartParams.obscount) = _noteText Else _keysB(_chartParams.obscount) = ""
+                                _recordLabel = CStr(_objectItemsA(_chartParams.PointLabelVar))
+                                If _recordLabel > "" Then _keysB(_chartParams.obscount) = _recordLabel Else _keysB(_chartParams.obscount) = ""
                             Else
                                 _keysB(_chartParams.obscount) = ""
                             End If
@@ -190,54 +190,54 @@ Namespace Reporting
                 If _chartParams.ChartType <= 1 Then
                     ' Binomial spread sqrt(p(1-p)). With p = 0.025 this is about 0.156. The other
                     ' types use the Poisson form sqrt(c).
-                    _marginTop = Math.Sqrt(_matrixValues(_rowIndex, _columnIndex) * (1.0# - _matrixValues(_rowIndex, _columnIndex)))
+                    _unitSigma = Math.Sqrt(_matrixValues(_rowIndex, _columnIndex) * (1.0# - _matrixValues(_rowIndex, _columnIndex)))
                 Else
-                    _marginTop = Math.Sqrt(_matrixValues(_rowIndex, _columnIndex))
+                    _unitSigma = Math.Sqrt(_matrixValues(_rowIndex, _columnIndex))
                 End If
-                _marginRight = 1.7E+308
-                _marginLeft = -1.7E+308
+                _lowestLimit = 1.7E+308
+                _highestLimit = -1.7E+308
                 _chartParams.pBarLow(_rowIndex) = 1.7E+308
                 _chartParams.pBarUp(_rowIndex) = -1.7E+308
                 ' Uses Abs(Segment), so rows past a segment's end, and rows marked -1, get that
                 ' segment's limits without having counted toward its center.
-                For _colorIndex = 1 To _chartParams.obscount
-                    If _colorIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
-                    If Math.Abs(_xbarData(_colorIndex).Segment) = _rowIndex Then
+                For _xbarIndex = 1 To _chartParams.obscount
+                    If _xbarIndex Mod 100 = 0 Then ProgressReporter.DoEvents()
+                    If Math.Abs(_xbarData(_xbarIndex).Segment) = _rowIndex Then
 
-                        _ratioValue = _xbarData(_colorIndex).Range
+                        _sampleSize = _xbarData(_xbarIndex).Range
 
 
-                        _spreadValue = _matrixValues(_rowIndex, _columnIndex)
+                        _segmentCenter = _matrixValues(_rowIndex, _columnIndex)
                         Select Case _chartParams.ChartType
                             Case 0
-                                _xbarData(_colorIndex).SSTotal = CDbl(_xbarData(_colorIndex).xbar)
+                                _xbarData(_xbarIndex).SSTotal = CDbl(_xbarData(_xbarIndex).xbar)
                                 ' Spread is scaled by the row's own size. For example, 0.156 /
                                 ' sqrt(50) is about 0.022.
-                                _centerValue = _marginTop / Math.Sqrt(_ratioValue)
-                                XbarLimitCalculator2.UpdateControlLimits(_spreadValue, _centerValue, _colorIndex, _rowIndex, _chartParams, _xbarData, _marginRight, _marginLeft)
-                                _xbarData(_colorIndex).Rprilimits.Upper = _chartParams.UpperSpec
-                                _xbarData(_colorIndex).Rprilimits.Lower = _chartParams.LowerSpec
+                                _pointSigma = _unitSigma / Math.Sqrt(_sampleSize)
+                                XbarLimitCalculator2.UpdateControlLimits(_segmentCenter, _pointSigma, _xbarIndex, _rowIndex, _chartParams, _xbarData, _lowestLimit, _highestLimit)
+                                _xbarData(_xbarIndex).Rprilimits.Upper = _chartParams.UpperSpec
+                                _xbarData(_xbarIndex).Rprilimits.Lower = _chartParams.LowerSpec
                             Case 1
                                 ' Here center, spread and spec limits are all scaled by the size
                                 ' n, so the plotted value is the raw count.
-                                _spreadValue = _spreadValue * _ratioValue
-                                _xbarData(_colorIndex).SSTotal = _xbarData(_colorIndex).Ewmaxbar
-                                _centerValue = _marginTop * Math.Sqrt(_ratioValue)
-                                XbarLimitCalculator2.UpdateControlLimits(_spreadValue, _centerValue, _colorIndex, _rowIndex, _chartParams, _xbarData, _marginRight, _marginLeft)
-                                _xbarData(_colorIndex).Rprilimits.Upper = _chartParams.UpperSpec * _ratioValue
-                                _xbarData(_colorIndex).Rprilimits.Lower = _chartParams.LowerSpec * _ratioValue
+                                _segmentCenter = _segmentCenter * _sampleSize
+                                _xbarData(_xbarIndex).SSTotal = _xbarData(_xbarIndex).Ewmaxbar
+                                _pointSigma = _unitSigma * Math.Sqrt(_sampleSize)
+                                XbarLimitCalculator2.UpdateControlLimits(_segmentCenter, _pointSigma, _xbarIndex, _rowIndex, _chartParams, _xbarData, _lowestLimit, _highestLimit)
+                                _xbarData(_xbarIndex).Rprilimits.Upper = _chartParams.UpperSpec * _sampleSize
+                                _xbarData(_xbarIndex).Rprilimits.Lower = _chartParams.LowerSpec * _sampleSize
                             Case 2
-                                _xbarData(_colorIndex).SSTotal = _xbarData(_colorIndex).Ewmaxbar
-                                _centerValue = _marginTop
-                                XbarLimitCalculator2.UpdateControlLimits(_spreadValue, _centerValue, _colorIndex, _rowIndex, _chartParams, _xbarData, _marginRight, _marginLeft)
-                                _xbarData(_colorIndex).Rprilimits.Upper = _chartParams.UpperSpec
-                                _xbarData(_colorIndex).Rprilimits.Lower = _chartParams.LowerSpec
+                                _xbarData(_xbarIndex).SSTotal = _xbarData(_xbarIndex).Ewmaxbar
+                                _pointSigma = _unitSigma
+                                XbarLimitCalculator2.UpdateControlLimits(_segmentCenter, _pointSigma, _xbarIndex, _rowIndex, _chartParams, _xbarData, _lowestLimit, _highestLimit)
+                                _xbarData(_xbarIndex).Rprilimits.Upper = _chartParams.UpperSpec
+                                _xbarData(_xbarIndex).Rprilimits.Lower = _chartParams.LowerSpec
                             Case 3
-                                _xbarData(_colorIndex).SSTotal = _xbarData(_colorIndex).Ewmaxbar / _xbarData(_colorIndex).Range
-                                _centerValue = _marginTop / Math.Sqrt(_ratioValue)
-                                XbarLimitCalculator2.UpdateControlLimits(_spreadValue, _centerValue, _colorIndex, _rowIndex, _chartParams, _xbarData, _marginRight, _marginLeft)
-                                _xbarData(_colorIndex).Rprilimits.Upper = _chartParams.UpperSpec
-                                _xbarData(_colorIndex).Rprilimits.Lower = _chartParams.LowerSpec
+                                _xbarData(_xbarIndex).SSTotal = _xbarData(_xbarIndex).Ewmaxbar / _xbarData(_xbarIndex).Range
+                                _pointSigma = _unitSigma / Math.Sqrt(_sampleSize)
+                                XbarLimitCalculator2.UpdateControlLimits(_segmentCenter, _pointSigma, _xbarIndex, _rowIndex, _chartParams, _xbarData, _lowestLimit, _highestLimit)
+                                _xbarData(_xbarIndex).Rprilimits.Upper = _chartParams.UpperSpec
+                                _xbarData(_xbarIndex).Rprilimits.Lower = _chartParams.LowerSpec
                         End Select
                     End If
                 Next
@@ -256,12 +256,12 @@ Namespace Reporting
                     _permutation(_rowIndex) = _chartParams.Last
                 Next
                 ReDim _ranks(_flagOne)
-                For _colorIndex = 1 To _chartParams.obscount
-                    _rowIndex = System.Math.Abs(_xbarData(_colorIndex).Segment)
+                For _xbarIndex = 1 To _chartParams.obscount
+                    _rowIndex = System.Math.Abs(_xbarData(_xbarIndex).Segment)
                     If _rowIndex > 0 Then
-                        _tickCount = _xbarData(_colorIndex).Row
-                        If _tickCount > _ranks(_rowIndex) Then _ranks(_rowIndex) = _tickCount
-                        If _tickCount < _permutation(_rowIndex) Then _permutation(_rowIndex) = _tickCount
+                        _dataRow = _xbarData(_xbarIndex).Row
+                        If _dataRow > _ranks(_rowIndex) Then _ranks(_rowIndex) = _dataRow
+                        If _dataRow < _permutation(_rowIndex) Then _permutation(_rowIndex) = _dataRow
                     End If
                 Next
             End If

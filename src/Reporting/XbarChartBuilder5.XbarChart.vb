@@ -38,32 +38,32 @@ Namespace Reporting
                 Row = 44
                 Iflag = 45
 
-                ' _colorIndex is a field used as the loop counter, so after the loop it holds
+                ' _xbarIndex is a field used as the loop counter, so after the loop it holds
                 ' obscount + 1.
-                For _colorIndex = 1 To _chartParams.obscount
+                For _xbarIndex = 1 To _chartParams.obscount
                     ' ChartType 0 plots subgroup means against the center line in _matrixValues.
                     ' Other types plot SSTotal against EwmaRbar.
                     If _chartParams.ChartType = 0 Then
                         If _chartParams.PrimaryFlag = 0 Then
-                            DensityPlotTypes.AddXbarPoints(_colorIndex, _xbarData(_colorIndex).xbar, True, data(1).Groups(1), _xbarData(_colorIndex).Xruns, _labelsA(_colorIndex), "", _keysB(_colorIndex))
+                            DensityPlotTypes.AddXbarPoints(_xbarIndex, _xbarData(_xbarIndex).xbar, True, data(1).Groups(1), _xbarData(_xbarIndex).Xruns, _labelsA(_xbarIndex), "", _keysB(_xbarIndex))
                         Else
-                            DensityPlotTypes.AddXbarPoints(_colorIndex, _xbarData(_colorIndex).xbar, _xbarData(_colorIndex).xbar > _xbarData(_colorIndex).XPriLimits.Upper Or _xbarData(_colorIndex).xbar < _xbarData(_colorIndex).XPriLimits.Lower, data(1).Groups(1), _xbarData(_colorIndex).Xruns, _labelsA(_colorIndex), "", _keysB(_colorIndex))
+                            DensityPlotTypes.AddXbarPoints(_xbarIndex, _xbarData(_xbarIndex).xbar, _xbarData(_xbarIndex).xbar > _xbarData(_xbarIndex).XPriLimits.Upper Or _xbarData(_xbarIndex).xbar < _xbarData(_xbarIndex).XPriLimits.Lower, data(1).Groups(1), _xbarData(_xbarIndex).Xruns, _labelsA(_xbarIndex), "", _keysB(_xbarIndex))
                         End If
                     Else
                         If _chartParams.PrimaryFlag = 0 Then
-                            DensityPlotTypes.AddXbarPoints(_colorIndex, _xbarData(_colorIndex).SSTotal, True, data(1).Groups(1), _xbarData(_colorIndex).Xruns, _labelsA(_colorIndex), "", _keysB(_colorIndex))
+                            DensityPlotTypes.AddXbarPoints(_xbarIndex, _xbarData(_xbarIndex).SSTotal, True, data(1).Groups(1), _xbarData(_xbarIndex).Xruns, _labelsA(_xbarIndex), "", _keysB(_xbarIndex))
                         Else
-                            DensityPlotTypes.AddXbarPoints(_colorIndex, _xbarData(_colorIndex).SSTotal, _xbarData(_colorIndex).SSTotal > _xbarData(_colorIndex).XPriLimits.Upper Or _xbarData(_colorIndex).SSTotal < _xbarData(_colorIndex).XPriLimits.Lower, data(1).Groups(1), _xbarData(_colorIndex).Xruns, _labelsA(_colorIndex), "", _keysB(_colorIndex))
+                            DensityPlotTypes.AddXbarPoints(_xbarIndex, _xbarData(_xbarIndex).SSTotal, _xbarData(_xbarIndex).SSTotal > _xbarData(_xbarIndex).XPriLimits.Upper Or _xbarData(_xbarIndex).SSTotal < _xbarData(_xbarIndex).XPriLimits.Lower, data(1).Groups(1), _xbarData(_xbarIndex).Xruns, _labelsA(_xbarIndex), "", _keysB(_xbarIndex))
                         End If
                     End If
                     ' Add the mean line segments.
                     If _chartParams.ChartType = 0 Then
-                        DensityPlotTypes.AddPlotPoint(_colorIndex, _matrixValues(_xbarData(_colorIndex).Segment, _columnIndex), data(2).Groups(1))
+                        DensityPlotTypes.AddPlotPoint(_xbarIndex, _matrixValues(_xbarData(_xbarIndex).Segment, _columnIndex), data(2).Groups(1))
                     Else
-                        DensityPlotTypes.AddPlotPoint(_colorIndex, _xbarData(_colorIndex).EwmaRbar, data(2).Groups(1))
+                        DensityPlotTypes.AddPlotPoint(_xbarIndex, _xbarData(_xbarIndex).EwmaRbar, data(2).Groups(1))
                     End If
-                    If _chartParams.PrimaryFlag Then DensityPlotTypes.AddPlotPoint(_colorIndex, _xbarData(_colorIndex).XPriLimits.Lower, _xbarData(_colorIndex).XPriLimits.Upper, data(4).Groups(1))
-                    If _chartParams.SecondaryFlag Then DensityPlotTypes.AddPlotPoint(_colorIndex, _xbarData(_colorIndex).XSecLimits.Lower, _xbarData(_colorIndex).XSecLimits.Upper, data(5).Groups(1))
+                    If _chartParams.PrimaryFlag Then DensityPlotTypes.AddPlotPoint(_xbarIndex, _xbarData(_xbarIndex).XPriLimits.Lower, _xbarData(_xbarIndex).XPriLimits.Upper, data(4).Groups(1))
+                    If _chartParams.SecondaryFlag Then DensityPlotTypes.AddPlotPoint(_xbarIndex, _xbarData(_xbarIndex).XSecLimits.Lower, _xbarData(_xbarIndex).XSecLimits.Upper, data(5).Groups(1))
 
                     lineKind = DensityPlotTypes.PlotLineKind.Start
                     For Mult = 3 To 1 Step -1
@@ -75,24 +75,24 @@ Namespace Reporting
                                 ' bands are 7 to 13, 8 to 12 and 9 to 11. When PrimaryMult is zero
                                 ' or negative, delx stays 0 to avoid dividing by zero, and all
                                 ' three bands collapse onto the center line.
-                                delx = (_xbarData(_colorIndex).XPriLimits.Upper - _matrixValues(_xbarData(_colorIndex).Segment, _columnIndex)) / _chartParams.PrimaryMult
+                                delx = (_xbarData(_xbarIndex).XPriLimits.Upper - _matrixValues(_xbarData(_xbarIndex).Segment, _columnIndex)) / _chartParams.PrimaryMult
                             Else
                                 delx = 0
                             End If
-                            hi = _matrixValues(_xbarData(_colorIndex).Segment, _columnIndex) + delx * Mult
-                            lo = _matrixValues(_xbarData(_colorIndex).Segment, _columnIndex) + delx * -Mult
+                            hi = _matrixValues(_xbarData(_xbarIndex).Segment, _columnIndex) + delx * Mult
+                            lo = _matrixValues(_xbarData(_xbarIndex).Segment, _columnIndex) + delx * -Mult
                         Else
                             If _chartParams.PrimaryMult > 0 Then
-                                delx = (_xbarData(_colorIndex).XPriLimits.Upper - _xbarData(_colorIndex).EwmaRbar) / _chartParams.PrimaryMult
+                                delx = (_xbarData(_xbarIndex).XPriLimits.Upper - _xbarData(_xbarIndex).EwmaRbar) / _chartParams.PrimaryMult
                             Else
                                 delx = 0
                             End If
-                            hi = _xbarData(_colorIndex).EwmaRbar + delx * Mult
-                            lo = _xbarData(_colorIndex).EwmaRbar + delx * -Mult
+                            hi = _xbarData(_xbarIndex).EwmaRbar + delx * Mult
+                            lo = _xbarData(_xbarIndex).EwmaRbar + delx * -Mult
                         End If
                         ' lineKind is used directly as an index into data, so Start and the two
                         ' kinds after it must fall within 0 to 9.
-                        DensityPlotTypes.AddPlotPoint(_colorIndex, lo, hi, data(lineKind).Groups(1))
+                        DensityPlotTypes.AddPlotPoint(_xbarIndex, lo, hi, data(lineKind).Groups(1))
                         lineKind = CType(lineKind + 1, DensityPlotTypes.PlotLineKind)
                     Next
                 Next
@@ -186,11 +186,11 @@ Namespace Reporting
             ' _orderArray must have at least two elements.
             _orderArray(1) = 1
 
-            For _pageNumber = 1 To _chartParams.obscount
+            For _storedPoint = 1 To _chartParams.obscount
                 ' Lets the form process messages every 500 subgroups, and once more after the
                 ' loop, so long runs do not freeze the UI.
-                If _pageNumber Mod 500 = 0 Then ProgressReporter.DoEvents()
-                CellWriter.WriteStorageValue(_xbarData(_pageNumber).xbar, 1, 1, _xbarData(_pageNumber).Row, _orderArray, _matrixIndices)
+                If _storedPoint Mod 500 = 0 Then ProgressReporter.DoEvents()
+                CellWriter.WriteStorageValue(_xbarData(_storedPoint).xbar, 1, 1, _xbarData(_storedPoint).Row, _orderArray, _matrixIndices)
             Next
             ProgressReporter.DoEvents()
         End Sub

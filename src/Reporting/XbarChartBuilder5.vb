@@ -35,7 +35,7 @@ Friend NotInheritable Partial Class XbarChartBuilder5
 	
 	Dim _subtitleText As String
 	
-	Dim _pageNumber As Integer
+	Dim _storedPoint As Integer
 	
 	Dim _labelText2 As String
 	
@@ -59,45 +59,45 @@ Friend NotInheritable Partial Class XbarChartBuilder5
 	
 	Dim _groupIndex As Integer
 	
-	Dim _centerValue As Double
+	Dim _pointSigma As Double
 	
-	Dim _spreadValue As Double
+	Dim _segmentCenter As Double
 	
-	Dim _colorIndex As Integer
+	Dim _xbarIndex As Integer
 	
-	Dim _marginLeft As Double
+	Dim _highestLimit As Double
 	
-	Dim _marginRight As Double
+	Dim _lowestLimit As Double
 	
-	Dim _marginTop As Double
+	Dim _unitSigma As Double
 	
 	Dim _columnIndex As Integer
 	
 	Dim _baselineValue As Double
 	
-	Dim _noteText As String
+	Dim _recordLabel As String
 	
 	Dim _rowIndex As Integer
 	
-	Dim _ratioValue As Double
+	Dim _sampleSize As Double
 	
-	Dim _thresholdValue As Double
+	Dim _defectCount As Double
 	
-	Dim _levelIndex As Integer
+	Dim _missingCount As Integer
 	
-	Dim _tickCount As Integer
+	Dim _dataRow As Integer
 	
-	Dim _plotX As Double
+	Dim _maxDefectCount As Double
 	
-	Dim _plotY As Double
+	Dim _minDefectCount As Double
 	
-	Dim _plotWidth As Double
+	Dim _maxXbar As Double
 	
-	Dim _plotHeight As Double
+	Dim _minXbar As Double
 	
-	Dim _deviationValue As Double
+	Dim _maxSampleSize As Double
 	
-	Dim _meanValue As Double
+	Dim _minSampleSize As Double
 	
 	Dim _flagOne As Integer
 	
