@@ -63,16 +63,16 @@ Namespace Reporting
             End If
             ' -1.7E+308 is the missing-value marker. Power stays missing when there is no F-ratio
             ' or no error degrees of freedom.
-            _alphaValue = -1.7E+308
+            _power = -1.7E+308
             If _modelResults.FRatio <> -1.7E+308 Then
-                _maxX = _modelResults.Nax
+                _modelDf = _modelResults.Nax
                 _savedDfe = _modelResults.DFe
                 If _savedDfe > 0 Then
                     ' Power is 1 minus the noncentral F distribution at the critical F, with
                     ' noncentrality Nax * FRatio. For example, Nax = 3 and FRatio = 4 give a
                     ' noncentrality of 12.
-                    _adjustedRatio = NormalDistribution.FDistInverse(1.0# - _modelResults.AlphaTests, _maxX, _savedDfe)
-                    _alphaValue = 1 - NormalDistribution.NoncentralFDist(_adjustedRatio, _maxX, _savedDfe, _maxX * _modelResults.FRatio)
+                    _criticalF = NormalDistribution.FDistInverse(1.0# - _modelResults.AlphaTests, _modelDf, _savedDfe)
+                    _power = 1 - NormalDistribution.NoncentralFDist(_criticalF, _modelDf, _savedDfe, _modelDf * _modelResults.FRatio)
                 End If
             End If
             ' A negative R² counts as unavailable and leaves the cell blank.
@@ -81,7 +81,7 @@ Namespace Reporting
             Else
                 _rowValues(3) = ""
             End If
-            ReportPrinter.WriteRow(_labelTexts(19), 0, _modelResults.Nax, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FRatio, _modelResults.Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FFProb, _modelResults.Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_alphaValue, _modelResults.Fmt(8)), DecimalPlaces, _header)
+            ReportPrinter.WriteRow(_labelTexts(19), 0, _modelResults.Nax, DecimalPlaces, _rowValues(3), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.SSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.MSModel, _modelResults.Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FRatio, _modelResults.Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(_modelResults.FFProb, _modelResults.Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_power, _modelResults.Fmt(8)), DecimalPlaces, _header)
             ' The error row shows the unexplained share, 1 - R².
             If _modelResults.RSquare >= 0 Then
                 _rowValues(3) = ValueFormatter.FormatValue(1.0# - _modelResults.RSquare, _modelResults.Fmt(2))

@@ -49,15 +49,15 @@ Partial Friend NotInheritable Class ReportBuilder24
 		If Mdl.NoInt = 0 Then ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1 - Mdl.NoInt, DecimalPlaces, "", 0, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(SSMean, Fmt(6)), DecimalPlaces, _header)
 		' -1.7E+308 marks a value as missing. The model power keeps it unless the model F-ratio
 		' exists and the error df is positive.
-		_alphaValue = -1.7E+308
+		_power = -1.7E+308
 		If FRatio <> -1.7E+308 Then
-			_maxX = NAX
+			_modelDf = NAX
 			_savedDfe = DFe
 			' Power is the upper tail of a noncentral F at the critical F for 1 - AlphaTests. The
 			' noncentrality is numerator df times the observed F, e.g. 3 × 4.2 = 12.6.
-			If _savedDfe > 0 Then _adjustedRatio = NormalDistribution.InverseF(1.0# - AlphaTests, _maxX, _savedDfe) : _alphaValue = 1.0# - NormalDistribution.NoncentralF(_adjustedRatio, _maxX, _savedDfe, _maxX * FRatio)
+			If _savedDfe > 0 Then _criticalF = NormalDistribution.InverseF(1.0# - AlphaTests, _modelDf, _savedDfe) : _power = 1.0# - NormalDistribution.NoncentralF(_criticalF, _modelDf, _savedDfe, _modelDf * FRatio)
 		End If
-		ReportPrinter.WriteRow(StringTable.GetString(584088), 0, NAX, DecimalPlaces, ValueFormatter.FormatValue(RSquare, Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(SSModel, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSModel, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(FRatio, Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(FFProb, Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_alphaValue, Fmt(8)), DecimalPlaces, _header)
+		ReportPrinter.WriteRow(StringTable.GetString(584088), 0, NAX, DecimalPlaces, ValueFormatter.FormatValue(RSquare, Fmt(2)), DecimalPlaces, ValueFormatter.FormatValue(SSModel, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(MSModel, Fmt(6)), DecimalPlaces, ValueFormatter.FormatValue(FRatio, Fmt(12)), DecimalPlaces, ValueFormatter.FormatValue(FFProb, Fmt(8)), DecimalPlaces, ValueFormatter.FormatValue(_power, Fmt(8)), DecimalPlaces, _header)
 		_linesOnPage = 1
 
 		' The start index shifts with NoInt. With an intercept term 1 is skipped, and without one
@@ -67,14 +67,14 @@ Partial Friend NotInheritable Class ReportBuilder24
 				NoteWriter.AppendText(.RichTextBox_Notes, StringTable.GetString(1164037) & _rowIndex & StringTable.GetString(325985) & Mdl.NumTerms)
 			End With
 
-			_leftMargin = 0
+			_termFound = 0
 			' A term gets a row only if one of the first NAX entries of i, offset by 1 - NoInt,
-			' maps to a df entry of this term. _leftMargin is used as the found flag.
+			' maps to a df entry of this term. _termFound is used as the found flag.
 			For _firstIndex = 1 To NAX
 				_labelDecimals = i(_firstIndex) + (1 - Mdl.NoInt)
-				If Mdl.df(_labelDecimals).Term = _rowIndex Then _leftMargin = 1 : Exit For
+				If Mdl.df(_labelDecimals).Term = _rowIndex Then _termFound = 1 : Exit For
 			Next _firstIndex
-			If _leftMargin = 1 Then
+			If _termFound = 1 Then
 				' A count of 0 comes from the page-limit check below, so the title and headings
 				' are repeated before the next row.
 				If _linesOnPage = 0 Then
@@ -90,32 +90,32 @@ Partial Friend NotInheritable Class ReportBuilder24
 				End If
 				' The term's sum of squares is SSModel minus R2 × SST, e.g. 50 - 0.4 × 100 = 10.
 				' It is clamped at zero next.
-				_axisMin = SSModel - Mdl.Terms(_rowIndex).R2 * SST
+				_termSumOfSquares = SSModel - Mdl.Terms(_rowIndex).R2 * SST
 
-				If _axisMin < 0 Then _axisMin = 0
+				If _termSumOfSquares < 0 Then _termSumOfSquares = 0
 				' The share of variance is 0 when SSTotal is not positive, which avoids a zero
 				' divide, e.g. 10 / 120 ≈ 0.083.
-				If SSTotal > 0 Then _predictedValue = _axisMin / SSTotal Else _predictedValue = 0
-				_minX = Mdl.Terms(_rowIndex).NumDF
-				_ratio = _axisMin / _minX
+				If SSTotal > 0 Then _predictedValue = _termSumOfSquares / SSTotal Else _predictedValue = 0
+				_termDf = Mdl.Terms(_rowIndex).NumDF
+				_termMeanSquare = _termSumOfSquares / _termDf
 				' F, probability and power need a positive error mean square. Otherwise all three
 				' take the missing marker.
 				If MSError > 0 Then
-					_intercept = _ratio / MSError
-					_beta = 1.0# - NormalDistribution.FCdf(_intercept, _minX, DFe)
-					If DFe > 0 Then _adjustedRatio = NormalDistribution.InverseF(1.0# - AlphaTests, _minX, DFe) : _alphaValue = 1.0# - NormalDistribution.NoncentralF(_adjustedRatio, _minX, DFe, _minX * _intercept)
+					_termF = _termMeanSquare / MSError
+					_termProbability = 1.0# - NormalDistribution.FCdf(_termF, _termDf, DFe)
+					If DFe > 0 Then _criticalF = NormalDistribution.InverseF(1.0# - AlphaTests, _termDf, DFe) : _power = 1.0# - NormalDistribution.NoncentralF(_criticalF, _termDf, DFe, _termDf * _termF)
 				Else
-					_intercept = -1.7E+308 : _beta = -1.7E+308 : _alphaValue = -1.7E+308
+					_termF = -1.7E+308 : _termProbability = -1.7E+308 : _power = -1.7E+308
 				End If
 				_rowValues = New Object(8) {}
 				_rowValues(1) = Mdl.Terms(_rowIndex).NameCase
-				_rowValues(2) = _minX
+				_rowValues(2) = _termDf
 				_rowValues(3) = ValueFormatter.FormatValue(_predictedValue, Fmt(2))
-				_rowValues(4) = ValueFormatter.FormatValue(_axisMin, Fmt(6))
-				_rowValues(5) = ValueFormatter.FormatValue(_ratio, Fmt(6))
-				_rowValues(6) = ValueFormatter.FormatValue(_intercept, Fmt(12))
-				_rowValues(7) = ValueFormatter.FormatValue(_beta, Fmt(8))
-				_rowValues(8) = ValueFormatter.FormatValue(_alphaValue, Fmt(8))
+				_rowValues(4) = ValueFormatter.FormatValue(_termSumOfSquares, Fmt(6))
+				_rowValues(5) = ValueFormatter.FormatValue(_termMeanSquare, Fmt(6))
+				_rowValues(6) = ValueFormatter.FormatValue(_termF, Fmt(12))
+				_rowValues(7) = ValueFormatter.FormatValue(_termProbability, Fmt(8))
+				_rowValues(8) = ValueFormatter.FormatValue(_power, Fmt(8))
 				ReportPrinter.WriteCellRow(8, SkipChars, _rowValues, DecimalPlaces, _header)
 				_linesOnPage = _linesOnPage + 1
 				If ReportSettings.PageLayout.CurrentPage > ReportSettings.PageLayout.PageLimit Then _linesOnPage = 0

@@ -15,15 +15,15 @@ Partial Friend NotInheritable Class ReportBuilder24
         ' With N=0 the ratios below would divide by zero, so fixed values of 100 are used instead.
         ' For example, P=4 and N=100 give 0.08, 0.12 and 0.4.
         If _modelResults.N > 0 Then
-            _scale = 2 * _modelResults.P / _modelResults.N
+            _hatCutoff = 2 * _modelResults.P / _modelResults.N
             _stepSize = 2.5
-            _residualSum = 3 * _modelResults.P / _modelResults.N
-            _rSquared = 2 * System.Math.Sqrt(_modelResults.P / _modelResults.N)
+            _highHatCutoff = 3 * _modelResults.P / _modelResults.N
+            _dffitsCutoff = 2 * System.Math.Sqrt(_modelResults.P / _modelResults.N)
         Else
-            _scale = 100
+            _hatCutoff = 100
             _stepSize = 100
-            _residualSum = 100
-            _rSquared = 100
+            _highHatCutoff = 100
+            _dffitsCutoff = 100
         End If
         _modelResults.Press = 0
         _modelResults.PressAbs = 0
@@ -242,8 +242,8 @@ Partial Friend NotInheritable Class ReportBuilder24
             ' Sorting comes after the moment calculation and before the Shapiro-Wilk and
             ' Anderson-Darling tests, which work on the ordered sample.
             ArraySorter.Sort(_modelResults.NumNoMissResid, _modelResults.A.Resid)
-            Sampler.ComputeWilkProb((_modelResults.NumNoMissResid), _modelResults.A.Resid, _modelResults.SWilk, _modelResults.SWilkProb, _topMargin)
-            Sampler.AndersonDarling((_modelResults.NumNoMissResid), _modelResults.A.Resid, 2, _modelResults.AndersonDarling, _modelResults.ADProb, _topMargin)
+            Sampler.ComputeWilkProb((_modelResults.NumNoMissResid), _modelResults.A.Resid, _modelResults.SWilk, _modelResults.SWilkProb, _normalityStatus)
+            Sampler.AndersonDarling((_modelResults.NumNoMissResid), _modelResults.A.Resid, 2, _modelResults.AndersonDarling, _modelResults.ADProb, _normalityStatus)
             ProgressReporter.DoEvents()
         End If
 

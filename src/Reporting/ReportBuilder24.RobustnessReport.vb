@@ -84,7 +84,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             ' A t value of -1.7E+308 marks a coefficient with no test; power then gets the same
             ' marker and the reject label stays empty.
             If _modelResults.Mat.TvBeta(_rowIndex) <> -1.7E+308 Then
-                _alphaValue = NormalDistribution.TTestPower(0, _modelResults.Mat.TvBeta(_rowIndex), _modelResults.df, _modelResults.AlphaTests)
+                _power = NormalDistribution.TTestPower(0, _modelResults.Mat.TvBeta(_rowIndex), _modelResults.df, _modelResults.AlphaTests)
 
                 ' A p value equal to AlphaTests counts as a reject.
                 If _modelResults.Mat.TpBeta(_rowIndex) <= _modelResults.AlphaTests Then
@@ -93,7 +93,7 @@ Partial Friend NotInheritable Class ReportBuilder24
                     _alphaLabel = StringTable.GetString(199621)
                 End If
             Else
-                _alphaValue = -1.7E+308
+                _power = -1.7E+308
             End If
 
             ' The array is reallocated for every row, so no value carries over. Index 0 is left
@@ -107,7 +107,7 @@ Partial Friend NotInheritable Class ReportBuilder24
             _rowValues(5) = ValueFormatter.FormatValue(_modelResults.Mat.TvBeta(_rowIndex), _modelResults.Fmt(12))
             _rowValues(6) = ValueFormatter.FormatValue(_modelResults.Mat.TpBeta(_rowIndex), _modelResults.Fmt(8))
             _rowValues(7) = _alphaLabel
-            _rowValues(8) = ValueFormatter.FormatValue(_alphaValue, _modelResults.Fmt(8))
+            _rowValues(8) = ValueFormatter.FormatValue(_power, _modelResults.Fmt(8))
 
             ReportPrinter.WriteCellRow(8, _modelResults.SkipChars, _rowValues, DecimalPlaces, _header)
 

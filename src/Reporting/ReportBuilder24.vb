@@ -11,7 +11,7 @@ Partial Friend NotInheritable Class ReportBuilder24
     Private _rowsPerPage As Integer
     Private ColumnIndex As Integer
     Private ColumnCounter As Integer
-    Private _residualSum As Double
+    Private _highHatCutoff As Double
     ''' <summary>
     ''' Visual Basic ignores case, so only the leading underscore keeps DecimalPlaces apart from
     ''' _decimalPlaces. The same holds for RowIndex and _rowIndex, and for SectionCount and
@@ -21,8 +21,8 @@ Partial Friend NotInheritable Class ReportBuilder24
     Private _alphaLabel As String
     Private _pageIndex As Integer
     Private _columnCount As Integer
-    Private _minX As Double
-    Private _maxX As Double
+    Private _termDf As Double
+    Private _modelDf As Double
     Private _dfEntered As Double
     Private _dfRemaining As Double
     Private _savedDfe As Double
@@ -33,11 +33,11 @@ Partial Friend NotInheritable Class ReportBuilder24
     ''' or calling UBound before that throws.
     ''' </summary>
     Private _coefficientMatrix(,) As Double
-    Private _rSquared As Double
+    Private _dffitsCutoff As Double
     Private _reportMode As Integer
-    Private _adjustedRatio As Double
-    Private _beta As Double
-    Private _intercept As Double
+    Private _criticalF As Double
+    Private _termProbability As Double
+    Private _termF As Double
     Private _panelForm As FENBEFEN.PanelFrm
     Private _valueKind As DataTypes.ValueType
     Private _slope As Double
@@ -46,15 +46,15 @@ Partial Friend NotInheritable Class ReportBuilder24
     ''' for Nothing.
     ''' </summary>
     Private _selectedColumns() As Integer
-    Private _scale As Double
+    Private _hatCutoff As Double
     Private _header As ReportTypes.HeType
     Private _rowIndices() As Integer
     Private _seriesCount As Integer
     Private _title As String
     Private _rowIndex As Integer
     Private LoopIndex As Integer
-    Private _leftMargin As Integer
-    Private _topMargin As Integer
+    Private _termFound As Integer
+    Private _normalityStatus As Integer
     Private _primaryScatterStyle As ReportTypes.ScatPlotInType
     Private _secondaryScatterStyle As ReportTypes.ScatPlotInType
     Private _pointSize As Integer
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ReportBuilder24
     Private _maxValue As Double
     Private _betaNote As String
     Private _subModel As CategoryModels.MRSubMDLType
-    Private _ratio As Double
+    Private _termMeanSquare As Double
     Private PrintFormat As MatrixPrinter.MatPrintType
     Private _decimalPlaces As Integer
     Private _fontSize As Integer
@@ -97,7 +97,7 @@ Partial Friend NotInheritable Class ReportBuilder24
     Private _fChange As Double
     Private _pChange As Double
     Private _degreesOfFreedom As Integer
-    Private _alphaValue As Double
+    Private _power As Double
     Private _excludedRows() As Integer
     Private _dataLabel As String
     Private _confidenceLevel As Double
@@ -126,7 +126,7 @@ Partial Friend NotInheritable Class ReportBuilder24
     Private _scatterPlots() As ScatterPlots.ScatterPlotType
     Private _legendText As String
     Private _scatterBuilder As ReportTypes.ScatPlotMakeType
-    Private _axisMin As Double
+    Private _termSumOfSquares As Double
     Private _axisSteps As Integer
     Private EigenSum As Double
     Private _gridSpacing As Double
