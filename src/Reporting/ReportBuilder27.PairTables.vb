@@ -5,11 +5,11 @@ Partial Friend NotInheritable Class ReportBuilder27
 
 	Private Sub BuildReport()
 
-		' Sets _plotWidth, _gridIndex and _projectName, which everything below reads, so it must
+		' Sets _firstSetCount, _tableRowCount and _groupName, which everything below reads, so it must
 		' run first.
 		Call ComputeSectionBounds()
 
-		ReportSettings.PageLayout.OutputWidth = _gridIndex
+		ReportSettings.PageLayout.OutputWidth = _tableRowCount
 
 		' Only the first min(NextRow, FirstGroupCount) columns are paired. With fewer than 3, the
 		' loops below write no table.
@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class ReportBuilder27
 				' Reset for every pair so each table starts with its own heading block.
 				_capacityValue = 0
 
-				For _rowIndex = 1 To _gridIndex Step 1
+				For _rowIndex = 1 To _tableRowCount Step 1
 
 					' Heading block is written on the first row and again after a full page resets
 					' _capacityValue.
@@ -42,7 +42,7 @@ Partial Friend NotInheritable Class ReportBuilder27
 						Call ReportPrinter.ApplyTabStops(_rulers(1), Header)
 						Call ReportPrinter.ApplyFormatting(Header, 1, 1)
 
-						Call ReportPrinter.WriteSectionTitle((ReportTexts(40) & StringTable.GetString(50054) & _projectName), 0, Header)
+						Call ReportPrinter.WriteSectionTitle((ReportTexts(40) & StringTable.GetString(50054) & _groupName), 0, Header)
 
 						Call ReportPrinter.ApplyTabStops(_rulers(2), Header)
 
@@ -71,66 +71,66 @@ Partial Friend NotInheritable Class ReportBuilder27
 
 					End If
 
-					' Rows beyond _plotWidth come from the second set and restart at index 1. For
+					' Rows beyond _firstSetCount come from the second set and restart at index 1. For
 					' example, 5 + 3 rows means rows 6-8 read entries 1-3. Those rows always use a
 					' mean of 0.
-					If (_rowIndex <= _plotWidth) Then
+					If (_rowIndex <= _firstSetCount) Then
 
 						If (_layoutMode = 1) Then
 							_fileLabel = PrimaryLabels(_rowIndex)
-							_lowerBound2 = PrimaryCoordinates(_rowIndex, _columnOffset)
-							_stepSize = PrimaryCoordinates(_rowIndex, _groupOffset)
-							_cellMean = _columnMeans(_rowIndex, 0)
-							_cellStdDev = _rowErrors(_rowIndex)
+							_firstCoordinate = PrimaryCoordinates(_rowIndex, _columnOffset)
+							_secondCoordinate = PrimaryCoordinates(_rowIndex, _groupOffset)
+							_pointMass = _columnMeans(_rowIndex, 0)
+							_pointDistance = _rowErrors(_rowIndex)
 						Else
 							_fileLabel = _rowLabels(_rowIndex)
-							_lowerBound2 = TertiaryCoordinates(_rowIndex, _columnOffset)
-							_stepSize = TertiaryCoordinates(_rowIndex, _groupOffset)
-							_cellStdDev = _columnWeights(_rowIndex)
-							_cellMean = _columnMeans(0, _rowIndex)
+							_firstCoordinate = TertiaryCoordinates(_rowIndex, _columnOffset)
+							_secondCoordinate = TertiaryCoordinates(_rowIndex, _groupOffset)
+							_pointDistance = _columnWeights(_rowIndex)
+							_pointMass = _columnMeans(0, _rowIndex)
 						End If
 
 						_indexText = Trim(CStr(_rowIndex))
 
-					ElseIf (_gridIndex > _plotWidth) Then
-						SecondIndex = _rowIndex - _plotWidth
+					ElseIf (_tableRowCount > _firstSetCount) Then
+						SecondIndex = _rowIndex - _firstSetCount
 						_indexText = Trim(CStr(SecondIndex))
 
 						If (_layoutMode = 1) Then
 							_fileLabel = SecondaryLabels(SecondIndex)
-							_lowerBound2 = SecondaryCoordinates(SecondIndex, _columnOffset)
-							_stepSize = SecondaryCoordinates(SecondIndex, _groupOffset)
-							_cellMean = 0.0
-							_cellStdDev = _columnStdDevs(SecondIndex)
+							_firstCoordinate = SecondaryCoordinates(SecondIndex, _columnOffset)
+							_secondCoordinate = SecondaryCoordinates(SecondIndex, _groupOffset)
+							_pointMass = 0.0
+							_pointDistance = _columnStdDevs(SecondIndex)
 						Else
 							_fileLabel = RemainingLabels(SecondIndex)
-							_lowerBound2 = RemainingCoordinates(SecondIndex, _columnOffset)
-							_stepSize = RemainingCoordinates(SecondIndex, _groupOffset)
-							_cellStdDev = _columnWeights2(SecondIndex)
-							_cellMean = 0.0
+							_firstCoordinate = RemainingCoordinates(SecondIndex, _columnOffset)
+							_secondCoordinate = RemainingCoordinates(SecondIndex, _groupOffset)
+							_pointDistance = _columnWeights2(SecondIndex)
+							_pointMass = 0.0
 						End If
 
 					End If
 
-					Call Calculations.ComputeSlopeMetrics(_cellMean, _cellStdDev, _lowerBound2, Counts(_columnOffset), Total, _meanError, _baselineValue, _spanC, _lowerFlux)
-					Call Calculations.ComputeSlopeMetrics(_cellMean, _cellStdDev, _stepSize, Counts(_groupOffset), Total, _meanError, _scaleFactor, _spanD, _offsetY)
+					Call Calculations.ComputeSlopeMetrics(_pointMass, _pointDistance, _firstCoordinate, Counts(_columnOffset), Total, _inertiaShare, _firstSquaredCorrelation, _firstContribution, _firstAngle)
+					Call Calculations.ComputeSlopeMetrics(_pointMass, _pointDistance, _secondCoordinate, Counts(_groupOffset), Total, _inertiaShare, _secondSquaredCorrelation, _secondContribution, _secondAngle)
 
-					' Sum of the two groups' results. _scaleFactor is the second group's output,
+					' Sum of the two groups' results. _secondSquaredCorrelation is the second group's output,
 					' not the ScaleFactor display multiplier applied below.
-					_determinantValue = _baselineValue + _scaleFactor
+					_combinedSquaredCorrelation = _firstSquaredCorrelation + _secondSquaredCorrelation
 
 					' Indices 1-10 are used and index 0 stays empty.
 					ReDim _cachedValues(10)
 					_cachedValues(1) = _indexText & StringTable.GetString(50054) & _fileLabel
-					_cachedValues(2) = ValueFormatter.FormatValue(_determinantValue * ScaleFactor, UnitLabel)
-					_cachedValues(3) = ValueFormatter.FormatValue(_cellMean * ScaleFactor, UnitLabel)
-					_cachedValues(4) = ValueFormatter.FormatValue(_meanError * ScaleFactor, UnitLabel)
-					_cachedValues(5) = ValueFormatter.FormatValue(_lowerBound2 * ScaleFactor, UnitLabel)
-					_cachedValues(6) = ValueFormatter.FormatValue(_baselineValue * ScaleFactor, UnitLabel)
-					_cachedValues(7) = ValueFormatter.FormatValue(_spanC * ScaleFactor, UnitLabel)
-					_cachedValues(8) = ValueFormatter.FormatValue(_stepSize * ScaleFactor, UnitLabel)
-					_cachedValues(9) = ValueFormatter.FormatValue(_scaleFactor * ScaleFactor, UnitLabel)
-					_cachedValues(10) = ValueFormatter.FormatValue(_spanD * ScaleFactor, UnitLabel)
+					_cachedValues(2) = ValueFormatter.FormatValue(_combinedSquaredCorrelation * ScaleFactor, UnitLabel)
+					_cachedValues(3) = ValueFormatter.FormatValue(_pointMass * ScaleFactor, UnitLabel)
+					_cachedValues(4) = ValueFormatter.FormatValue(_inertiaShare * ScaleFactor, UnitLabel)
+					_cachedValues(5) = ValueFormatter.FormatValue(_firstCoordinate * ScaleFactor, UnitLabel)
+					_cachedValues(6) = ValueFormatter.FormatValue(_firstSquaredCorrelation * ScaleFactor, UnitLabel)
+					_cachedValues(7) = ValueFormatter.FormatValue(_firstContribution * ScaleFactor, UnitLabel)
+					_cachedValues(8) = ValueFormatter.FormatValue(_secondCoordinate * ScaleFactor, UnitLabel)
+					_cachedValues(9) = ValueFormatter.FormatValue(_secondSquaredCorrelation * ScaleFactor, UnitLabel)
+					_cachedValues(10) = ValueFormatter.FormatValue(_secondContribution * ScaleFactor, UnitLabel)
 
 					' The label column is written with alignment 0 and every value column with
 					' OrientationMode.
@@ -170,24 +170,24 @@ Partial Friend NotInheritable Class ReportBuilder27
 	Private Sub ComputeSectionBounds()
 
 		If (_layoutMode = 1) Then
-			_plotWidth = FirstGroupCount2
-			_gridIndex = FirstGroupCount2 + ThirdGroupCount
+			_firstSetCount = FirstGroupCount2
+			_tableRowCount = FirstGroupCount2 + ThirdGroupCount
 
 			' The GroupOrder choice of name is reversed between the two layouts.
 			If (GroupOrder <> 0) Then
-				_projectName = GroupNames(2)
+				_groupName = GroupNames(2)
 			Else
-				_projectName = GroupNames(1)
+				_groupName = GroupNames(1)
 			End If
 
 		Else
-			_plotWidth = FirstGroupCount
-			_gridIndex = FirstGroupCount + SecondGroupCount
+			_firstSetCount = FirstGroupCount
+			_tableRowCount = FirstGroupCount + SecondGroupCount
 
 			If (GroupOrder <> 0) Then
-				_projectName = GroupNames(1)
+				_groupName = GroupNames(1)
 			Else
-				_projectName = GroupNames(2)
+				_groupName = GroupNames(2)
 			End If
 		End If
 

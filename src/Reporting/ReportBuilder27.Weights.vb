@@ -43,8 +43,8 @@ Friend NotInheritable Partial Class ReportBuilder27
                 For _columnIndex = 1 To FirstGroupCount
                     ' Supplementary rows are compared as profiles against the column masses, so
                     ' each row of _inverseMatrix should sum to 1.
-                    _gridSpacing = ((_inverseMatrix(_rowIndex, _columnIndex) - (_columnMeans(0, _columnIndex))) ^ 2) / _columnMeans(0, _columnIndex)
-                    _columnStdDevs(_rowIndex) = _columnStdDevs(_rowIndex) + _gridSpacing
+                    _chiSquareTerm = ((_inverseMatrix(_rowIndex, _columnIndex) - (_columnMeans(0, _columnIndex))) ^ 2) / _columnMeans(0, _columnIndex)
+                    _columnStdDevs(_rowIndex) = _columnStdDevs(_rowIndex) + _chiSquareTerm
                 Next _columnIndex
             Next _rowIndex
         End If
@@ -56,8 +56,8 @@ Friend NotInheritable Partial Class ReportBuilder27
             For _rowIndex = 1 To FirstGroupCount2
                 For _columnIndex = 1 To SecondGroupCount
                     ' Supplementary columns are measured against the row masses in the same way.
-                    _gridSpacing = ((_betaMatrix(_rowIndex, _columnIndex) - (_columnMeans(_rowIndex, 0))) ^ 2) / (_columnMeans(_rowIndex, 0))
-                    _columnWeights2(_columnIndex) = _columnWeights2(_columnIndex) + _gridSpacing
+                    _chiSquareTerm = ((_betaMatrix(_rowIndex, _columnIndex) - (_columnMeans(_rowIndex, 0))) ^ 2) / (_columnMeans(_rowIndex, 0))
+                    _columnWeights2(_columnIndex) = _columnWeights2(_columnIndex) + _chiSquareTerm
                 Next _columnIndex
             Next _rowIndex
         End If

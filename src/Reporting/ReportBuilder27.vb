@@ -7,20 +7,20 @@ Friend NotInheritable Partial Class ReportBuilder27
     ''' values another routine left behind. Numeric fields start at 0, Integer flags and counts
     ''' start at 0, and strings start as Nothing until a routine assigns them.
     ''' </summary>
-    Private _gridSpacing As Double
+    Private _chiSquareTerm As Double
     Private XIndex As Integer
     Private YIndex As Integer
     Private XColumn As Integer
     Private YColumn As Integer
-    Private _formattedTotal As Double
-    Private _lowerFlux As Double
-    Private _offsetY As Double
+    Private _angle As Double
+    Private _firstAngle As Double
+    Private _secondAngle As Double
     Private _startLabel As String
     Private _endLabel As String
     Private AbsScale As Double
     Private _cellValue As Double
-    Private _lowerBound2 As Double
-    Private _stepSize As Double
+    Private _firstCoordinate As Double
+    Private _secondCoordinate As Double
     Private _columnCursor As Integer
     ''' <summary>
     ''' Arrays declared without bounds, including the two-dimensional ones, stay Nothing until they
@@ -30,15 +30,15 @@ Friend NotInheritable Partial Class ReportBuilder27
     Private _columnHeaders() As String
     Private _rowLabels() As String
     Private RemainingLabels() As String
-    Private _lowerBound As Double
-    Private _baselineValue As Double
-    Private _scaleFactor As Double
+    Private _squaredCorrelation As Double
+    Private _firstSquaredCorrelation As Double
+    Private _secondSquaredCorrelation As Double
     Private _firstIndex As Integer
     Private _columnsPerGroup As Integer
-    Private _upperBound As Double
-    Private _spanC As Double
-    Private _spanD As Double
-    Private _cellStdDev As Double
+    Private _contribution As Double
+    Private _firstContribution As Double
+    Private _secondContribution As Double
+    Private _pointDistance As Double
     Private _currentTitle As String
     Private OrientationMode As Integer
     Private _orderIndices() As Integer
@@ -101,11 +101,11 @@ Friend NotInheritable Partial Class ReportBuilder27
     Private VarLimit As Integer
     Private _labelIndex As Integer
     Private _axisIndex As Integer
-    Private _gridIndex As Integer
+    Private _tableRowCount As Integer
     Private GroupTotal As Integer
     Private RowCount2 As Integer
     Private RowLimit As Integer
-    Private _plotWidth As Integer
+    Private _firstSetCount As Integer
     Private ColumnLimit As Integer
     Private NextRow As Integer
     Private RowStart As Integer
@@ -113,21 +113,21 @@ Friend NotInheritable Partial Class ReportBuilder27
     Private ExtraColumnFlag As Integer
     Private CurrentVarGroup As Integer
     Private ThirdGroupFlag As Integer
-    Private _rotationAngle As Integer
+    Private _barLength As Integer
     Private SecondGroupCount As Integer
     Private TotalVarCount As Integer
     Private FirstGroupCount As Integer
     Private PlotVariables() As ReportTypes.CellRecord
-    Private _projectName As String
+    Private _groupName As String
     Private _columnMeans(,) As Double
-    Private _meanError As Double
+    Private _inertiaShare As Double
     Private _betaMatrix(,) As Double
     Private SecondGroupMask As Integer
     Private _pivotIndices() As Integer
     Private FirstGroupMask As Integer
     Private ModeIndex As Integer
     Private _inverseMatrix(,) As Double
-    Private _determinantValue As Double
+    Private _combinedSquaredCorrelation As Double
     Private _layoutMode As Integer
     Private ExtraKind As Integer
     Private _factorCount As Integer
@@ -146,9 +146,9 @@ Friend NotInheritable Partial Class ReportBuilder27
     ''' </summary>
     Private _rulers(10) As ReportTypes.RulerType
     Private ThirdFactors() As Factors.FactorType
-    Private _configPath As String
+    Private _barText As String
     ''' <summary>
-    ''' This is a separate field from _scaleFactor, and assigning one leaves the other unchanged.
+    ''' This is a separate field from _secondSquaredCorrelation, and assigning one leaves the other unchanged.
     ''' Check which one a routine reads before changing either.
     ''' </summary>
     Private ScaleFactor As Double
@@ -187,7 +187,7 @@ Friend NotInheritable Partial Class ReportBuilder27
     Private _varInfo As ImportModels.VarInfoType
     Private _titleLabel As String
     Private Values() As DataTypes.ValueType
-    Private _cellMean As Double
+    Private _pointMass As Double
     Private RowHeaders() As String
     Private _coefficientMatrix(,) As Double
     Private _paramValues() As Object
