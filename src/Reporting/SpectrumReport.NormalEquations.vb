@@ -7,8 +7,8 @@ Partial Friend NotInheritable Class SpectrumReport
     ''' _positions; rows and columns start at 1.
     ''' </summary>
     Private Sub BuildInfluenceMatrix()
-        ReDim _jacobian(SectionStartPage, _columnCount)
-        For CurrentPage = 1 To SectionStartPage
+        ReDim _jacobian(ParamCount, _columnCount)
+        For CurrentPage = 1 To ParamCount
             ' Each position encodes segment * 1000 + index, so 2005 selects _admittanceValues(5);
             ' any segment other than 1 to 3 selects _conductanceValues.
             _segmentIndex = Int(_positions(CurrentPage) / 1000)
@@ -16,18 +16,18 @@ Partial Friend NotInheritable Class SpectrumReport
             Select Case _segmentIndex
                 Case 1
                     _tempValue = _capacitanceValues(_pointIndex)
-                    _capacitanceValues(_pointIndex) = _capacitanceValues(_pointIndex) + _anchorValue
+                    _capacitanceValues(_pointIndex) = _capacitanceValues(_pointIndex) + StepSize
                 Case 2
                     _tempValue = _admittanceValues(_pointIndex)
-                    _admittanceValues(_pointIndex) = _admittanceValues(_pointIndex) + _anchorValue
+                    _admittanceValues(_pointIndex) = _admittanceValues(_pointIndex) + StepSize
                 Case 3
                     _tempValue = _filterCoefficientsB(_pointIndex)
-                    _filterCoefficientsB(_pointIndex) = _filterCoefficientsB(_pointIndex) + _anchorValue
+                    _filterCoefficientsB(_pointIndex) = _filterCoefficientsB(_pointIndex) + StepSize
                 Case Else
                     _tempValue = _conductanceValues(_pointIndex)
-                    _conductanceValues(_pointIndex) = _conductanceValues(_pointIndex) + _anchorValue
+                    _conductanceValues(_pointIndex) = _conductanceValues(_pointIndex) + StepSize
             End Select
-            Call ArimaLikelihood.EvaluateSumOfSquares(_trialValues, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _fixedCount, _midCount, _lowCount, _highCount, _lambda)
+            Call ArimaLikelihood.EvaluateSumOfSquares(_trialValues, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, LagOffset, _sampleCount, _columnCount, _backcastLength, _fixedCount, _midCount, _lowCount, _highCount, Criterion)
             ProgressReporter.DoEvents()
             ' The nudged value is put back before the next parameter, so each row reflects a
             ' change to one parameter only.
@@ -41,33 +41,33 @@ Partial Friend NotInheritable Class SpectrumReport
                 Case Else
                     _conductanceValues(_pointIndex) = _tempValue
             End Select
-            ' A _lambda of -100 from the evaluation aborts the build, and the matrices stay
+            ' A Criterion of -100 from the evaluation aborts the build, and the matrices stay
             ' incomplete.
-            If _lambda = -100 Then
+            If Criterion = -100 Then
                 Call SetErrorMessage()
                 Exit Sub
             End If
             For ColumnIndex = 1 To _columnCount
                 ' Dividing the change in residuals by the step gives the slope; a zero
-                ' _anchorValue would divide by zero.
-                _jacobian(CurrentPage, ColumnIndex) = (_forwardFilter(ColumnIndex) - _trialValues(ColumnIndex)) / _anchorValue
+                ' StepSize would divide by zero.
+                _jacobian(CurrentPage, ColumnIndex) = (_forwardFilter(ColumnIndex) - _trialValues(ColumnIndex)) / StepSize
             Next ColumnIndex
         Next CurrentPage
         ' ReDim zeroes both arrays, which the sums below rely on as their starting value.
-        ReDim _correlation(SectionStartPage, SectionStartPage), _auxValues(SectionStartPage)
+        ReDim _correlation(ParamCount, ParamCount), _auxValues(ParamCount)
         For _pointIndex = 1 To _columnCount
-            For CurrentPage = 1 To SectionStartPage
+            For CurrentPage = 1 To ParamCount
                 ' _auxValues gets J times the residuals and _correlation gets J times J
                 ' transposed, upper triangle only.
                 _auxValues(CurrentPage) = _auxValues(CurrentPage) + _jacobian(CurrentPage, _pointIndex) * _forwardFilter(_pointIndex)
-                For ColumnIndex = CurrentPage To SectionStartPage
+                For ColumnIndex = CurrentPage To ParamCount
                     _correlation(CurrentPage, ColumnIndex) = _correlation(CurrentPage, ColumnIndex) + _jacobian(CurrentPage, _pointIndex) * _jacobian(ColumnIndex, _pointIndex)
                 Next ColumnIndex
             Next CurrentPage
         Next _pointIndex
         ' The lower triangle is copied from the upper one so the solver sees a full symmetric
         ' matrix.
-        For CurrentPage = 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
             For ColumnIndex = 1 To CurrentPage - 1
                 _correlation(CurrentPage, ColumnIndex) = _correlation(ColumnIndex, CurrentPage)
             Next ColumnIndex
@@ -75,7 +75,7 @@ Partial Friend NotInheritable Class SpectrumReport
     End Sub
 
     Private Sub ApplyCorrections()
-        For CurrentPage = 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
             ' Uses the same position encoding as BuildInfluenceMatrix, and the two must stay in
             ' step.
             _segmentIndex = Int(_positions(CurrentPage) / 1000)
@@ -110,7 +110,7 @@ Partial Friend NotInheritable Class SpectrumReport
                 ' parameters the remaining header cells stay empty.
                 ReDim _cachedObjects(4)
                 For CurrentPage = 1 To 4
-                    If CurrentPage <= SectionStartPage Then
+                    If CurrentPage <= ParamCount Then
                         _cachedObjects(CurrentPage) = _columnHeaders(CurrentPage)
                     End If
                 Next CurrentPage

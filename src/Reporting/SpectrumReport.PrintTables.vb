@@ -132,17 +132,17 @@ Partial Friend NotInheritable Class SpectrumReport
             End If
 
             ReDim _extraObjects(5)
-            ' Rows with CurrentPage at or below SectionStartPage give PageDelta <= 0 and are not
+            ' Rows with CurrentPage at or below ParamCount give ChiSquareDf <= 0 and are not
             ' printed at all.
-            PageDelta = CurrentPage - SectionStartPage
+            ChiSquareDf = CurrentPage - ParamCount
 
-            If PageDelta > 0 Then
+            If ChiSquareDf > 0 Then
                 _extraObjects(1) = CurrentPage
-                _extraObjects(2) = PageDelta
+                _extraObjects(2) = ChiSquareDf
                 _extraObjects(3) = ValueFormatter.FormatValue(PartialSums(CurrentPage), StringTable.GetString(894086))
 
                 ' A PValue below 0.05 selects label 64, and any other value selects label 65.
-                PValue = 1 - NormalDistribution.ChiSquareCdf(PartialSums(CurrentPage), PageDelta)
+                PValue = 1 - NormalDistribution.ChiSquareCdf(PartialSums(CurrentPage), ChiSquareDf)
                 _extraObjects(4) = ValueFormatter.FormatValue(PValue, StringTable.GetString(892374))
 
                 If PValue < 0.05 Then

@@ -22,75 +22,75 @@ Partial Friend NotInheritable Class SpectrumReport
         Next
         _sampleCount = _outputCount
         If _lowCount + _highCount = 0 Then
-            _iterationLimit = 4 * (_fixedCount + _midCount)
+            _backcastLength = 4 * (_fixedCount + _midCount)
         Else
-            _iterationLimit = 2 * (_fixedCount + _midCount) + (_lowCount * _groupCount + _highCount * _groupCount) + 1
+            _backcastLength = 2 * (_fixedCount + _midCount) + (_lowCount * _groupCount + _highCount * _groupCount) + 1
         End If
-        ' The working series has _iterationLimit + 1 slots before the data and _iterationLimit + 2
+        ' The working series has _backcastLength + 1 slots before the data and _backcastLength + 2
         ' after it. For example, _fixedCount = 1, _midCount = 1, no low or high terms and 100
         ' samples give a limit of 8 and 9 + 100 + 10 = 119 columns.
-        _columnCount = _iterationLimit + 1 + _sampleCount + _iterationLimit + 2
+        _columnCount = _backcastLength + 1 + _sampleCount + _backcastLength + 2
 
         ReDim _extendedSeries(_columnCount)
         ReDim _forwardFilter(_columnCount)
         ReDim _backwardSeries(_columnCount)
 
-        _maxIterations = _iterationLimit + 1
-        ' Samples are copied to indices _maxIterations + 1 through _maxIterations + _sampleCount,
+        LagOffset = _backcastLength + 1
+        ' Samples are copied to indices LagOffset + 1 through LagOffset + _sampleCount,
         ' so the slots on both sides stay zero.
         For _codeIndex = 1 To _sampleCount
-            CurrentPage = _codeIndex + _maxIterations
+            CurrentPage = _codeIndex + LagOffset
             _extendedSeries(CurrentPage) = SmoothedValues(_codeIndex)
         Next
         ProgressReporter.DoEvents()
-        SectionStartPage = _fixedCount + _lowCount + _midCount + _highCount
-        ReDim _positions(SectionStartPage)
-        ReDim _columnHeaders(SectionStartPage)
-        _heightIndex = 0
+        ParamCount = _fixedCount + _lowCount + _midCount + _highCount
+        ReDim _positions(ParamCount)
+        ReDim _columnHeaders(ParamCount)
+        _parameterIndex = 0
         For CurrentPage = 1 To _fixedCount
-            _heightIndex = _heightIndex + 1
+            _parameterIndex = _parameterIndex + 1
             ' Each position stores group * 1000 + index, and ComputeCholeskyFactors decodes it the
             ' same way. Each group count must therefore stay below 1000.
-            _positions(_heightIndex) = 1000 + CurrentPage
-            _columnHeaders(_heightIndex) = StringTable.GetString(908282) & CurrentPage & StringTable.GetString(36888)
+            _positions(_parameterIndex) = 1000 + CurrentPage
+            _columnHeaders(_parameterIndex) = StringTable.GetString(908282) & CurrentPage & StringTable.GetString(36888)
         Next
         ProgressReporter.DoEvents()
         For CurrentPage = 1 To _lowCount
-            _heightIndex = _heightIndex + 1
-            _positions(_heightIndex) = 2000 + CurrentPage
-            _columnHeaders(_heightIndex) = StringTable.GetString(908289) & CurrentPage & StringTable.GetString(36888)
+            _parameterIndex = _parameterIndex + 1
+            _positions(_parameterIndex) = 2000 + CurrentPage
+            _columnHeaders(_parameterIndex) = StringTable.GetString(908289) & CurrentPage & StringTable.GetString(36888)
         Next
         ProgressReporter.DoEvents()
         For CurrentPage = 1 To _midCount
-            _heightIndex = _heightIndex + 1
-            _positions(_heightIndex) = 3000 + CurrentPage
-            _columnHeaders(_heightIndex) = StringTable.GetString(908298) & CurrentPage & StringTable.GetString(36888)
+            _parameterIndex = _parameterIndex + 1
+            _positions(_parameterIndex) = 3000 + CurrentPage
+            _columnHeaders(_parameterIndex) = StringTable.GetString(908298) & CurrentPage & StringTable.GetString(36888)
         Next
         ProgressReporter.DoEvents()
         For CurrentPage = 1 To _highCount
-            _heightIndex = _heightIndex + 1
-            _positions(_heightIndex) = 4000 + CurrentPage
-            _columnHeaders(_heightIndex) = StringTable.GetString(908305) & CurrentPage & StringTable.GetString(36888)
+            _parameterIndex = _parameterIndex + 1
+            _positions(_parameterIndex) = 4000 + CurrentPage
+            _columnHeaders(_parameterIndex) = StringTable.GetString(908305) & CurrentPage & StringTable.GetString(36888)
         Next
         ProgressReporter.DoEvents()
         _iterationCount = 0
-        _anchorValue = 0.01
+        StepSize = 0.01
 
         ' At most four label columns are kept. _table has one row per allowed iteration, up to
         ' RoundedA.
-        If SectionStartPage < 4 Then _levelCount = SectionStartPage Else _levelCount = 4
+        If ParamCount < 4 Then _levelCount = ParamCount Else _levelCount = 4
         ReDim _table(_levelCount + 1, RoundedA + 1)
 
-        ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _fixedCount, _midCount, _lowCount, _highCount, _lambda)
+        ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, LagOffset, _sampleCount, _columnCount, _backcastLength, _fixedCount, _midCount, _lowCount, _highCount, Criterion)
         ' A result of -100 from EvaluateSumOfSquares means the evaluation failed, and no later
         ' step runs.
-        If _lambda = -100 Then
+        If Criterion = -100 Then
             SetErrorMessage()
             Exit Sub
         End If
         FillLabelTable()
-        ' _limitValue keeps the last accepted sum of squares for the convergence test.
-        _limitValue = _lambda
+        ' PreviousCriterion keeps the last accepted sum of squares for the convergence test.
+        PreviousCriterion = Criterion
 
         ReDim _trialValues(_columnCount)
         _tagText = ""
@@ -104,21 +104,21 @@ Partial Friend NotInheritable Class SpectrumReport
         ' restored before the error statistics are built.
         If _iterationCount > RoundedA Then
             _iterationCount = _iterationCount - 1
-            _lambda = _limitValue
+            Criterion = PreviousCriterion
             _stopReason = StringTable.GetString(908314)
             GoTo 200  ' maximum number of iterations exceeded
         End If
         Call ComputeCholeskyFactors()
 
         If Len(_errorMessage) > 0 Then Exit Sub
-        ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _fixedCount, _midCount, _lowCount, _highCount, _lambda)
-        If _lambda = -100 Then
+        ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _groupCount, LagOffset, _sampleCount, _columnCount, _backcastLength, _fixedCount, _midCount, _lowCount, _highCount, Criterion)
+        If Criterion = -100 Then
             SetErrorMessage()
             Exit Sub
         End If
         FillLabelTable()
         'Test for convergence of the algorithm
-        If _limitValue < _lambda Then
+        If PreviousCriterion < Criterion Then
             ' A worse fit raises damping tenfold and retries without rebuilding the influence
             ' matrix. The tiny addend makes a zero damping value grow.
             MeasureB = MeasureB * 10 + 0.00000000000000000001
@@ -128,26 +128,26 @@ Partial Friend NotInheritable Class SpectrumReport
         ' An accepted step lowers damping to 40% of its value.
         MeasureB = MeasureB * 0.4
         ' The fit stops when the relative change in the sum of squares falls below MeasureC.
-        If System.Math.Abs(_limitValue - _lambda) / _lambda < MeasureC Then
+        If System.Math.Abs(PreviousCriterion - Criterion) / Criterion < MeasureC Then
             _stopReason = StringTable.GetString(908371)
             GoTo 210
         End If
-        _limitValue = _lambda
+        PreviousCriterion = Criterion
         GoTo 100
 
 200: 'no convergence
-210:    _stepSize = _lambda / (_outputCount - _fixedCount - _midCount - _lowCount - _highCount)
-        ' _stepSize above is the residual variance, the sum of squares divided by observations
+210:    Sigma2 = Criterion / (_outputCount - _fixedCount - _midCount - _lowCount - _highCount)
+        ' Sigma2 above is the residual variance, the sum of squares divided by observations
         ' minus the number of terms. _outputCount must exceed that total.
-        MatrixPrinter.InvertMatrixInPlace(_correlation, SectionStartPage, _gainOffset, _gainFactor)
+        MatrixPrinter.InvertMatrixInPlace(_correlation, ParamCount, Determinant, Threshold)
         ProgressReporter.DoEvents()
 
-        ReDim _standardError(SectionStartPage)
-        For CurrentPage = 1 To SectionStartPage
-            _standardError(CurrentPage) = System.Math.Sqrt(_stepSize * _correlation(CurrentPage, CurrentPage))
+        ReDim _standardError(ParamCount)
+        For CurrentPage = 1 To ParamCount
+            _standardError(CurrentPage) = System.Math.Sqrt(Sigma2 * _correlation(CurrentPage, CurrentPage))
         Next
-        For CurrentPage = 1 To SectionStartPage
-            For ColumnIndex = CurrentPage + 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
+            For ColumnIndex = CurrentPage + 1 To ParamCount
                 ' A correlation is set to 0 when either variance is at or below Epsilon.
                 If _correlation(CurrentPage, CurrentPage) > ReportSettings.Epsilon And _correlation(ColumnIndex, ColumnIndex) > ReportSettings.Epsilon Then
                     _correlation(CurrentPage, ColumnIndex) = _correlation(CurrentPage, ColumnIndex) / System.Math.Sqrt(_correlation(CurrentPage, CurrentPage) * _correlation(ColumnIndex, ColumnIndex))
@@ -165,18 +165,18 @@ Partial Friend NotInheritable Class SpectrumReport
     ''' applies the unscaled step to each term.
     ''' </summary>
     Private Sub ComputeCholeskyFactors()
-        ReDim _matrixValues(SectionStartPage, SectionStartPage)
-        ReDim _sliceValues(SectionStartPage)
-        ReDim _weightValues(SectionStartPage)
+        ReDim _matrixValues(ParamCount, ParamCount)
+        ReDim _sliceValues(ParamCount)
+        ReDim _weightValues(ParamCount)
 
-        For CurrentPage = 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
             ' Each weight is the square root of a diagonal entry, so every diagonal must be
             ' positive.
             _weightValues(CurrentPage) = System.Math.Sqrt(_correlation(CurrentPage, CurrentPage))
             _sliceValues(CurrentPage) = _auxValues(CurrentPage) / _weightValues(CurrentPage)
         Next
 
-        For CurrentPage = 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
             _matrixValues(CurrentPage, CurrentPage) = 1 + MeasureB
             For ColumnIndex = 1 To CurrentPage - 1
                 ' The lower triangle of _correlation is filled from the upper one.
@@ -187,16 +187,16 @@ Partial Friend NotInheritable Class SpectrumReport
         Next
 
         'Check that matrix is positive-definite (i.e., could be correlations)
-        MatrixPrinter.InvertMatrixInPlace(_matrixValues, SectionStartPage, _gainOffset, ReportSettings.Epsilon)
-        If _gainOffset < ReportSettings.Epsilon Then
+        MatrixPrinter.InvertMatrixInPlace(_matrixValues, ParamCount, Determinant, ReportSettings.Epsilon)
+        If Determinant < ReportSettings.Epsilon Then
             _errorMessage = StringTable.GetString(908410)
             Exit Sub
         End If
-        ReDim _offsets(SectionStartPage)
+        ReDim _offsets(ParamCount)
         ProgressReporter.DoEvents()
 
-        For CurrentPage = 1 To SectionStartPage
-            For ColumnIndex = 1 To SectionStartPage
+        For CurrentPage = 1 To ParamCount
+            For ColumnIndex = 1 To ParamCount
                 _offsets(CurrentPage) = _offsets(CurrentPage) + _matrixValues(CurrentPage, ColumnIndex) * _sliceValues(ColumnIndex)
             Next
             _offsets(CurrentPage) = _offsets(CurrentPage) / _weightValues(CurrentPage)

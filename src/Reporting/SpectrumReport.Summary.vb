@@ -19,13 +19,13 @@ Private Sub PrintSummary()
     ' Work out the net amount from the output count minus the four category counts. For example,
     ' step 2.5 with 20 outputs and counts 3, 2, 1 and 1 gives 2.5 * 13 = 32.5. If the counts add
     ' up to more than the output count, the result is negative.
-    _netAmount = _stepSize * (_outputCount - _fixedCount - _midCount - _lowCount - _highCount)
+    ResidualSumSquares = Sigma2 * (_outputCount - _fixedCount - _midCount - _lowCount - _highCount)
     _improvementPercent = 0
     ' A zero or negative baseline leaves the percentage at 0 and avoids dividing by zero. With net
     ' 32.5 and baseline 50 the result is 100 * (1 - 0.65) = 35. It turns negative when net exceeds
     ' the baseline.
-    If _baselineValue > 0 Then
-        _improvementPercent = 100 * (1 - _netAmount / _baselineValue)
+    If _totalSumOfSquares > 0 Then
+        _improvementPercent = 100 * (1 - ResidualSumSquares / _totalSumOfSquares)
     End If
 
     _rulerText = StringTable.GetString(37189) & _fixedCount _
@@ -51,8 +51,8 @@ Private Sub PrintSummary()
         ' CSng cuts the values to single precision before they are turned into text, so fewer
         ' digits print.
         _rulerText = StringTable.GetString(37189) _
-                & CStr(CSng(_tempSixth)) & StringTable.GetString(909029) _
-                & CStr(CSng(_bottomMargin)) & _labels(43)
+                & CStr(CSng(DriftValue)) & StringTable.GetString(909029) _
+                & CStr(CSng(DriftSlope)) & _labels(43)
         ValueFormatter.TrimText(_rulerText, StringTable.GetString(50054))
         ReportPrinter.WriteCells(_labels(42), 0, _rulerText, 0, _document)
     ElseIf FlagSideB = 1 Then
@@ -70,10 +70,10 @@ Private Sub PrintSummary()
     ReportPrinter.WriteCells(StringTable.GetString(809744), 0, _iterationCount, CellSeparator, _document)
 
     ReportPrinter.WriteCells(StringTable.GetString(822299), 0, ValueFormatter.FormatValue(_improvementPercent, StringTable.GetString(892374)), CellSeparator, _document)
-    ReportPrinter.WriteCells(StringTable.GetString(822843), 0, _netAmount, CellSeparator, _document)
-    ReportPrinter.WriteCells(StringTable.GetString(822890), 0, _stepSize, CellSeparator, _document)
+    ReportPrinter.WriteCells(StringTable.GetString(822843), 0, ResidualSumSquares, CellSeparator, _document)
+    ReportPrinter.WriteCells(StringTable.GetString(822890), 0, Sigma2, CellSeparator, _document)
     ' A negative step size gives NaN here, because Math.Sqrt returns NaN for negative input.
-    ReportPrinter.WriteCells(StringTable.GetString(822925), 0, Math.Sqrt(_stepSize), CellSeparator, _document)
+    ReportPrinter.WriteCells(StringTable.GetString(822925), 0, Math.Sqrt(Sigma2), CellSeparator, _document)
     ' The note prints once the iteration count reaches or passes the RoundedA limit.
     If _iterationCount >= RoundedA Then
         ReportPrinter.WriteCells(StringTable.GetString(909367), 0, _document)
@@ -85,8 +85,8 @@ End Sub
 Private Sub BuildMatrix()
 
     ReportPrinter.AddSectionEntry(156, 49, ResultCode, _sections)
-    ' The matrix is square with SectionStartPage rows and columns, and the width adds 4 to that.
-    ReportSettings.PageLayout.OutputWidth = 4 + SectionStartPage
+    ' The matrix is square with ParamCount rows and columns, and the width adds 4 to that.
+    ReportSettings.PageLayout.OutputWidth = 4 + ParamCount
     MatrixPrinter.ResetPrintType(_matPrinter)
     _matPrinter.Page = _document.Ptt
     _matPrinter.SectionTitle = StringTable.GetString(811955)
@@ -103,8 +103,8 @@ Private Sub BuildMatrix()
     _matPrinter.BoldHeaders = -1
     _matPrinter.UnderlineHeaders = -1
     _matPrinter.MatFormat = 1
-    _matPrinter.NumRows = SectionStartPage
-    _matPrinter.NumColumns = SectionStartPage
+    _matPrinter.NumRows = ParamCount
+    _matPrinter.NumColumns = ParamCount
     _matPrinter.MaxRows = ReportSettings.PageLayout.PageLimit
     _matPrinter.MaxColumns = 6
 

@@ -21,26 +21,26 @@ Partial Friend NotInheritable Class SpectrumReport
 		ArimaLikelihood.BuildArimaPolynomials(_maxLag, _fixedCount, _lowCount, FlagK, RoundedH, _groupCount, _midCount, _highCount, _cellIndex, _historyLength, _capacitanceValues, _admittanceValues, _filterCoefficientsB, _conductanceValues, _highValues, _lowValues, _denominatorCoefficients)
 		RemoveTrend()
 		_sampleCount = OrderLimit
-		_iterationLimit = _cellIndex + _historyLength + 4
-		_columnCount = _iterationLimit + 1 + _sampleCount + _iterationLimit + 2
+		_backcastLength = _cellIndex + _historyLength + 4
+		_columnCount = _backcastLength + 1 + _sampleCount + _backcastLength + 2
 		ReDim _extendedSeries(_columnCount)
 		ReDim _forwardFilter(_columnCount)
 		ReDim _backwardSeries(_columnCount)
-		_maxIterations = _iterationLimit + 1
+		LagOffset = _backcastLength + 1
 		For _codeIndex = 1 To _sampleCount
 			If (_codeIndex Mod 100 = 0) Then ProgressReporter.DoEvents()
-			' Data starts after _maxIterations slots, so every lag up to _iterationLimit has a
+			' Data starts after LagOffset slots, so every lag up to _backcastLength has a
 			' valid index; earlier slots stay zero.
-			CurrentPage = _codeIndex + _maxIterations
+			CurrentPage = _codeIndex + LagOffset
 			If (FlagSideB = 1 Or FlagSideA = 1) Then
 				_extendedSeries(CurrentPage) = SmoothedValues(_codeIndex)
 			Else
 				_extendedSeries(CurrentPage) = _levels(_codeIndex)
 			End If
 		Next
-		ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _lowValues, _admittanceValues, _denominatorCoefficients, _conductanceValues, 1, _maxIterations, _sampleCount, _columnCount, _iterationLimit, _cellIndex, _historyLength, 0, 0, _lambda)
+		ArimaLikelihood.EvaluateSumOfSquares(_forwardFilter, _extendedSeries, _backwardSeries, _lowValues, _admittanceValues, _denominatorCoefficients, _conductanceValues, 1, LagOffset, _sampleCount, _columnCount, _backcastLength, _cellIndex, _historyLength, 0, 0, Criterion)
 		' A lambda of -100 is taken as failure, and no forecast is built.
-		If (_lambda = -100) Then
+		If (Criterion = -100) Then
 			SetErrorMessage()
 			Return
 		End If
@@ -48,12 +48,12 @@ Partial Friend NotInheritable Class SpectrumReport
 		_totalPoints = _sampleCount + ExtraSteps
 		ReDim _fitted(_totalPoints)
 		For _codeIndex = 1 To _totalPoints
-			CurrentPage = _codeIndex + _maxIterations
+			CurrentPage = _codeIndex + LagOffset
 			For ColumnIndex = 1 To _cellIndex
 				_lagIndex = CurrentPage - ColumnIndex
 				' Inside the sample the observed series is used; past it, earlier forecasts feed
 				' the recursion.
-				If _lagIndex <= _sampleCount + _maxIterations Then
+				If _lagIndex <= _sampleCount + LagOffset Then
 					_fitted(_codeIndex) += _lowValues(ColumnIndex) * _extendedSeries(_lagIndex)
 				Else
 					_fitted(_codeIndex) += _lowValues(ColumnIndex) * _fitted(_codeIndex - ColumnIndex)
@@ -63,7 +63,7 @@ Partial Friend NotInheritable Class SpectrumReport
 				_lagIndex = CurrentPage - ColumnIndex
 				' Terms on _forwardFilter count only inside the sample; beyond it they add
 				' nothing.
-				If _lagIndex <= _sampleCount + _maxIterations Then _fitted(_codeIndex) += -_denominatorCoefficients(ColumnIndex) * _forwardFilter(_lagIndex)
+				If _lagIndex <= _sampleCount + LagOffset Then _fitted(_codeIndex) += -_denominatorCoefficients(ColumnIndex) * _forwardFilter(_lagIndex)
 			Next
 		Next
 		ProgressReporter.DoEvents()
@@ -71,7 +71,7 @@ Partial Friend NotInheritable Class SpectrumReport
 		' scale.
 		If FlagSideA = 1 Then
 			For CurrentPage = 1 To _totalPoints
-				_fitted(CurrentPage) = _fitted(CurrentPage) + _tempSixth + _bottomMargin * Ranks(CurrentPage)
+				_fitted(CurrentPage) = _fitted(CurrentPage) + DriftValue + DriftSlope * Ranks(CurrentPage)
 			Next
 		ElseIf FlagSideB = 1 Then
 			For CurrentPage = 1 To _totalPoints
@@ -81,30 +81,30 @@ Partial Friend NotInheritable Class SpectrumReport
 		ReDim _curveValues(_totalPoints)
 		ReDim _edgeValues(_totalPoints)
 		ReDim _splineValues(lagCount)
-		_splineValues(0) = _stepSize
+		_splineValues(0) = Sigma2
 		' Running sum of squared _highValues weights; after the square root, entry h is the h-step
 		' error scale.
 		For CurrentPage = 1 To lagCount
 			_splineValues(CurrentPage) = _splineValues(CurrentPage - 1)
-			If CurrentPage > 1 Then _splineValues(CurrentPage) += _stepSize * _highValues(CurrentPage - 1) * _highValues(CurrentPage - 1)
+			If CurrentPage > 1 Then _splineValues(CurrentPage) += Sigma2 * _highValues(CurrentPage - 1) * _highValues(CurrentPage - 1)
 		Next
 		ProgressReporter.DoEvents()
 		For CurrentPage = 1 To lagCount
 			_splineValues(CurrentPage) = System.Math.Sqrt(_splineValues(CurrentPage))
 		Next
 		' _confidence is the two-sided tail; 0.05 gives the 0.975 quantile, about 1.96.
-		_dampingFactor = 1 - _confidence / 2
-		_scaleFactor = NormalDistribution.ComputeNormalQuantile(_dampingFactor)
+		TailProbability = 1 - _confidence / 2
+		CriticalValue = NormalDistribution.ComputeNormalQuantile(TailProbability)
 		ReDim _residuals(FactorTotal)
 		_meanResidual = 0
 		For _codeIndex = 1 To _totalPoints
 			If _codeIndex <= _sampleCount Then
 				' In-sample points all use the one-step width.
-				_curveValues(_codeIndex) = _fitted(_codeIndex) + _scaleFactor * _splineValues(1)
-				_edgeValues(_codeIndex) = _fitted(_codeIndex) - _scaleFactor * _splineValues(1)
+				_curveValues(_codeIndex) = _fitted(_codeIndex) + CriticalValue * _splineValues(1)
+				_edgeValues(_codeIndex) = _fitted(_codeIndex) - CriticalValue * _splineValues(1)
 			Else
-				_curveValues(_codeIndex) = _fitted(_codeIndex) + _scaleFactor * _splineValues(_codeIndex - _sampleCount)
-				_edgeValues(_codeIndex) = _fitted(_codeIndex) - _scaleFactor * _splineValues(_codeIndex - _sampleCount)
+				_curveValues(_codeIndex) = _fitted(_codeIndex) + CriticalValue * _splineValues(_codeIndex - _sampleCount)
+				_edgeValues(_codeIndex) = _fitted(_codeIndex) - CriticalValue * _splineValues(_codeIndex - _sampleCount)
 			End If
 			' Bounds are set before the power of ten, so they become asymmetric on the original
 			' scale.
@@ -134,38 +134,38 @@ Partial Friend NotInheritable Class SpectrumReport
 	''' </summary>
 	Private Sub ComputeTrendStatistics()
 		',calculate initial values for level and trend
-		_biasThird = 0
-		_biasSecond = 0
+		_meanIndex = 0
+		_valueSum = 0
 		For _pointIndex = 1 To _outputCount
-			_biasFirst = SmoothedValues(_pointIndex)
-			_rateFourth = _pointIndex
-			_biasThird += _rateFourth
-			_biasSecond += _biasFirst
+			_valueDeviation = SmoothedValues(_pointIndex)
+			_indexDeviation = _pointIndex
+			_meanIndex += _indexDeviation
+			_valueSum += _valueDeviation
 		Next
 		ProgressReporter.DoEvents()
-		_meanValue = _biasSecond / _outputCount
-		_biasThird /= _outputCount
-		_rateThird = 0
-		_rateSecond = 0
-		_baselineValue = 0
+		_meanValue = _valueSum / _outputCount
+		_meanIndex /= _outputCount
+		_crossProductSum = 0
+		_indexSquaresSum = 0
+		_totalSumOfSquares = 0
 		For _pointIndex = 1 To _outputCount
-			_biasFirst = SmoothedValues(_pointIndex) - _meanValue
-			_rateFourth = _pointIndex - _biasThird
-			_rateThird += _rateFourth * _biasFirst
-			_rateSecond += _rateFourth * _rateFourth
-			_baselineValue += _biasFirst * _biasFirst
+			_valueDeviation = SmoothedValues(_pointIndex) - _meanValue
+			_indexDeviation = _pointIndex - _meanIndex
+			_crossProductSum += _indexDeviation * _valueDeviation
+			_indexSquaresSum += _indexDeviation * _indexDeviation
+			_totalSumOfSquares += _valueDeviation * _valueDeviation
 		Next
-		_bottomMargin = 0
+		DriftSlope = 0
 		' The slope stays zero when index spread is negligible, e.g. a single point.
-		If _rateSecond > 0.000000001 Then _bottomMargin = _rateThird / _rateSecond
-		_tempSixth = _meanValue - _bottomMargin * _biasThird
+		If _indexSquaresSum > 0.000000001 Then DriftSlope = _crossProductSum / _indexSquaresSum
+		DriftValue = _meanValue - DriftSlope * _meanIndex
 	End Sub
 
 	Private Sub RemoveTrend()
 		For _pointIndex = 1 To OrderLimit
 			' With neither flag set, SmoothedValues is left unchanged.
 			If FlagSideA = 1 Then
-				SmoothedValues(_pointIndex) = _levels(_pointIndex) - (_tempSixth + _bottomMargin * Ranks(_pointIndex))
+				SmoothedValues(_pointIndex) = _levels(_pointIndex) - (DriftValue + DriftSlope * Ranks(_pointIndex))
 			ElseIf FlagSideB = 1 Then
 				SmoothedValues(_pointIndex) = _levels(_pointIndex) - _meanValue
 			End If

@@ -45,43 +45,43 @@ Partial Friend NotInheritable Class SpectrumReport
 	Dim _sectionText As String
 	Dim _rulerText As String
 	Dim _improvementPercent As Double
-	Dim _netAmount As Double
+	Dim ResidualSumSquares As Double
 	Dim _partCount As Integer
 	Dim _tempValue As Double
 	Dim _segmentIndex As Integer
 	Dim _isSolved As Integer
-	Dim _gainFactor As Double
-	Dim _gainOffset As Double
+	Dim Threshold As Double
+	Dim Determinant As Double
 	Dim _stopReason As String
 	Dim _tagText As String
-	Dim _limitValue As Double
+	Dim PreviousCriterion As Double
 	Dim _levelCount As Integer
-	Dim _anchorValue As Double
+	Dim StepSize As Double
 	Dim _iterationCount As Integer
-	Dim _heightIndex As Integer
+	Dim _parameterIndex As Integer
 	Dim _iterationIndex As Integer
 	Dim _columnIndex As Integer
-	Dim _baselineValue As Double
-	Dim _rateSecond As Double
-	Dim _rateThird As Double
-	Dim _rateFourth As Double
-	Dim _biasFirst As Double
-	Dim _biasSecond As Double
-	Dim _biasThird As Double
+	Dim _totalSumOfSquares As Double
+	Dim _indexSquaresSum As Double
+	Dim _crossProductSum As Double
+	Dim _indexDeviation As Double
+	Dim _valueDeviation As Double
+	Dim _valueSum As Double
+	Dim _meanIndex As Double
 	Dim _isFitted As Integer
-	Dim _scaleFactor As Double
-	Dim _dampingFactor As Double
-	Dim _stepSize As Double
+	Dim CriticalValue As Double
+	Dim TailProbability As Double
+	Dim Sigma2 As Double
 	Dim _meanValue As Double
-	Dim _bottomMargin As Double
-	Dim _tempSixth As Double
+	Dim DriftSlope As Double
+	Dim DriftValue As Double
 	Dim _lagIndex As Integer
 	Dim _totalPoints As Integer
-	Dim _lambda As Double
+	Dim Criterion As Double
 	Dim _codeIndex As Integer
-	Dim _maxIterations As Integer
+	Dim LagOffset As Integer
 	Dim _columnCount As Integer
-	Dim _iterationLimit As Integer
+	Dim _backcastLength As Integer
 	Dim _sampleCount As Integer
 	Dim _maxLag As Integer
 	Dim _historyLength As Integer
@@ -92,8 +92,8 @@ Partial Friend NotInheritable Class SpectrumReport
 	''' Double while _sampleCount is an Integer.
 	''' </summary>
 	Dim PValue As Double
-	Dim PageDelta As Double
-	Dim SectionStartPage As Integer
+	Dim ChiSquareDf As Double
+	Dim ParamCount As Integer
 	Dim TitleWritten As Integer
 	Dim ColumnOffset As Integer
 	Dim CellIndex As Integer
