@@ -22,16 +22,16 @@ Partial Friend NotInheritable Class ReportBuilder22
         If RegressionData.Model2.NoInt = 0 Then ReportPrinter.WriteRow(ResourceStrings.GetText(387269), 0, 1 - RegressionData.Model2.NoInt, BlankSpan, "", 0, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSMean, RegressionData.Fmt(6)), BlankSpan, _document)
         ' Reset to the -1.7E+308 sentinel so the model row never shows a value left from an
         ' earlier run when FRatio is itself the sentinel.
-        _dispersionValue = -1.7E+308
+        _power = -1.7E+308
         If RegressionData.FRatio <> -1.7E+308 Then
-            _xMaximum = RegressionData.Nax : _xTickSpacing = RegressionData.DFe
+            _modelDf = RegressionData.Nax : _errorDf = RegressionData.DFe
             ' Only computed when error degrees of freedom are positive; the last argument scales
             ' the F ratio by the model degrees of freedom.
-            If _xTickSpacing > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMaximum, _xTickSpacing) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMaximum, _xTickSpacing, _xMaximum * RegressionData.FRatio)
+            If _errorDf > 0.0 Then _criticalF = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _modelDf, _errorDf) : _power = 1.0 - NormalDistribution.NoncentralFProb(_criticalF, _modelDf, _errorDf, _modelDf * RegressionData.FRatio)
         End If
         ReportPrinter.WriteRow(ResourceStrings.GetText(584088), 0, RegressionData.Nax, BlankSpan, NumberFormatter.FormatValue(RegressionData.RSquare, RegressionData.Fmt(2)), BlankSpan, NumberFormatter.FormatValue(RegressionData.SSModel, RegressionData.Fmt(6)), BlankSpan,
                        NumberFormatter.FormatValue(RegressionData.MSModel, RegressionData.Fmt(6)), BlankSpan, NumberFormatter.FormatValue(RegressionData.FRatio, RegressionData.Fmt(12)), BlankSpan,
-                       NumberFormatter.FormatValue(RegressionData.FFProb, RegressionData.Fmt(8)), BlankSpan, NumberFormatter.FormatValue(_dispersionValue, RegressionData.Fmt(8)), BlankSpan, _document)
+                       NumberFormatter.FormatValue(RegressionData.FFProb, RegressionData.Fmt(8)), BlankSpan, NumberFormatter.FormatValue(_power, RegressionData.Fmt(8)), BlankSpan, _document)
         ' Starting at 1, not 0, keeps the first term row from reprinting the headers just written
         ' above.
         LinesOnPage = 1
@@ -53,22 +53,22 @@ Partial Friend NotInheritable Class ReportBuilder22
 
                 ' Sequential sum of squares is SSModel minus R2 * Sst, floored at 0 to absorb
                 ' rounding; for example, 50 - 0.4 * 100 = 10.
-                _gridSpacing = RegressionData.SSModel - RegressionData.Model2.Terms(_rowIndex).R2 * RegressionData.Sst : If _gridSpacing < 0.0 Then _gridSpacing = 0.0
+                _termSumOfSquares = RegressionData.SSModel - RegressionData.Model2.Terms(_rowIndex).R2 * RegressionData.Sst : If _termSumOfSquares < 0.0 Then _termSumOfSquares = 0.0
                 ' Share of the total sum of squares, left at 0 when SSTotal is not positive, to
                 ' avoid dividing by zero.
-                If RegressionData.SSTotal > 0.0 Then _lowerBound = _gridSpacing / RegressionData.SSTotal Else _lowerBound = 0.0
-                _xMinimum = RegressionData.Model2.Terms(_rowIndex).NumDF : _convergenceTolerance = _gridSpacing / _xMinimum
+                If RegressionData.SSTotal > 0.0 Then _termShare = _termSumOfSquares / RegressionData.SSTotal Else _termShare = 0.0
+                _termDf = RegressionData.Model2.Terms(_rowIndex).NumDF : _termMeanSquare = _termSumOfSquares / _termDf
                 ' F ratio and probabilities need a positive error mean square; otherwise all three
                 ' use the -1.7E+308 sentinel, as the model row does.
                 If RegressionData.MSError > 0.0 Then
-                    _axisPadding = _convergenceTolerance / RegressionData.MSError : _lineWidth = 1.0 - StatMath.ComputeRatio(_axisPadding, _xMinimum, RegressionData.DFe)
-                    If RegressionData.DFe > 0.0 Then _markerSize = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _xMinimum, RegressionData.DFe) : _dispersionValue = 1.0 - NormalDistribution.NoncentralFProb(_markerSize, _xMinimum, RegressionData.DFe, _xMinimum * _axisPadding)
+                    _termF = _termMeanSquare / RegressionData.MSError : _termProbability = 1.0 - StatMath.ComputeRatio(_termF, _termDf, RegressionData.DFe)
+                    If RegressionData.DFe > 0.0 Then _criticalF = NormalDistribution.FInverse(1.0 - RegressionData.AlphaTests, _termDf, RegressionData.DFe) : _power = 1.0 - NormalDistribution.NoncentralFProb(_criticalF, _termDf, RegressionData.DFe, _termDf * _termF)
                 Else
-                    _axisPadding = -1.7E+308 : _lineWidth = -1.7E+308 : _dispersionValue = -1.7E+308
+                    _termF = -1.7E+308 : _termProbability = -1.7E+308 : _power = -1.7E+308
                 End If
 
                 ' Slot 0 is unused; slots 1 to 8 are the eight cells WriteCellRow prints.
-                ReDim _rowValues(8) : _rowValues(1) = RegressionData.Model2.Terms(_rowIndex).NameCase : _rowValues(2) = _xMinimum : _rowValues(3) = NumberFormatter.FormatValue(_lowerBound, RegressionData.Fmt(2)) : _rowValues(4) = NumberFormatter.FormatValue(_gridSpacing, RegressionData.Fmt(6)) : _rowValues(5) = NumberFormatter.FormatValue(_convergenceTolerance, RegressionData.Fmt(6)) : _rowValues(6) = NumberFormatter.FormatValue(_axisPadding, RegressionData.Fmt(12)) : _rowValues(7) = NumberFormatter.FormatValue(_lineWidth, RegressionData.Fmt(8)) : _rowValues(8) = NumberFormatter.FormatValue(_dispersionValue, RegressionData.Fmt(8))
+                ReDim _rowValues(8) : _rowValues(1) = RegressionData.Model2.Terms(_rowIndex).NameCase : _rowValues(2) = _termDf : _rowValues(3) = NumberFormatter.FormatValue(_termShare, RegressionData.Fmt(2)) : _rowValues(4) = NumberFormatter.FormatValue(_termSumOfSquares, RegressionData.Fmt(6)) : _rowValues(5) = NumberFormatter.FormatValue(_termMeanSquare, RegressionData.Fmt(6)) : _rowValues(6) = NumberFormatter.FormatValue(_termF, RegressionData.Fmt(12)) : _rowValues(7) = NumberFormatter.FormatValue(_termProbability, RegressionData.Fmt(8)) : _rowValues(8) = NumberFormatter.FormatValue(_power, RegressionData.Fmt(8))
 
                 ReportPrinter.WriteCellRow(8, RegressionData.SkipChars, _rowValues, BlankSpan, _document) : LinesOnPage += 1
                 If ReportSettings.PageLayout.RowsPerPage > ReportSettings.PageLayout.MaxRowsPerPage Then LinesOnPage = 0

@@ -7,27 +7,27 @@ Partial NotInheritable Class ReportBuilder22
         Results.P = Results.NAX + 1.0 - Results.Mdl.NoInt
         Results.NP = Results.N - Results.P
         Results.NP1 = Results.N - Results.P - 1
-        _cellPadding = 0
-        _marginRight = 0
+        _dwDenominator = 0
+        _dwNumerator = 0
         If Results.N > 0 Then
             ' Flagging cutoffs; with N = 20 and P = 4 they are 0.4, 2.5, 0.6 and about 0.894.
             _weightValue = 2 * Results.P / Results.N
             _standardError = 2.5
-            _alphaLevel = 3 * Results.P / Results.N
-            _residualTolerance = 2 * Math.Sqrt(1 * Results.P / Results.N)
+            _leverageCutoff = 3 * Results.P / Results.N
+            _dffitsCutoff = 2 * Math.Sqrt(1 * Results.P / Results.N)
         Else
             ' With no rows the cutoffs are set to 100 so that nothing divides by zero.
             _weightValue = 100
             _standardError = 100
-            _alphaLevel = 100
-            _residualTolerance = 100
+            _leverageCutoff = 100
+            _dffitsCutoff = 100
         End If
         Results.Press = 0
         Results.PressAbs = 0
         Results.SumAbsResid = 0
         ' Holds the previous kept residual. The missing-value sentinel marks that none exists yet,
         ' so the first row adds no difference.
-        _interceptValue = -1.7E+308
+        _previousResidual = -1.7E+308
         If _controlItems(230).Values(0) > 0 Then
             Results.DfBetasFlag = 1
             ReDim _coefficientMatrix(Results.Nobs, Results.MC)
@@ -112,14 +112,14 @@ Partial NotInheritable Class ReportBuilder22
                     _pivotThreshold = _currentObservation.Fit.PressResidual
                     Results.PressAbs = Results.PressAbs + Math.Abs(_currentObservation.Fit.PressResidual)
                     Results.Press = Results.Press + _currentObservation.Fit.PressResidual ^ 2
-                    _cellPadding += _currentObservation.Fit.Residual ^ 2
-                    If _interceptValue <> -1.7E+308 Then
+                    _dwDenominator += _currentObservation.Fit.Residual ^ 2
+                    If _previousResidual <> -1.7E+308 Then
                         ' Durbin-Watson numerator: squared change between successive kept
                         ' residuals. For residuals 1, -1, 2 this is 4 + 9 = 13 over a sum of
                         ' squares of 6, so DW is about 2.17.
-                        _marginRight += (_currentObservation.Fit.Residual - _interceptValue) ^ 2
+                        _dwNumerator += (_currentObservation.Fit.Residual - _previousResidual) ^ 2
                     End If
-                    _interceptValue = _currentObservation.Fit.Residual
+                    _previousResidual = _currentObservation.Fit.Residual
                 End If
                 If _currentObservation.Fit.Residual <> -1.7E+308 Then
                     Results.NumNoMissResid = Results.NumNoMissResid + 1
@@ -246,8 +246,8 @@ Partial NotInheritable Class ReportBuilder22
                 Results.PressR2 = 0
             End If
         End If
-        If Math.Abs(_cellPadding) > ReportSettings.Epsilon Then
-            Results.DW.DW = _marginRight / _cellPadding
+        If Math.Abs(_dwDenominator) > ReportSettings.Epsilon Then
+            Results.DW.DW = _dwNumerator / _dwDenominator
         Else
             ' A near-zero residual sum of squares reports DW as missing.
             Results.DW.DW = -1.7E+308

@@ -38,7 +38,7 @@ Partial Friend NotInheritable Class ReportBuilder22
     Private ColumnIndex As Integer
 
     Private InnerIndex As Integer
-    Private _alphaLevel As Double
+    Private _leverageCutoff As Double
     Private BlankSpan As Integer
     Private _alphaMarker As String
 
@@ -46,13 +46,13 @@ Partial Friend NotInheritable Class ReportBuilder22
 
 
     Private _pageHeight As Integer
-    Private _xMinimum As Double
-    Private _xMaximum As Double
+    Private _termDf As Double
+    Private _modelDf As Double
 
 
     Private _sectionDfA As Double
     Private _sectionDfB As Double
-    Private _xTickSpacing As Double
+    Private _errorDf As Double
     Private _residualDfA As Double
     Private _residualDfB As Double
 
@@ -62,14 +62,14 @@ Partial Friend NotInheritable Class ReportBuilder22
     ''' </summary>
     Private _coefficientMatrix As Double(,)
 
-    Private _residualTolerance As Double
+    Private _dffitsCutoff As Double
 
     Private ReportMode As Integer
 
-    Private _markerSize As Double
-    Private _lineWidth As Double
+    Private _criticalF As Double
+    Private _termProbability As Double
 
-    Private _axisPadding As Double
+    Private _termF As Double
 
     Private _panelForm As FENBEFEN.PanelFrm
 
@@ -125,7 +125,7 @@ Partial Friend NotInheritable Class ReportBuilder22
     Private _primarySubModel As CategoryModels.MRSubMDLType
     Private _secondarySubModel As CategoryModels.MRSubMDLType
 
-    Private _convergenceTolerance As Double
+    Private _termMeanSquare As Double
     Private PrintFormat As MatrixPrinter.MatPrintType
 
     Private _printPrecision As Integer
@@ -150,13 +150,13 @@ Partial Friend NotInheritable Class ReportBuilder22
 
     Private _maxIterations As Integer
 
-    Private _dispersionValue As Double
+    Private _power As Double
     Private _bootstrapIndices As Integer()
     Private _groupLabel As String
     Private _pivotThreshold As Double
     Private SectionCounter As Integer
     Private MappedIndex As Integer
-    Private _lowerBound As Double
+    Private _termShare As Double
     Private _upperBound As Double
     Private _currentObservation As PoissonModels.ObservationRecord
     Private _secondaryCurve As PoissonModels.ObservationRecord
@@ -165,7 +165,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
     Private _previousX As Double
 
-    Private _interceptValue As Double
+    Private _previousResidual As Double
     Private _correlationValue As Double
 
     Private _columnNames As String()
@@ -181,17 +181,17 @@ Partial Friend NotInheritable Class ReportBuilder22
     Private _lineCount As Integer
 
     Private _pageBreaks As Integer()
-    Private _cellPadding As Double
+    Private _dwDenominator As Double
     Private _sectionCount As Integer
 
     Private _sections As ReportTypes.SectionListType()
 
-    Private _marginRight As Double
+    Private _dwNumerator As Double
     Private _scatterPlots As ScatterPlots.ScatterPlotType()
 
     Private _chartTitle As String
     Private _scatterPlotMaker As ReportTypes.ScatPlotMakeType
-    Private _gridSpacing As Double
+    Private _termSumOfSquares As Double
     Private _histogramWidth As Integer
 
     Private EvTotal As Double
@@ -217,7 +217,7 @@ Partial Friend NotInheritable Class ReportBuilder22
 
     Private _minimumRowCount As Integer
     ''' <summary>
-    ''' This field is an Integer, unlike the Double _alphaLevel, so it cannot hold a fractional
+    ''' This field is an Integer, unlike the Double _leverageCutoff, so it cannot hold a fractional
     ''' value.
     ''' </summary>
     Private _alphaLevel2 As Integer
