@@ -57,13 +57,13 @@ Namespace Reporting
             ' All three t-test variants share one hypothesised value and alpha. Mann-Whitney also
             ' uses _lowerLimit as its Diff0.
             _ttest.Equal.HypoValue = _lowerLimit
-            _ttest.Equal.Alpha = _measureOne
+            _ttest.Equal.Alpha = _testAlpha
 
             _ttest.Unequal.HypoValue = _lowerLimit
-            _ttest.Unequal.Alpha = _measureOne
+            _ttest.Unequal.Alpha = _testAlpha
 
             _ttest.Z.HypoValue = _lowerLimit
-            _ttest.Z.Alpha = _measureOne
+            _ttest.Z.Alpha = _testAlpha
 
 
             NonparametricTests.Initialize(_normalityTestOne)
@@ -85,8 +85,8 @@ Namespace Reporting
             ' group gets only its descriptive statistics.
             If _meanOption.N > 0 And _secondMeanOption.N > 0 Then
 
-                _mannWhitneyOption.VarName(1) = _authorName
-                _mannWhitneyOption.VarName(2) = _companyName
+                _mannWhitneyOption.VarName(1) = _firstGroupName
+                _mannWhitneyOption.VarName(2) = _secondGroupName
 
                 ' The matrix width is the larger N. The shorter group's trailing cells stay zero,
                 ' and _rankArray tells the tests how many entries each row really holds.
@@ -117,18 +117,18 @@ Namespace Reporting
                     _chiSquareValue = _upperBounds(_rankArray(2))
                 End If
 
-                For _decimalPlaces = 1 To _rankArray(1)
-                    _matrixValues(1, _decimalPlaces) = _weightValues(_decimalPlaces)
-                Next _decimalPlaces
-                For _decimalPlaces = 1 To _rankArray(2)
-                    _matrixValues(2, _decimalPlaces) = _upperBounds(_decimalPlaces)
-                Next _decimalPlaces
+                For _valueIndex = 1 To _rankArray(1)
+                    _matrixValues(1, _valueIndex) = _weightValues(_valueIndex)
+                Next _valueIndex
+                For _valueIndex = 1 To _rankArray(2)
+                    _matrixValues(2, _valueIndex) = _upperBounds(_valueIndex)
+                Next _valueIndex
 
 
-                _equalVarianceOption.Alpha = _measureOne
+                _equalVarianceOption.Alpha = _testAlpha
                 HypothesisTests.TestBrownForsytheVariance(2, _matrixValues, _rankArray, _equalVarianceOption)
-                ' A nonzero _marginTop turns on the Mann-Whitney test.
-                If _marginTop <> 0 Then
+                ' A nonzero _showMannWhitney turns on the Mann-Whitney test.
+                If _showMannWhitney <> 0 Then
                     _mannWhitneyOption.Diff0 = _lowerLimit
                     HypothesisTests.RunMannWhitneyTest(1, 2, _matrixValues, _rankArray, _mannWhitneyOption)
                 End If
@@ -149,7 +149,7 @@ Namespace Reporting
                 ' The t-test runs before Release, which takes the same moment arrays. The Z test
                 ' takes the sigmas of cells 140 and 141 (0 none), as the two-sample t test's.
                 _sumOfSquares = MathHelper.ReadDouble(_cells(140).ParagraphValues(0)) : _standardDeviation = MathHelper.ReadDouble(_cells(141).ParagraphValues(0))
-                HypothesisTests.ComputeTTest2TwoMeans(_meanOption, _secondMeanOption, _ttest, _phase, _complement, _sumOfSquares, _standardDeviation)
+                HypothesisTests.ComputeTTest2TwoMeans(_meanOption, _secondMeanOption, _ttest, _testType, _complement, _sumOfSquares, _standardDeviation)
                 NonparametricTests.Release(_meanOption.N, _observedValues, _firstSample, _normalityTestOne)
                 NonparametricTests.Release(_secondMeanOption.N, _expectedValues, _secondSample, _normalityTestTwo)
 
@@ -159,29 +159,29 @@ Namespace Reporting
 
                 _columnIndex = 0
 
-                ' A nonzero _marginLeft turns on histograms, a nonzero _maximumValue turns on
-                ' probability plots, and a nonzero _pageSize turns on the box plot.
-                If _marginLeft <> 0 Then
-                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _dataFilePath, _dataFilePath, _inputPanel)
+                ' A nonzero _showHistograms turns on histograms, a nonzero _showProbabilityPlots turns on
+                ' probability plots, and a nonzero _showBoxPlot turns on the box plot.
+                If _showHistograms <> 0 Then
+                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(1), _weightValues, StringTable.GetString(917920) & _firstSampleLabel, _firstSampleLabel, _inputPanel)
                     ProgressReporter.DoEvents()
-                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _reportTitle, _reportTitle, _inputPanel)
+                    PlotRenderer.CreateHistogram("", _cells(24).Values(0), _cells(25).Values(0), _cells(24).Number, _columnIndex, _labels, _rankArray(2), _upperBounds, StringTable.GetString(917920) & _secondSampleLabel, _secondSampleLabel, _inputPanel)
                     ProgressReporter.DoEvents()
                 End If
 
-                If _maximumValue <> 0 Then
+                If _showProbabilityPlots <> 0 Then
 
                     ProgressReporter.DoEvents()
 
                     _secondaryValueType = _primaryValueType
-                    PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(1), _weightValues, _dataFilePath, _inputPanel, 1, 0)
+                    PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(1), _weightValues, _firstSampleLabel, _inputPanel, 1, 0)
                     ProgressReporter.DoEvents()
 
                     If _tertiaryValueType.VarNo > 0 Then
                         _quaternaryValueType = _tertiaryValueType
-                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(2), _upperBounds, _reportTitle, _inputPanel, 1, 0)
+                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(2), _upperBounds, _secondSampleLabel, _inputPanel, 1, 0)
                     Else
                         _quaternaryValueType = _tertiaryValueType
-                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _factorValue, _columnIndex, _labels, _rankArray(2), _upperBounds, _reportTitle, _inputPanel, 1, 0)
+                        PlotRenderer.CreateProbPlot(_cells(28), _cells(29), _nameOption, _columnIndex, _labels, _rankArray(2), _upperBounds, _secondSampleLabel, _inputPanel, 1, 0)
                     End If
                     ProgressReporter.DoEvents()
 
@@ -189,7 +189,7 @@ Namespace Reporting
 
 
                 'BoxPlot Graphic
-                If _pageSize <> 0 And _meanOption.N > 0 And _secondMeanOption.N > 0 Then
+                If _showBoxPlot <> 0 And _meanOption.N > 0 And _secondMeanOption.N > 0 Then
 
                     _boxPlotConfig.SPL.GraphicsInitType = 2
                     ' Both groups go into one XYData array. With N 5 and 7 this gives 12 rows, and
@@ -200,7 +200,7 @@ Namespace Reporting
 
                     _boxPlotConfig.SPL.EditInteractive = CInt(_cells(36).Values(0))
 
-                    _boxPlotConfig.SPL.VariableLabels = _factorValue
+                    _boxPlotConfig.SPL.VariableLabels = _nameOption
 
                     _boxPlotConfig.SPL.NumGroups = 2
                     _boxPlotConfig.SPL.NumGrp1s = 2
@@ -216,22 +216,22 @@ Namespace Reporting
                         _boxPlotConfig.SPL.Labels.Y = StringTable.GetString(808356)
                         _boxPlotConfig.SPL.Labels.X = StringTable.GetString(143841)
 
-                        _boxPlotConfig.SPL.GroupName(1) = _dataFilePath
-                        _boxPlotConfig.SPL.GroupName(2) = _reportTitle
+                        _boxPlotConfig.SPL.GroupName(1) = _firstSampleLabel
+                        _boxPlotConfig.SPL.GroupName(2) = _secondSampleLabel
 
-                        _boxPlotConfig.SPL.Grp1Name(1) = _dataFilePath
-                        _boxPlotConfig.SPL.Grp1Name(2) = _reportTitle
+                        _boxPlotConfig.SPL.Grp1Name(1) = _firstSampleLabel
+                        _boxPlotConfig.SPL.Grp1Name(2) = _secondSampleLabel
 
                     Else
 
-                        _boxPlotConfig.SPL.Labels.Y = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _factorValue, 0)
+                        _boxPlotConfig.SPL.Labels.Y = ColumnWriter.FormatFactor(_auxFactors(_factorIndex), _nameOption, 0)
                         _boxPlotConfig.SPL.Labels.X = StringTable.GetString(26420)
 
-                        _boxPlotConfig.SPL.GroupName(1) = _authorName
-                        _boxPlotConfig.SPL.GroupName(2) = _companyName
+                        _boxPlotConfig.SPL.GroupName(1) = _firstGroupName
+                        _boxPlotConfig.SPL.GroupName(2) = _secondGroupName
 
-                        _boxPlotConfig.SPL.Grp1Name(1) = _authorName
-                        _boxPlotConfig.SPL.Grp1Name(2) = _companyName
+                        _boxPlotConfig.SPL.Grp1Name(1) = _firstGroupName
+                        _boxPlotConfig.SPL.Grp1Name(2) = _secondGroupName
 
                     End If
 

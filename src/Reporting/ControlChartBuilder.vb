@@ -11,7 +11,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _beamHeight As Double
     Dim _breakParameters As ReportTypes.BreakParmType
     Dim _pointCount As Integer
-    Dim _loadFactor As Double
+    Dim _c4Factor As Double
     Dim PreviousMean As Double
     Dim CurrentMean As Double
     Dim AdjustedMean As Double
@@ -29,7 +29,7 @@ Friend NotInheritable Partial Class ControlChartBuilder
     ''' ReDim'd. Reading Length or an element before that throws NullReferenceException.
     ''' </summary>
     Dim _inputLines() As String
-    Dim _iterationLimit As Integer
+    Dim _listColumnsByName As Integer
     Dim _loadCaseIndex As Integer
     Dim _minStress As Double
     Dim _maxStress As Double
@@ -60,8 +60,8 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim D3Factor As Double
     Dim UpperScale As Double
     Dim _d3Value As Double
-    Dim _yieldFactor As Double
-    Dim _creepFactor As Double
+    Dim _dataMax As Double
+    Dim _dataMin As Double
     Dim Alignment As Integer
     Dim _elementCount As Integer
     Dim _memberIndices() As Integer
@@ -89,9 +89,9 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _columnCount As Integer
     Dim _levelCount As Integer
     Dim _stepCount As Integer
-    Dim _displacements() As Double
-    Dim _rotations() As Double
-    Dim _forceVector() As Double
+    Dim _subgroupCounts() As Double
+    Dim _subgroupSumSquares() As Double
+    Dim _subgroupSums() As Double
     Dim _plotInput As ReportTypes.ScatPlotInType
     Dim _sectionIndices() As Integer
     Dim _cycleCount As Integer
@@ -102,18 +102,18 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _selectedIndex As Integer
     Dim _dynamicFactor As Double
     Dim _staticFactor As Double
-    Dim _loadFactors() As Factors.FactorType
-    Dim _resistanceFactors() As Factors.FactorType
-    Dim _combinationFactors() As Factors.FactorType
-    Dim _partialFactors() As Factors.FactorType
-    Dim _serviceabilityFactors() As Factors.FactorType
+    Dim _labelFactors() As Factors.FactorType
+    Dim _responseFactors() As Factors.FactorType
+    Dim _subgroupFactors() As Factors.FactorType
+    Dim _pointLabelFactors() As Factors.FactorType
+    Dim _stageFactors() As Factors.FactorType
     Dim _ultimateFactors() As Factors.FactorType
-    Dim _fatigueFactors() As Factors.FactorType
-    Dim _seismicFactors() As Factors.FactorType
+    Dim _keepRowsOneFactors() As Factors.FactorType
+    Dim _removeRowsOneFactors() As Factors.FactorType
     Dim _windFactors() As Factors.FactorType
     Dim _snowFactors() As Factors.FactorType
-    Dim _thermalFactors() As Factors.FactorType
-    Dim _temperatureFactors() As Factors.FactorType
+    Dim _keepRowsMultFactors() As Factors.FactorType
+    Dim _removeRowsMultFactors() As Factors.FactorType
     Dim _impactFactors() As Factors.FactorType
     Dim _dynamicLoadFactors() As Factors.FactorType
     Dim _bendingStiffness As Double
@@ -131,27 +131,27 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _columnIndex As Integer
     Dim _rowIndex As Integer
     Dim _pageNumber As Integer
-    Dim _lineNumber As Integer
+    Dim _numRows As Integer
     Dim _scaleFactor As Double
-    Dim _markerSize As Integer
+    Dim _columnRowCount As Integer
     Dim _matrixPrintOptions As MatrixPrinter.MatPrintType
-    Dim _decimalPlaces As Integer
-    Dim _fieldWidth As Integer
-    Dim _precision As Integer
-    Dim _colorIndex As Integer
-    Dim _fontSize As Integer
+    Dim _maxRowCount As Integer
+    Dim _responseRowCount As Integer
+    Dim _subgroupRowCount As Integer
+    Dim _pointLabelRowCount As Integer
+    Dim _stageRowCount As Integer
     Dim _lineStyle As Integer
     Dim _labelTexts2() As String
     Dim SubgroupIndex As Integer
     Dim Label As String
     Dim LowLimit As Double
     Dim UpLimit As Double
-    Dim _gridCount As Integer
-    Dim _markerCount As Integer
+    Dim _keepRowsOneCount As Integer
+    Dim _removeRowsOneCount As Integer
     Dim _seriesCount As Integer
     Dim _barCount As Integer
-    Dim _ticksPerAxis As Integer
-    Dim _pointIndex As Integer
+    Dim _keepRowsMultCount As Integer
+    Dim _removeRowsMultCount As Integer
     Dim _dataStart As Integer
     Dim _dataEnd As Integer
     Dim _dataLength As Integer
@@ -159,24 +159,24 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _hatchSpacings() As Double
     Dim _chartWidth As Integer
     Dim SubgroupCount As Integer
-    Dim _margin As Integer
+    Dim _labelVarCount As Integer
     Dim _plotLeft As Integer
     Dim _plotTop As Integer
     Dim _plotRight As Integer
     Dim _plotBottom As Integer
     Dim _tickLength As Integer
     Dim _labelOffset As Integer
-    Dim _titleSize As Integer
-    Dim _subtitleSize As Integer
-    Dim _legendColumns As Integer
-    Dim _legendRows As Integer
+    Dim _responseVarCount As Integer
+    Dim _subgroupVarCount As Integer
+    Dim _pointLabelVarCount As Integer
+    Dim _stageVarCount As Integer
     Dim _symbolSize As Integer
-    Dim _symbolStyle As Integer
-    Dim _colorPalette As Integer
+    Dim _keepRowsOneVarCount As Integer
+    Dim _removeRowsOneVarCount As Integer
     Dim _lineWidth As Integer
     Dim _gridStyle As Integer
-    Dim _axisStyle As Integer
-    Dim _hatchStyle As Integer
+    Dim _keepRowsMultVarCount As Integer
+    Dim _removeRowsMultVarCount As Integer
     Dim _fillStyle As Integer
     Dim _borderStyle As Integer
     Dim IsValidRow As Boolean
@@ -293,8 +293,8 @@ Friend NotInheritable Partial Class ControlChartBuilder
     Dim _pressureValue As Double
     Dim Stage As Integer
     Dim _pressureLimit As Double
-    Dim _pressureIndex As Integer
-    Dim _shearFactors() As Factors.FactorType
+    Dim _nameOption As Integer
+    Dim _responseColumnFactors() As Factors.FactorType
     Dim _variableInfo As ImportModels.VarInfoType
     Dim _valueEntries() As DataTypes.ValueType
     Dim _altValueEntries() As DataTypes.ValueType

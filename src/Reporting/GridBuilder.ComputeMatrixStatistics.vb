@@ -143,8 +143,8 @@ Partial Friend NotInheritable Class GridBuilder
                     _meanWeight = _barValues(_sectionIndex)
 
                     For _topMargin = _sectionIndex To SectionCount
-                        MatrixPrinter.MapToBlockIndex(_topMargin, _sectionIndex, _dstRow, _labelCount)
-                        _capacityMatrix(_dstRow, _labelCount) = _capacityMatrix(_dstRow, _labelCount) + _meanWeight * _barValues(_topMargin)
+                        MatrixPrinter.MapToBlockIndex(_topMargin, _sectionIndex, _dstRow, _dstColumn)
+                        _capacityMatrix(_dstRow, _dstColumn) = _capacityMatrix(_dstRow, _dstColumn) + _meanWeight * _barValues(_topMargin)
                     Next
 
                 Next
@@ -181,11 +181,11 @@ Partial Friend NotInheritable Class GridBuilder
         Next
 
         ' The last group is the reference; the others store n times (group mean minus grand mean).
-        _lineStyle = TotalRows - 1
-        _printHeight = 1.0R / RowVector(TotalRows)
+        _groupDf = TotalRows - 1
+        _lastGroupReciprocal = 1.0R / RowVector(TotalRows)
         _rotatedMatrix = New Double(TotalRows, SectionCount) {}
 
-        For _sectionIndex = 1 To _lineStyle
+        For _sectionIndex = 1 To _groupDf
 
             For _innerIndex = 1 To SectionCount
                 _rotatedMatrix(_sectionIndex, _innerIndex) = RowVector(_sectionIndex) * (LeftMatrix(_sectionIndex, _innerIndex) - LeftMatrix(0, _innerIndex))
@@ -194,10 +194,10 @@ Partial Friend NotInheritable Class GridBuilder
         Next
 
         _demands = New Double(SectionCount) {}
-        ' Ratio is N minus the number of groups; for example, N = 30 with 3 groups gives 27.
-        BaseOffset = RowVector(0)
-        Scale = _lineStyle
-        Ratio = BaseOffset - Scale - 1.0R
+        ' ErrorDf is N minus the number of groups; for example, N = 30 with 3 groups gives 27.
+        CaseCount = RowVector(0)
+        HypothesisDf = _groupDf
+        ErrorDf = CaseCount - HypothesisDf - 1.0R
 
         For _sectionIndex = 1 To SectionCount
             MatrixPrinter.MapToBlockIndex(_sectionIndex, (_sectionIndex), _rowIndex, _columnIndex)
@@ -211,10 +211,10 @@ Partial Friend NotInheritable Class GridBuilder
                     ' The weights 1/n_last, plus 1/n_i on the diagonal, add back the last group's
                     ' share, giving the between-group matrix; subtracting it from the total leaves
                     ' the within-group matrix.
-                    For _innerIndex = 1 To _lineStyle
+                    For _innerIndex = 1 To _groupDf
 
-                        For _criticalSection = 1 To _lineStyle
-                            _factorBias = _printHeight
+                        For _criticalSection = 1 To _groupDf
+                            _factorBias = _lastGroupReciprocal
 
                             If _innerIndex = _criticalSection Then
                                 _factorBias = _factorBias + 1.0R / RowVector(_innerIndex)
@@ -231,7 +231,7 @@ Partial Friend NotInheritable Class GridBuilder
                     ' Scaled only when N exceeds the group count, so the divisor is positive;
                     ' otherwise the cell stays 0.
                     If RowVector(0) > TotalRows Then
-                        _inputMatrix(_fillCount, _lineCount) = _matrixB(_fillCount, _lineCount) / Ratio
+                        _inputMatrix(_fillCount, _lineCount) = _matrixB(_fillCount, _lineCount) / ErrorDf
                     End If
 
                 End If
