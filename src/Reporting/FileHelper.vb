@@ -42,10 +42,6 @@ Module FileHelper
         Return Not String.IsNullOrEmpty(fileName) AndAlso File.Exists(fileName)
     End Function
 
-    Public Function FileIsPresent(ByVal fileName As String) As Boolean
-        Return FileExists(fileName)
-    End Function
-
     Public Function FolderExists(ByVal folder As String) As Boolean
         Return Not String.IsNullOrEmpty(folder) AndAlso Directory.Exists(folder)
     End Function
@@ -59,10 +55,6 @@ Module FileHelper
         Catch ex As IOException
         Catch ex As UnauthorizedAccessException
         End Try
-    End Sub
-
-    Public Sub RemoveFile(ByVal fileName As String)
-        DeleteFile(fileName)
     End Sub
 
     ''' <summary>

@@ -210,14 +210,6 @@ Module MathHelper
         Return If(first < second, first, second)
     End Function
 
-    Function LowerOf(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
-    Function LesserOf(ByVal first As Double, ByVal second As Double) As Double
-        Return Min(first, second)
-    End Function
-
     Function MaxOf(ByVal first As Double, ByVal second As Double) As Double
         Return Max(first, second)
     End Function
@@ -405,16 +397,8 @@ Module MathHelper
         Return Math.Acos(value)
     End Function
 
-    Function ArcCosine(ByVal value As Double) As Double
-        Return Math.Acos(value)
-    End Function
-
     ''' <summary>The angle of the point (x, y) in radians, in (-pi, pi].</summary>
     Function ArcTan2(ByVal y As Double, ByVal x As Double) As Double
-        Return Math.Atan2(y, x)
-    End Function
-
-    Function ArcTangent2(ByVal y As Double, ByVal x As Double) As Double
         Return Math.Atan2(y, x)
     End Function
 

@@ -247,7 +247,7 @@ Namespace Reporting
             'uPt = the last point evaluated
             'stepE = the distance moved on the second to last step
             midPoint = (lowLimit + highLimit) / 2
-            lowerEnd = MathHelper.LowerOf(lowLimit, highLimit)
+            lowerEnd = MathHelper.Min(lowLimit, highLimit)
             upperEnd = MathHelper.Max(lowLimit, highLimit)
             vPt = midPoint
             wPt = vPt
@@ -377,7 +377,7 @@ StepStage:
             'This gives the starting point of the Brent method.
 
             Dim range As Double, k As Integer, stepSize As Double, points As Integer, xTry As Double, upper As Double
-            Dim lower As Double = MathHelper.LowerOf(lowLimit, highLimit)
+            Dim lower As Double = MathHelper.Min(lowLimit, highLimit)
             upper = MathHelper.Max(lowLimit, highLimit)
             range = upper - lower
             ' Wider brackets get more points. Range 0.8 gives 10 points 0.0889 apart, and range
@@ -679,10 +679,10 @@ StepStage:
                 ' branches then apply the same angle formula.
                 If vTerm <> 0.0 Then
                     cosArg = uTerm / vTerm / vTerm / vTerm
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCos(cosArg))
                 Else
                     cosArg = 0.0
-                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCosine(cosArg))
+                    angle = (1.0 / 3.0) * (3.14159265358979 + MathHelper.ArcCos(cosArg))
                 End If
 
                 '  Compute the new value.

@@ -85,7 +85,7 @@ Namespace Reporting
 
             plot.PD.SetDefaults()
 
-            If FileHelper.FileIsPresent(plotIn.SPL.MetaFileName) Then FileHelper.RemoveFile(plotIn.SPL.MetaFileName)
+            If FileHelper.FileExists(plotIn.SPL.MetaFileName) Then FileHelper.DeleteFile(plotIn.SPL.MetaFileName)
             plot.MFName = plotIn.SPL.MetaFileName
 
             ' All drawing goes through gr into this metafile. A Nothing result ends the sub with
@@ -115,7 +115,7 @@ Namespace Reporting
 
                     ' Only groups 1..lastGroup get symbol text. The extra string goes on the group
                     ' at the settings index, and only when the plot has more groups than that.
-                    lastGroup = MathHelper.LesserOf(ReportSettings.LegendGroupLimit, plot.PD.NumGroups)
+                    lastGroup = MathHelper.Min(ReportSettings.LegendGroupLimit, plot.PD.NumGroups)
                     For group = 1 To lastGroup
                         plot.Symbols.Group(group).Text = plotIn.SPL.GroupName(group)
 
@@ -1258,7 +1258,7 @@ Namespace Reporting
 
                 If counts(groupIndex) > 0 Then
                     ' The helper receives the mean sine and the mean cosine, in that order.
-                    meanAngles(groupIndex) = MathHelper.ArcTangent2(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
+                    meanAngles(groupIndex) = MathHelper.ArcTan2(sinSums(groupIndex) / counts(groupIndex), cosSums(groupIndex) / counts(groupIndex))
                     ' The helper's result is taken as radians and scaled to degrees.
                     meanAngles(groupIndex) = (360.0 * meanAngles(groupIndex)) / 6.28318530717958
                 Else
