@@ -60,7 +60,7 @@ Partial Friend NotInheritable Class BoxPlotReport
         _percent = MathHelper.ReadDouble(_cells(142).ParagraphValues(0))
         _ceiling = MathHelper.ReadDouble(_cells(149).ParagraphValues(0))
         _startColumn = CInt(_cells(127).ParagraphValues(0))
-        _endCount = CInt(_cells(127).ParagraphValues(0))
+        _endCount = CInt(_cells(128).ParagraphValues(0))
         _testType = 0
 
         Select Case _cells(2).ParagraphValues(0)
