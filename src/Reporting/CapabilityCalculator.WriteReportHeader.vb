@@ -110,9 +110,7 @@ Namespace Reporting
                 Surface(Layer, 2), Index, _
                 Orientation)
 
-            ' The fourth row is marked when Occurrences is 4, not 3. A value outside 0, 1, 2 and 4
-            ' marks no row.
-            If Occurrences = 4 Then
+            If Occurrences = 3 Then
                 Title = StringTable.GetString(193246)
             Else
                 Title = ""
