@@ -37,10 +37,10 @@ Namespace Reporting
             End If
 
             ' The sixth column is always the fourth plus twice the row's count (1, NumActiveXs,
-            ' Iterations2); keep the three rows consistent.
+            ' Kappa); keep the three rows consistent.
             ReportPrinter.WriteRow(StringTable.GetString(387269), 0, 1, OutputFlags, Data.Kappa - 1.0, 0, ValueFormatter.FormatValue(Data.Variance, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(LowerBound2 + 2.0, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(TopMargin, FormatStrings(13)), OutputFlags, _sheet)
             ReportPrinter.WriteRow(StringTable.GetString(584088), 0, _subModel.NumActiveXs, OutputFlags, Data.Kappa - _subModel.NumActiveXs, 0, ValueFormatter.FormatValue(Data.Lower, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(UpperBound2 + 2.0 * _subModel.NumActiveXs, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(BottomMargin, FormatStrings(13)), OutputFlags, _sheet)
-            ReportPrinter.WriteRow(StringTable.GetString(81903), 0, Data.Kappa, OutputFlags, Data.Kappa - Data.Iterations2, 0, ValueFormatter.FormatValue(Data.Sigma, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect + 2.0 * Data.Iterations2, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(Offset, FormatStrings(13)), OutputFlags, _sheet)
+            ReportPrinter.WriteRow(StringTable.GetString(81903), 0, Data.Kappa, OutputFlags, Data.Kappa - Data.Kappa, 0, ValueFormatter.FormatValue(Data.Sigma, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(MinEffect + 2.0 * Data.Kappa, FormatStrings(6)), OutputFlags, ValueFormatter.FormatValue(Offset, FormatStrings(13)), OutputFlags, _sheet)
             ReportPrinter.WriteBlankLine(_sheet)
         End Sub
 

@@ -42,7 +42,7 @@ Namespace Reporting
             _leftPadding = 2 * (_model.Sigma - _model.Variance)
             _pivotValue = 2 * (_model.Sigma - _model.Lower)
             ' The third row always prints 0 for this column, so its sixth column is just 2 *
-            ' Iterations2.
+            ' Kappa.
             _extraGap = 0
             _startOffset = 0
             UpperLimit2 = 1
@@ -66,7 +66,7 @@ Namespace Reporting
             ' the second column. Example: _pivotValue 12 with NumActiveXs 3 prints 18.
             ReportPrinter.WriteRow(StringTable.GetString(584088), 0, _subModel.NumActiveXs, FieldWidth, _model.Kappa - _subModel.NumActiveXs, 0, ValueFormatter.FormatValue(_model.Lower, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_pivotValue, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_pivotValue + 2 * _subModel.NumActiveXs, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(LowerLimit2, _formatStrings(13)), FieldWidth, Header)
 
-            ReportPrinter.WriteRow(StringTable.GetString(81903), 0, _model.Kappa, FieldWidth, _model.Kappa - _model.Iterations2, 0, ValueFormatter.FormatValue(_model.Sigma, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_extraGap, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_extraGap + 2 * _model.Iterations2, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(UpperLimit2, _formatStrings(13)), FieldWidth, Header)
+            ReportPrinter.WriteRow(StringTable.GetString(81903), 0, _model.Kappa, FieldWidth, _model.Kappa - _model.Kappa, 0, ValueFormatter.FormatValue(_model.Sigma, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_extraGap, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(_extraGap + 2 * _model.Kappa, _formatStrings(6)), FieldWidth, ValueFormatter.FormatValue(UpperLimit2, _formatStrings(13)), FieldWidth, Header)
 
 
             Call ReportPrinter.WriteSectionBreaks(Header)
