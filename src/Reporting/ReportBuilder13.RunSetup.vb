@@ -35,6 +35,7 @@ Partial Friend NotInheritable Class ReportBuilder13
 
         Data.SumFreq = 0.0#
         Data.Kappa = 0
+        Data.SumY = 0.0# : Data.SumExposure = 0.0# : Data.SumLnGammaY = 0.0# : Data.SumYLnY = 0.0# : Data.SumYLnExposure = 0.0#
 
         ' Cycle through all the data
         For RowIndex = 1 To OutputWidth

@@ -26,6 +26,7 @@ Namespace Reporting
             ReDim Rows(_recordCount)
             _model.SumFreq = 0
             _model.Kappa = 0
+            _model.SumY = 0 : _model.SumExposure = 0 : _model.SumLnGammaY = 0 : _model.SumYLnY = 0 : _model.SumYLnExposure = 0
             For RowIndex = 1 To _recordCount
                 ' Every 20th row yields to the UI and appends the row number to the notes.
                 If RowIndex Mod 20 = 0 Then
