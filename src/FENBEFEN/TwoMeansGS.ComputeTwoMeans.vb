@@ -87,6 +87,8 @@ Partial Public NotInheritable Class TwoMeansGS
             Call HypothesisTests.ComputeRankMoments(.M2.N, .X2, .M2.Mean, 2, Nobs2, Moments2, _panel)
             .M1.Alpha = .CIAlpha
             .M2.Alpha = .CIAlpha
+            .M1.SumSquares = Nobs1(2)
+            .M2.SumSquares = Nobs2(2)
             Call HypothesisTests.ComputeTTest2TwoMeans(.M1, .M2, .TT, .CILimitType, .CIAlpha, .Sigma1, .Sigma2)
 
             ' Difference Limits

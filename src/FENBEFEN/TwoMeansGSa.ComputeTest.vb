@@ -119,6 +119,10 @@ Partial Public NotInheritable Class TwoMeansGSa
 
         _looks(_currentIndex).M2.Alpha = _looks(_currentIndex).CIAlpha
 
+        _looks(_currentIndex).M1.SumSquares = Weights1(2)
+
+        _looks(_currentIndex).M2.SumSquares = Weights2(2)
+
         Call HypothesisTests.ComputeTTest2TwoMeans(_looks(_currentIndex).M1, _looks(_currentIndex).M2, _looks(_currentIndex).TT, _looks(_currentIndex).CILimitType, _looks(_currentIndex).CIAlpha, _looks(_currentIndex).Sigma1, _looks(_currentIndex).Sigma2)
 
         _looks(_currentIndex).Dif.N = _looks(_currentIndex).M1.N + _looks(_currentIndex).M2.N
