@@ -73,7 +73,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 _rowsWritten = _rowsPerPage
             End If
 
-            Call TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            Call TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
 
         Next
         ReportPrinter.WriteBlankLine(_sheet)

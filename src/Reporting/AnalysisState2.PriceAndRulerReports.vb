@@ -91,7 +91,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 _rowsWritten = _rowsPerPage  '8
             End If
             Call TableBuilder.AdvanceCounter _
-                       (Options.PageNumber, _
+                       (Options.FactorCount, _
                         SampleIndices, _
                         _pageStarts, _
                         _pageEnds)

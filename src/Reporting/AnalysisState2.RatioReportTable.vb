@@ -83,7 +83,7 @@ Partial Friend NotInheritable Class AnalysisState2
                     _rowsWritten = _rowsPerPage
                 End If
             End If
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
         Next IterationCount
 
         ' Print two blank lines.

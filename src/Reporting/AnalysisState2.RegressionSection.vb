@@ -67,7 +67,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 End If
             End If
 
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
         Next
 
         If Attempt Then

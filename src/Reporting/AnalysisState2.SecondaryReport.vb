@@ -74,7 +74,7 @@ Partial Friend NotInheritable Class AnalysisState2
                     _rowsWritten = _rowsPerPage
                 End If
             End If
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
         Next IterationCount
         ' Two blank lines separate the finished table from whatever is printed next.
         ReportPrinter.WriteBlankLine(_sheet)

@@ -64,7 +64,7 @@ Partial Friend NotInheritable Class AnalysisState2
                     _rowsWritten = _rowsPerPage
                 End If
             End If
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
         Next
 
         If Attempt Then
@@ -173,7 +173,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 End If
             End If
 
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
 
         Next
         ReportPrinter.WriteBlankLine(_sheet)

@@ -101,7 +101,7 @@ Partial Friend NotInheritable Class AnalysisState2
                 Call BuildSecondPage()
                 _rowsWritten = _rowsPerPage
             End If
-            TableBuilder.AdvanceCounter(Options.PageNumber, SampleIndices, _pageStarts, _pageEnds)
+            TableBuilder.AdvanceCounter(Options.FactorCount, SampleIndices, _pageStarts, _pageEnds)
         Next IterationCount
         If Attempt <> 0 Then
             ' The notes need about 8 lines; if fewer are left on the page, a new title block
