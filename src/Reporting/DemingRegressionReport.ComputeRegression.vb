@@ -150,14 +150,14 @@ Namespace Reporting
             Regression.NumRowsProcessed = 0
             Regression.MissingCount = 0
             For RowCount_Int = FirstRow To LastRow
-                ' This counts every row, filtered or not, so the zero check below is met only when
-                ' the row range is empty.
-                Regression.NumRowsProcessed += 1
                 If RowCount_Int Mod 100 = 0 Then
                     ProgressReporter.DoEvents()
                     NoteWriter.AppendText(Panel.RichTextBox_Notes, StringTable.GetString(998472) & RowCount_Int)
                 End If
                 If FilterEngine.IsRowAllowed(RowCount_Int) = True Then
+                    ' Only rows the filter allows are counted, so the zero check below is met when
+                    ' the filter excludes every row.
+                    Regression.NumRowsProcessed += 1
                     CellWriter.ReadRecord(RowCount_Int, Regression.NumGroupingVars, Group_Data, G, LastCol_Int)
                     CellWriter.ReadRecord(RowCount_Int, Regression.NumYVars, Y_Data, y, YMissing_Int)
                     CellWriter.ReadRecord(RowCount_Int, Regression.NumXVars, X_Data, X, XMissing_Int)

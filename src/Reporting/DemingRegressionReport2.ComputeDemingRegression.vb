@@ -140,15 +140,15 @@ Partial Friend NotInheritable Class DemingRegressionReport2
 
 		For Row = _startRow To _endRow
 
-			' Counted before the filter test, so every row in range is counted, filtered or not.
-			_regression.NumRowsProcessed = _regression.NumRowsProcessed + 1
-
 			If (Row Mod 100) = 0 Then
 				ProgressReporter.DoEvents()
 				NoteWriter.AppendText(_panel.RichTextBox_Notes, StringTable.GetString(998472) & Row)
 			End If
 
 			If FilterEngine.IsRowAllowed(Row) = True Then
+
+				' Counted after the filter test, so only allowed rows are counted.
+				_regression.NumRowsProcessed = _regression.NumRowsProcessed + 1
 
 				'Grouping
 				CellWriter.ReadRecord(Row, _regression.NumGroupingVars, MetaGStats, MetaG, rc)
