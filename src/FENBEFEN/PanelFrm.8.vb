@@ -58,21 +58,22 @@ Partial Public NotInheritable Class PanelFrm
                 Reporting.ReportSettings.EditorHost.ProcNotRunning = False
                 Reporting.ReportSettings.PrimaryOutputFrm.ProcNotRunning = False
 
+                ' StopFlag must be True before ConfigureOutputForm and the DoEvents below. Both
+                ' let queued clicks run, and one of them can call RunProcedure again. With the flag
+                ' already set, that nested call skips the run and only sets ProcedureRunState to 2.
+                StopFlag = True
+
                 ' The editor host's output form is configured before any builder is created.
                 Reporting.ReportPrinter.ConfigureOutputForm(Reporting.ReportSettings.EditorHost)
-
-                ' StopFlag must be True before the DoEvents below. DoEvents lets queued clicks
-                ' run, and one of them can call RunProcedure again. With the flag already set,
-                ' that nested call skips the run and only sets ProcedureRunState to 2.
-                StopFlag = True
 
                 System.Windows.Forms.Application.DoEvents()
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.WaitCursor
 
                 ' ProcedureRunState is 0 when idle and 1 during a run here. It is 2 after a nested
-                ' call is turned away. Any value other than 0 on entry skips the whole dispatch,
-                ' but the flag resets after this block still run.
-                If (Reporting.ReportSettings.ProcedureRunState = 0) Then
+                ' call is turned away, which does not stop this run. A 1 on entry (a run still going
+                ' on another panel) skips the whole dispatch, but the flag resets after this block
+                ' still run.
+                If (Reporting.ReportSettings.ProcedureRunState <> 1) Then
                     Reporting.ReportSettings.ProcedureRunState = 1
 
                     ' This second pump happens after ProcedureRunState is 1 and StopFlag is True,
@@ -1166,16 +1167,16 @@ Partial Public NotInheritable Class PanelFrm
                 Reporting.ReportSettings.SuppressAllOutput = False
                 Reporting.ReportSettings.NoVarOverlaps = False
 
+                'Then turn off the flag.
+                StopFlag = False
+
             Else
 
                 ' This call arrived while another run held StopFlag. The run already in progress
-                ' is left alone, and only the state is marked 2.
+                ' is left alone, StopFlag stays set for it, and only the state is marked 2.
                 Reporting.ReportSettings.ProcedureRunState = 2
 
             End If
-
-            'Then turn off the flag.
-            StopFlag = False
 
         Else
 

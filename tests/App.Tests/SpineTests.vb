@@ -95,6 +95,28 @@ Public Class SpineTests
         panel.Close()
     End Sub
 
+    ''' <summary>
+    ''' Clicks on Run that wait in the queue while the run starts (a double or triple click) are
+    ''' turned away, the run goes on, and the next run runs too: r of (1, 2, 3, 4) and (1, 2, 4, 3)
+    ''' is 0.8, of (1, 2, 3, 4) and (2, 1, 4, 3) 0.6.
+    ''' </summary>
+    <Fact>
+    Public Sub RunClickedAgainWhileItStartsRunsOnceAndRunsAgainNextTime()
+        Dim run = Function(rows()() As String, extraClicks As Integer) MultivariateTests.RunFromNavigator(rows, Function(n) n.P_056_CorrMat_1, 56,
+            Sub(p)
+                p.Textbox1(1).Text = "1 2"
+                p.Textbox1(2).Text = ""
+                p.Textbox1(9).Text = ""
+                p.Textbox1(10).Text = ""
+                For k As Integer = 1 To extraClicks
+                    p.BeginInvoke(Sub() p.GetAboutMenu().PerformClick())
+                Next
+            End Sub)
+        ReportRun.AssertShows(run({({"1", "1"}), ({"2", "2"}), ({"3", "4"}), ({"4", "3"})}, 2), 0.8, 0.0000001)
+        Assert.Equal(0, ReportSettings.ProcedureRunState)
+        ReportRun.AssertShows(run({({"1", "2"}), ({"2", "1"}), ({"3", "4"}), ({"4", "3"})}, 0), 0.6, 0.0000001)
+    End Sub
+
     <Fact>
     Public Sub PanelCaptionsAreTheStringTablePlaceholdersOfTheirIds()
         Dim panel As FENBEFEN.PanelFrm = OpenCorrelationPanel()
