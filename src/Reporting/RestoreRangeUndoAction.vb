@@ -273,6 +273,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
                 End With
             End If
         Else
+            ActiveDocument.Grid.UndoInProgress = False
             Return False
         End If
         With newDataRange
@@ -286,6 +287,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
                     End With
                 End If
             Else
+                ActiveDocument.Grid.UndoInProgress = False
                 Return False
             End If
         End If
@@ -297,6 +299,7 @@ Friend NotInheritable Class RestoreRangeUndoAction : Inherits UndoAction
                     End With
                 End If
             Else
+                ActiveDocument.Grid.UndoInProgress = False
                 Return False
             End If
         End If
