@@ -210,7 +210,7 @@ Partial Friend NotInheritable Class ReportBuilder14
 						count = count + 1
 						With points(count)
 							.Y = _currentRow.Pred.Actual
-							.X = _currentRow.Pred.WeightedResid
+							.X = _currentRow.Pred.Predicted
 							.Group = 1
 							.W = 1
 							.F = 1
