@@ -103,11 +103,11 @@ Partial Friend NotInheritable Class BestSubsetSelector
                             Data.Summary.Used = Data.Summary.Used + 1
                         End If
                         ' Validation rows carry zero weight, so Baseline2 sums training weight
-                        ' only.
+                        ' only, of the rows whose response is present.
                         If .Validate = 0 Then
                             .Weight = 0
                         End If
-                        Baseline2 = Baseline2 + .Weight
+                        If Version = 0 Then Baseline2 = Baseline2 + .Weight
                         If Data.XVarCount > 0 Then
                             For LastIndex = 1 To Data.XVarCount
                                 Weight = Arguments(Data.ReportData.Vars(LastIndex).Var.VarNo)

@@ -127,10 +127,10 @@ Namespace Reporting
                             End If
 
                             ' Rows held out for validation keep their place but carry no weight.
-                            ' Ratio therefore sums the weights of validated rows, including rows
-                            ' whose outcome is missing.
+                            ' Ratio therefore sums the weights of validated rows whose outcome is
+                            ' present, the rows that fall in a group.
                             If .Validate = 0 Then .Weight = 0
-                            Ratio = Ratio + .Weight
+                            If _termCount = 0 Then Ratio = Ratio + .Weight
 
                             'X
                             If _dataSet.NvX > 0 Then
