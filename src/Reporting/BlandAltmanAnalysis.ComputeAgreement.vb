@@ -721,10 +721,20 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 					_differences(i) = .Diff(k)
 					_sampleIndices(i) = .SubjectNo
 					_labels(i) = .Subject
+					_analysis.M1.SumSquares = _analysis.M1.SumSquares + WeightedSquaredDiff(1, .X1(k), _analysis.X.GrandMean)
+					_analysis.M2.SumSquares = _analysis.M2.SumSquares + WeightedSquaredDiff(1, .X2(k), _analysis.Y.GrandMean)
+					_analysis.Diff.SumSquares = _analysis.Diff.SumSquares + WeightedSquaredDiff(1, .Diff(k), _analysis.D.GrandMean)
 				Next k
 			End With
 		Next j
 		_repeatCount = _analysis.NumSubjects
+		' Every pair feeds the two methods' summaries and the differences', about the pooled means.
+		_analysis.M1.N = i
+		_analysis.M2.N = i
+		_analysis.Diff.N = i
+		_analysis.M1.Mean = _analysis.X.GrandMean
+		_analysis.M2.Mean = _analysis.Y.GrandMean
+		_analysis.Diff.Mean = _analysis.D.GrandMean
 
 
 		NoteWriter.AppendText(_panel.RichTextBox_Notes, _legends(80))
@@ -749,6 +759,13 @@ Partial Friend NotInheritable Class BlandAltmanAnalysis
 			ArraySorter.SortArray(CInt(_analysis.Diff.N), _differences)
 			ProgressReporter.DoEvents()
 		End If
+
+		_analysis.M1.Alpha = _analysis.CIAlpha
+		_analysis.M2.Alpha = _analysis.CIAlpha
+		_analysis.Diff.Alpha = _analysis.CIAlpha
+		HypothesisTests.ComputeMeanLimits(_analysis.M1)
+		HypothesisTests.ComputeMeanLimits(_analysis.M2)
+		HypothesisTests.ComputeMeanLimits(_analysis.Diff)
 
 		'Difference Methods
 		AgreementCalculator.DifferenceMethods( _
