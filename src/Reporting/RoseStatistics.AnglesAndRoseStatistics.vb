@@ -435,8 +435,8 @@ Partial Module RoseStatistics
                     If .RBar <= 0.666667 Then
                         ' The two formulas are split at RBar = 2/3. In both, a result outside [-1,
                         ' 1] leaves the limits missing.
-                        chord = (2 * .ResultantLength * .ResultantLength) - (.Count * zHalf)
-                        chord = chord / .ResultantLength / .ResultantLength / (4 * .Count - zHalf) * 2 * .Count
+                        chord = (2 * .ResultantLength * .ResultantLength) - (.Count * zSquare)
+                        chord = Math.Sqrt(chord / .ResultantLength / .ResultantLength / (4 * .Count - zSquare) * 2 * .Count)
                     Else
                         chord = (.Count * .Count) - ((.Count * .Count - (.ResultantLength * .ResultantLength)) * Math.Exp(zSquare / .Count))
                         chord = Math.Sqrt(Math.Abs(chord)) / .ResultantLength
