@@ -408,7 +408,7 @@ Partial Module RoseStatistics
                     ' before being reused as an angle.
                     angle = (1 - rose.CAlpha) / 2
                     zHalf = Math.Abs(NormalDistribution.ComputeNormalQuantile(angle))
-                    zSquare = Math.Pow(Math.Abs(NormalDistribution.ComputeNormalQuantile(rose.CAlpha)), 2)
+                    zSquare = zHalf * zHalf
                     angle = .MeanDirection + .MeanDirection
                     ComputeSinCosPair(angle, rose.ClockWise, rose.Offset, sinV, cosV, sinOff, cosOff)
                     cosProj = cosV * .Cos2 + sinV * .Sin2
