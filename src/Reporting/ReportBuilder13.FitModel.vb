@@ -202,7 +202,8 @@ Partial Friend NotInheritable Class ReportBuilder13
                         Next LastRowIndex
                     Loop While StartIndex = 1
                 End If
-                ' After the last step this holds the best log-likelihood used for R2Ad.
+                ' The best log-likelihood so far. The refit below replaces this model, so _subModel
+                ' takes the final value for R2Ad there.
                 SecondaryModel.LLBest = MeanValue
             Next RowOffset
             'Fit the model as updated to get all the values necessary for output
@@ -210,6 +211,7 @@ Partial Friend NotInheritable Class ReportBuilder13
             ' Refit the best model found so all output values come from it.
             Call ModelFitter.Fit(Data, SecondaryModel, GridRecords, MainPanel)
             _subModel = CType(SecondaryModel.Clone(), FENBEFEN.PRSubModelType)
+            _subModel.LLBest = MeanValue
             Data.Iterations2 = _subModel.Iterations
             Data.Lower = _subModel.LogLike
             ' Worked example: FirstLL -120, LLSaturated -80, LLBest -90 gives |(-90 + 120) / |-80
