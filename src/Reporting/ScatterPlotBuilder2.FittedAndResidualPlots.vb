@@ -30,8 +30,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
         d.Labels.YVarDataType = DataTypes.DataKind.Number
         With CensorSettings
             ' These label cases match the Y values computed below: 2, 4, 6 and 8 are plotted as
-            ' logs, 1 is rounded and 3, 5 and 7 are unchanged. Any other distribution leaves the
-            ' label unset.
+            ' natural logs, 1 as base 10 logs and 3, 5 and 7 unchanged. Any other distribution
+            ' leaves the label unset.
             Select Case .distribution
                 Case 2, 4, 6, 8
                     d.Labels.YVar = StringTable.GetString(919314) & _variableNames(1) & StringTable.GetString(36888)
@@ -252,8 +252,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder2
                     Next LayerCount
                     'Calculate residuals
                     Select Case .distribution
-                        ' Residuals are taken on the same scale as the fitted plot's Y: logged,
-                        ' rounded or unchanged, depending on the distribution.
+                        ' Residuals are taken on the same scale as the fitted plot's Y: natural or
+                        ' base 10 logs or unchanged, depending on the distribution.
                         Case 2, 4, 6, 8
                             e(SeriesIndex).Y = Math.Log(Predictions(_pointIndex)) - Weight
                         Case 1
