@@ -218,10 +218,9 @@ Namespace Reporting
                         ' of 11.5.
                         pred = .Beta(0) + .Beta(1) * .XData(f)
                         If .YData(f) <> -1.7E+308 Then
-                            ' The residual is predicted minus observed, not observed minus
-                            ' predicted. With the numbers above and Y = 12, it is 11.5 - 12 =
-                            ' -0.5.
-                            resid = pred - .YData(f)
+                            ' The residual is observed minus predicted. With the numbers above
+                            ' and Y = 12, it is 12 - 11.5 = 0.5.
+                            resid = .YData(f) - pred
                         End If
                     End If
                     _cellValues(5) = ValueFormatter.FormatValue(pred, _numberFormat.Predicted)

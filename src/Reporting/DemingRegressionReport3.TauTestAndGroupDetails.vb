@@ -137,9 +137,9 @@ Partial Friend NotInheritable Class DemingRegressionReport3
                     ' X = 10 gives Yesti = 10.
                     Yesti = .Beta(0) + .Beta(1) * .XData(i2)
                     If .YData(i2) <> -1.7E+308 Then
-                        ' Predicted minus observed Y. With the example above and Y = 12, Xesti =
-                        ' -2. It stays missing when Y is missing.
-                        Xesti = Yesti - .YData(i2)
+                        ' Observed minus predicted Y. With the example above and Y = 12, Xesti =
+                        ' 2. It stays missing when Y is missing.
+                        Xesti = .YData(i2) - Yesti
                     End If
                 End If
                 CellValues(5) = ValueFormatter.FormatValue(Yesti, NumberFormat.Predicted)

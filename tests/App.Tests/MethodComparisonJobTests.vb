@@ -91,6 +91,25 @@ Public Class MethodComparisonJobTests
     End Sub
 
     ''' <summary>
+    ''' The data rows (check box 50) of Passing-Bablok (395) and its scale-invariant variant (396)
+    ''' list each residual as observed y minus the fitted line, as their residual plots draw it:
+    ''' rows 1 and 6 (x 10.2, 13.4) give 10 - 10.609524 and 12.6 - 13.961905 on the line above, 10
+    ''' - 10.557609 and 12.6 - 13.966304 on the shifted one.
+    ''' </summary>
+    <Theory>
+    <InlineData(395, -0.609524, -1.361905)>
+    <InlineData(396, -0.557609, -1.366304)>
+    Public Sub DataRowsListObservedMinusPredicted(ByVal id As Integer, ByVal first As Double, ByVal sixth As Double)
+        Dim report = MultivariateTests.RunFromNavigator(Pairs, Function(n) If(id = 395, n.P_395_PasBabReg11, n.P_396_PasBabReg21), id,
+            Sub(p)
+                SetYAndX(p)
+                p.Checkbox1(50).CheckState = CheckState.Checked
+            End Sub)
+        ReportRun.AssertShows(report, first, 0.000001)
+        ReportRun.AssertShows(report, sixth, 0.000001)
+    End Sub
+
+    ''' <summary>
     ''' Reference interval (399) of twelve values covering 95%: mean 5.05, SD 0.5418822, normal
     ''' limits 3.987930 and 6.112070; their 90% confidence limits from the noncentral t (12
     ''' values, noncentrality -/+1.96 sqrt 12) 3.315588 to 4.333967 and 5.766033 to 6.784412.
