@@ -146,7 +146,7 @@ Partial Friend NotInheritable Class RegressionReportBuilder
             ' Factors(MaxIndex + 1).
             VariableCount = MaxIndex + 1
             For RowCursor = 1 To MaxIndex
-                If ValueBuffer(Factors(MapIndex(RowCursor)).Var.VarNo) = -1.7E+308 Then MissingFlag = -1
+                If Not IsDBNull(ValueBuffer(Factors(MapIndex(RowCursor)).Var.VarNo)) AndAlso ValueBuffer(Factors(MapIndex(RowCursor)).Var.VarNo) = -1.7E+308 Then MissingFlag = -1
                 If IsDBNull(ValueBuffer(Factors(MapIndex(RowCursor)).Var.VarNo)) Then MissingFlag = -1
             Next RowCursor
 

@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class SummaryReport
             For Delay = 1 To LastRow
                 ' Any predictor equal to the -1.7E+308 missing marker or DBNull sets Kind to -1,
                 ' so the case gets no prediction.
-                If Items(Factors2(Ranks(Delay)).Var.VarNo) = -1.7E+308 Then Kind = -1
+                If Not IsDBNull(Items(Factors2(Ranks(Delay)).Var.VarNo)) AndAlso Items(Factors2(Ranks(Delay)).Var.VarNo) = -1.7E+308 Then Kind = -1
                 If IsDBNull(Items(Factors2(Ranks(Delay)).Var.VarNo)) Then Kind = -1
             Next
             Attachments(CurrentRow) = Items(Factors2(Cluster).Var.VarNo)
