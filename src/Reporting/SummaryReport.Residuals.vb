@@ -38,8 +38,8 @@ Partial Friend NotInheritable Class SummaryReport
             ' it as its residual.
             Targets(CurrentRow) = -1.7E+308
             If Kind = 0 Then
-                ' The prediction is Coefficients(0) plus Coefficients(k) times predictor k. For
-                ' example, 2 + 0.5 × 4 = 4, and an actual of 5 gives a residual of 1.
+                ' The prediction is ScaledCoefficients(0) plus ScaledCoefficients(k) times predictor
+                ' k. For example, 2 + 0.5 × 4 = 4, and an actual of 5 gives a residual of 1.
                 Density = _caseRecords(_factorIndex).ScaledCoefficients(0)
                 For Color = 1 To LastRow
                     Index = Ranks(Color)
