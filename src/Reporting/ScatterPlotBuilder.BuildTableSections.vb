@@ -77,7 +77,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         End If
         _cellValues = New Object(8) {}
         _cellValues(1) = StringTable.GetString(963295) + _columns(2).Name + StringTable.GetString(36888)
-        _cellValues(2) = _columns(1).Values(1).Count + _columns(2).Values(2).Count
+        _cellValues(2) = _columns(1).Values(2).Count + _columns(2).Values(1).Count
         ' The mean is captured as a string before CriticalValue is reused for the second period
         ' row.
         Dim offDiagonalMean As String = ValueFormatter.FormatValue(CriticalValue, FileName)
