@@ -68,7 +68,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 2
         _cellValues(3) = _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Values(1).Count
+        _cellValues(4) = _columns(SelectedIndex).Values(2).Count
         _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).Mean, FileName)
         _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdDev, VariableName)
         _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(2).StdError, VariableName)
@@ -79,7 +79,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = 1
         _cellValues(3) = _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Values(2).Count
+        _cellValues(4) = _columns(SelectedIndex).Values(1).Count
         _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).Mean, FileName)
         _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdDev, VariableName)
         _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Values(1).StdError, VariableName)
