@@ -124,7 +124,7 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         _cellValues(1) = SelectedIndex
         _cellValues(2) = StringTable.GetString(553682)
         _cellValues(3) = _columns(1).Name + StringTable.GetString(433444) + _columns(2).Name
-        _cellValues(4) = _columns(SelectedIndex).Diff.Count
+        _cellValues(4) = _columns(SelectedIndex).Total.Count
         _cellValues(5) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.Mean, FileName)
         _cellValues(6) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdDev, VariableName)
         _cellValues(7) = ValueFormatter.FormatValue(_columns(SelectedIndex).Total.StdError, VariableName)
