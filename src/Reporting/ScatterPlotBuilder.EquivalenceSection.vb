@@ -119,9 +119,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         Nu = Beta / Math.Sqrt(Omega * Gamma)
 
-        ' Fresh array. When the ratio interval is not computed, cells 3, 4 and 6 stay Nothing.
-        ' DecimalPlaces, Variance and Kappa then keep their earlier values, which the third table
-        ' reads.
+        ' Fresh array. When the ratio interval is not computed, cells 3, 4 and 6 stay Nothing and
+        ' DecimalPlaces stays 0. The third table reads its limits from cells 3 and 4, so it shows
+        ' them empty, as this row does, instead of Variance and Kappa, which are then not set.
         _cellValues = New Object(7) {}
         _cellValues(1) = StringTable.GetString(972329)
         _cellValues(2) = ValueFormatter.FormatValue((ZScore / _centerX + 1) * 100.0#, FileName)
@@ -315,10 +315,10 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
                 Format(_currentValue, ""), "")
 
             Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(973176), _
-                ValueFormatter.FormatValue(Variance * 100.0#, FileName), "")
+                CStr(_cellValues(3)), "")
 
             Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(973185), _
-                ValueFormatter.FormatValue(Kappa * 100.0#, FileName), "")
+                CStr(_cellValues(4)), "")
 
             Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(885213), _
                 ValueFormatter.FormatValue((ZScore / _centerX + 1) * 100.0#, FileName), "")
