@@ -100,7 +100,7 @@ Namespace Reporting
 
       ' The explanatory paragraph needs at least one measure in each group and a nonzero Chi. The
       ' same Chi test widens the output above, so the two conditions must stay in step.
-      If _columns(1).Measure.Count > 0 And _columns(2).Measure.Count > 0 And Chi <> 0 Then
+      If _columns(1).ColumnMeasure.Count > 0 And _columns(2).ColumnMeasure.Count > 0 And Chi <> 0 Then
         ' The paragraph is built in slot 1, which is the slot passed to WriteTable.
         ReDim Categories(1)
         Categories(1) = StringTable.GetString(966106)
@@ -108,8 +108,8 @@ Namespace Reporting
         Categories(1) &= StringTable.GetString(966500)
         Categories(1) &= StringTable.GetString(966642)
         Categories(1) &= StringTable.GetString(966826) & _columns(2).Title & StringTable.GetString(963180) & _columns(1).Title & StringTable.GetString(966911)
-        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).Measure.Count), StringTable.GetString(5586))
-        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).Measure.Count), StringTable.GetString(5586))
+        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).ColumnMeasure.Count), StringTable.GetString(5586))
+        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).ColumnMeasure.Count), StringTable.GetString(5586))
         ' Uses the same Slope against _currentValue test as the summary row's last cell.
         If FirstSample.Slope < _currentValue Then
           Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(566243), StringTable.GetString(966958), "")
@@ -129,12 +129,12 @@ Namespace Reporting
         Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(967042), _columns(2).Title & _columns(1).Title, "")
         Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568423), _columns(1).Title, "")
         Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(220574), _columns(2).Title, "")
-        ' Both columns must hold items 1 and 2, because each pairs one column's first item with
-        ' the other's second; the guard above only checks Measure counts. Values 3 and 5 give 4.
-        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568335), ValueFormatter.FormatValue((_columns(1).Items(1).Value + _columns(2).Items(2).Value) / 2, FileName), "")
-        ' This is the mirror pairing of the average above, using column 1's second item and column
+        ' Each pairs one column's first period mean with the other's second, as the results
+        ' table's pooled rows do. Means 3 and 5 give 4.
+        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568335), ValueFormatter.FormatValue((_columns(1).Values(1).Mean + _columns(2).Values(2).Mean) / 2, FileName), "")
+        ' This is the mirror pairing of the average above, using column 1's second mean and column
         ' 2's first.
-        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568344), ValueFormatter.FormatValue((_columns(1).Items(2).Value + _columns(2).Items(1).Value) / 2, FileName), "")
+        Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568344), ValueFormatter.FormatValue((_columns(1).Values(2).Mean + _columns(2).Values(1).Mean) / 2, FileName), "")
         Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(967051), ValueFormatter.FormatValue(FirstSample.BaseValue, FileName), "")
         PatternCatalog.WriteTable(0, StringTable.GetString(965283), 0, 7, Categories, 1, 1, _rulers(1), "", HeData)
       End If

@@ -109,7 +109,7 @@ Namespace Reporting
                 ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859894), 22, 22, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
             End If
             ' The explanatory table needs data in both columns and a nonzero Chi.
-            If _columns(1).Measure.N > 0 And _columns(2).Measure.N > 0 And Chi <> 0 Then
+            If _columns(1).ColumnMeasure.N > 0 And _columns(2).ColumnMeasure.N > 0 And Chi <> 0 Then
                 ' Only index 1 is filled. The table is called with a count of 1.
                 Categories = New String(1) {}
                 Categories(1) = StringTable.GetString(982823)

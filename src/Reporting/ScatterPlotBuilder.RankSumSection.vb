@@ -233,7 +233,7 @@ Namespace Reporting
 
             ' The summary is only built when both columns have non-missing values and Chi is set.
             ' And evaluates all three conditions.
-            If ((_columns(1).ColumnMeasure.num_Missing_Free > 0) And (_columns(2).ColumnMeasure.num_Missing_Free > 0) And Chi) Then
+            If ((_columns(1).ColumnMeasure.N > 0) And (_columns(2).ColumnMeasure.N > 0) And Chi) Then
                 ' The ReDim clears any summary text left from an earlier call before the new one
                 ' is assembled.
                 ReDim Categories(1)
@@ -255,8 +255,8 @@ Namespace Reporting
                 Categories(1) = Categories(1) & StringTable.GetString(970739)
                 Categories(1) = Categories(1) & StringTable.GetString(970921)
                 Categories(1) = Categories(1) & StringTable.GetString(971233)
-                Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).ColumnMeasure.num_Missing_Free), StringTable.GetString(5586))
-                Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).ColumnMeasure.num_Missing_Free), StringTable.GetString(5586))
+                Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).ColumnMeasure.N), StringTable.GetString(5586))
+                Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).ColumnMeasure.N), StringTable.GetString(5586))
 
                 ' This picks one of two strings by comparing FirstSample.Slope with the same
                 ' threshold used for the decisions above.

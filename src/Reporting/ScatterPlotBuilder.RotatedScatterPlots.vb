@@ -99,9 +99,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(637710), 24, 24, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
         End If
 
-        ' The explanatory text is written only when both column means are positive and Chi is
+        ' The explanatory text is written only when both columns hold subjects and Chi is
         ' nonzero.
-        If _columns(1).Stats.Mean > 0.0# And _columns(2).Stats.Mean > 0.0# And Chi <> 0 Then
+        If _columns(1).ColumnMeasure.Count > 0.0# And _columns(2).ColumnMeasure.Count > 0.0# And Chi <> 0 Then
             ' All text parts are joined into the single entry Categories(1). Slot 0 is unused.
             ReDim Categories(1)
             Categories(1) = StringTable.GetString(979640)
@@ -204,9 +204,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             ReportPrinter.WritePictureSection(_sectionCount, StringTable.GetString(859837), 21, 21, 9, _sectionTitles, SectionCount, RowNames, _rulers, _sectionLists, HeData)
         End If
 
-        ' The explanatory text is written only when both column means are positive and Chi is
+        ' The explanatory text is written only when both columns hold subjects and Chi is
         ' nonzero.
-        If _columns(1).Stats.Mean > 0.0# And _columns(2).Stats.Mean > 0.0# And Chi <> 0 Then
+        If _columns(1).ColumnMeasure.Count > 0.0# And _columns(2).ColumnMeasure.Count > 0.0# And Chi <> 0 Then
             ReDim Categories(1)
             Categories(1) = StringTable.GetString(980203)
             Categories(1) = Categories(1) & StringTable.GetString(980403)

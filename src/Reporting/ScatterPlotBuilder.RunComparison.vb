@@ -190,6 +190,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         StatisticsHelpers.ComputeOneSampleTTest(PooledVariance, _columns(2).Diff)
         StatisticsHelpers.ComputeOneSampleTTest(PooledVariance, _columns(1).Total)
         StatisticsHelpers.ComputeOneSampleTTest(PooledVariance, _columns(2).Total)
+        ' The explanatory paragraphs read each sequence's subject count from ColumnMeasure.
+        _columns(1).ColumnMeasure = _columns(1).Diff
+        _columns(2).ColumnMeasure = _columns(2).Diff
 
         StatisticsHelpers.ComputeTwoSampleTTest(1, PooledVariance, FirstSample, _columns(1).Diff, _columns(2).Diff, Mu, Alternative)
         StatisticsHelpers.ComputeTwoSampleTTest(2, PooledVariance, PreviousSample, _columns(1).Diff, _columns(2).Diff, 0, FENBEFEN.Enums._AlternativeHypo.NotEqual)

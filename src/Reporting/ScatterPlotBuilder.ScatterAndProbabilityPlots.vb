@@ -91,7 +91,7 @@ Private Sub BuildScatterPlot()
 
     'Default help message
 
-    If _columns(1).Measure.Count > 0 And _columns(2).Measure.Count > 0 And Not Chi = 0 Then    'Don't print default help if no data
+    If _columns(1).ColumnMeasure.Count > 0 And _columns(2).ColumnMeasure.Count > 0 And Not Chi = 0 Then    'Don't print default help if no data
 
         ' ReDim discards any earlier help text. The whole paragraph is built in element 1 and
         ' written as one table entry.
@@ -215,7 +215,7 @@ Private Sub BuildProbabilityPlot()
 
     'Default help message
 
-    If _columns(1).Measure.Count > 0 And _columns(2).Measure.Count > 0 And Not Chi = 0 Then    'Don't print default help if no data
+    If _columns(1).ColumnMeasure.Count > 0 And _columns(2).ColumnMeasure.Count > 0 And Not Chi = 0 Then    'Don't print default help if no data
 
         ' Same as above: only element 1 is filled and passed to WriteTable.
         ReDim Categories(1)

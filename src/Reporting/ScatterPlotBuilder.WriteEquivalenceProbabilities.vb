@@ -81,9 +81,9 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
         ' Offset2 applies only to the slope cell.
         ReportPrinter.WriteRow(_cellValues(1), 0, _cellValues(6), 0, _cellValues(7), 0, _cellValues(2), 0, _cellValues(3), 0, _cellValues(4), Offset2, _cellValues(5), 0, HeData)
 
-        ' The note table needs both factors to be positive and Chi to be nonzero. Chi also selects
+        ' The note table needs both counts to be positive and Chi to be nonzero. Chi also selects
         ' the 14 or 8 point font.
-        If _columns(1).Measure.Factor > 0 And _columns(2).Measure.Factor > 0 And Chi <> 0 Then
+        If _columns(1).ColumnMeasure.Count > 0 And _columns(2).ColumnMeasure.Count > 0 And Chi <> 0 Then
 
             ReDim Categories(1)
             Categories(1) = StringTable.GetString(973956)
@@ -95,8 +95,8 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
             Else
                 Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568293), StringTable.GetString(974402), StringTable.GetString(5586))
             End If
-            Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).Measure.Factor), StringTable.GetString(5586))
-            Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).Measure.Factor), StringTable.GetString(5586))
+            Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966940), CStr(_columns(1).ColumnMeasure.Count), StringTable.GetString(5586))
+            Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(966949), CStr(_columns(2).ColumnMeasure.Count), StringTable.GetString(5586))
             Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(568207), Format(_currentValue, ""), "")
             Categories(1) = ValueFormatter.JoinText(Categories(1), StringTable.GetString(885231), ValueFormatter.FormatValue(Slope, FirstLabel), "")
 

@@ -151,6 +151,29 @@ Public Class CrossOverCoxTests
     End Sub
 
     ''' <summary>
+    ''' Equivalence (417) with the explanations ticked (check 25), on sequences whose reference
+    ''' mean 2 (period 1 of A: 1, 3, -1, 5; period 2 of B: 0, 4, -2, 6) is too near zero for
+    ''' Fieller's ratio interval (2 / sqrt(60 / 6 / 8) = 1.79, below t 1.94), so the ratio row
+    ''' shows no limits: its explanatory table appears, with 4 subjects in each sequence and, as
+    ''' the row, no limits.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverEquivalenceExplanationWithoutRatioLimits()
+        Dim rows()() As String = {({"1", "4", "1"}), ({"3", "5", "1"}), ({"-1", "3", "1"}), ({"5", "6", "1"}), ({"4", "0", "2"}), ({"5", "4", "2"}), ({"3", "-2", "2"}), ({"6", "6", "2"})}
+        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {36},
+            Sub(p)
+                p.Combobox1(6).Text = "5"
+                p.Combobox1(28).Text = ""
+                p.ControlDefs(7).Values(0) = 0
+                p.ControlDefs(25).Values(0) = 1
+            End Sub, rows).Replace(StringTable.GetString(327846), "")
+        Dim text = Function(id As Integer) StringTable.GetString(id)
+        Assert.Contains(text(973361), report)
+        Assert.Contains(text(966940) & "4" & text(5586) & text(966949) & "4" & text(5586), report)
+        Assert.Contains(text(973176) & text(973185), report)
+    End Sub
+
+    ''' <summary>
     ''' The Cox regression's deviance and term tables (162), which its panel does not reach (the
     ''' run reads its label cells from slices of a hidden entry and stops there): the builder
     ''' holds what its fit leaves (log-likelihoods 0 terms -20, all -14, without X1 -17, without X2
