@@ -43,6 +43,11 @@ Partial Friend NotInheritable Class ScatterPlotBuilder
 
         _columns(1).Name = Trim(GridCells(4).ParagraphValues(0))
         _columns(2).Name = Trim(GridCells(5).ParagraphValues(0))
+        ' The hypothesis and rank-sum notes read the same names as Title and ColumnName.
+        _columns(1).Title = _columns(1).Name
+        _columns(2).Title = _columns(2).Name
+        _columns(1).ColumnName = _columns(1).Name
+        _columns(2).ColumnName = _columns(2).Name
 
         ' All three results share the same two column names.
         MannWhitneyPrimary.VarName(1) = _columns(1).Name

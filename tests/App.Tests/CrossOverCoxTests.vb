@@ -51,6 +51,7 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 0.559017, 0.00001)
         ReportRun.AssertShows(report, 4.91935, 0.000001)
         ReportRun.AssertShows(report, 0.0026585, 0.0000001)
+        Assert.Contains(StringTable.GetString(966071) & "B" & StringTable.GetString(963180) & "A", report)
     End Sub
 
     ''' <summary>
