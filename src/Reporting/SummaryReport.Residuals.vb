@@ -30,7 +30,7 @@ Partial Friend NotInheritable Class SummaryReport
             For Delay = 1 To LastRow
                 ' Any predictor equal to the -1.7E+308 missing marker or DBNull sets Kind to -1,
                 ' so the case gets no prediction.
-                If Items(Factors2(Ranks(Delay)).Var.VarNo) = -1.7E+308 Then Kind = -1
+                If Not IsDBNull(Items(Factors2(Ranks(Delay)).Var.VarNo)) AndAlso Items(Factors2(Ranks(Delay)).Var.VarNo) = -1.7E+308 Then Kind = -1
                 If IsDBNull(Items(Factors2(Ranks(Delay)).Var.VarNo)) Then Kind = -1
             Next
             Attachments(CurrentRow) = Items(Factors2(Cluster).Var.VarNo)
@@ -38,8 +38,8 @@ Partial Friend NotInheritable Class SummaryReport
             ' it as its residual.
             Targets(CurrentRow) = -1.7E+308
             If Kind = 0 Then
-                ' The prediction is Coefficients(0) plus Coefficients(k) times predictor k. For
-                ' example, 2 + 0.5 × 4 = 4, and an actual of 5 gives a residual of 1.
+                ' The prediction is ScaledCoefficients(0) plus ScaledCoefficients(k) times predictor
+                ' k. For example, 2 + 0.5 × 4 = 4, and an actual of 5 gives a residual of 1.
                 Density = _caseRecords(_factorIndex).ScaledCoefficients(0)
                 For Color = 1 To LastRow
                     Index = Ranks(Color)

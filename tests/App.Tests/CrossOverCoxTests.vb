@@ -51,6 +51,7 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 0.559017, 0.00001)
         ReportRun.AssertShows(report, 4.91935, 0.000001)
         ReportRun.AssertShows(report, 0.0026585, 0.0000001)
+        Assert.Contains(StringTable.GetString(966071) & "B" & StringTable.GetString(963180) & "A", report)
     End Sub
 
     ''' <summary>
@@ -148,6 +149,29 @@ Public Class CrossOverCoxTests
         ReportRun.AssertShows(report, 3.55491, 0.00001)
         ReportRun.AssertShows(report, 114.2116, 0.0001)
         ReportRun.AssertShows(report, 135.6401, 0.0001)
+    End Sub
+
+    ''' <summary>
+    ''' Equivalence (417) with the explanations ticked (check 25), on sequences whose reference
+    ''' mean 2 (period 1 of A: 1, 3, -1, 5; period 2 of B: 0, 4, -2, 6) is too near zero for
+    ''' Fieller's ratio interval (2 / sqrt(60 / 6 / 8) = 1.79, below t 1.94), so the ratio row
+    ''' shows no limits: its explanatory table appears, with 4 subjects in each sequence and, as
+    ''' the row, no limits.
+    ''' </summary>
+    <Fact>
+    Public Sub CrossOverEquivalenceExplanationWithoutRatioLimits()
+        Dim rows()() As String = {({"1", "4", "1"}), ({"3", "5", "1"}), ({"-1", "3", "1"}), ({"5", "6", "1"}), ({"4", "0", "2"}), ({"5", "4", "2"}), ({"3", "-2", "2"}), ({"6", "6", "2"})}
+        Dim report = RunCrossOver(Function(n) n.P_417_CrossOverEq, 417, {36},
+            Sub(p)
+                p.Combobox1(6).Text = "5"
+                p.Combobox1(28).Text = ""
+                p.ControlDefs(7).Values(0) = 0
+                p.ControlDefs(25).Values(0) = 1
+            End Sub, rows).Replace(StringTable.GetString(327846), "")
+        Dim text = Function(id As Integer) StringTable.GetString(id)
+        Assert.Contains(text(973361), report)
+        Assert.Contains(text(966940) & "4" & text(5586) & text(966949) & "4" & text(5586), report)
+        Assert.Contains(text(973176) & text(973185), report)
     End Sub
 
     ''' <summary>
