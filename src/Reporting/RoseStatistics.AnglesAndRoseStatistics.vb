@@ -18,7 +18,7 @@ Partial Module RoseStatistics
 
                 ' Grads to degrees
             Case 2
-                degrees = value + value
+                degrees = value * 0.9
 
                 ' Compass directions to degrees
             Case 3
@@ -135,7 +135,7 @@ Partial Module RoseStatistics
 
                 ' Degrees to grads
             Case 2
-                j = m / 2
+                j = m / 0.9
 
                 ' Degrees to compass degrees
             Case 3

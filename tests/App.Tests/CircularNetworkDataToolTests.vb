@@ -24,6 +24,19 @@ Public Class CircularNetworkDataToolTests
     End Sub
 
     ''' <summary>
+    ''' The angles 50 100 150 in grads (unit 2) are 45 90 135 degrees (0.9 degree a grad): mean
+    ''' resultant length (1 + 2 cos 45) / 3 = 0.804738, circular standard deviation
+    ''' sqrt(-2 ln 0.804738) = 37.7665 degrees, shown as 41.9627 grads.
+    ''' </summary>
+    <Fact>
+    Public Sub CircularStatisticsOfAnglesInGrads()
+        Dim rows()() As String = {({"50"}), ({"100"}), ({"150"})}
+        Dim report = MultivariateTests.RunWithFields(rows, Function(n) n.P_261_Circular_1, 261, 1, "1", 4, "2")
+        ReportRun.AssertShows(report, 0.8047, 0.00005)
+        ReportRun.AssertShows(report, 41.9627, 0.00005)
+    End Sub
+
+    ''' <summary>
     ''' Circular correlation of (20 40 45 60 80 100 330 10) with (30 50 40 75 90 95 340 30): with a and
     ''' b the angles less their mean directions, r = mean(sin a sin b) / sqrt(mean(sin^2 a)
     ''' mean(sin^2 b)) = 0.9762, z = r sqrt(n mean(sin^2 a) mean(sin^2 b) / mean(sin^2 a sin^2 b)) =
