@@ -629,7 +629,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
 
             ' Column 0 sigma: _sortOrder 0 gives none and StageType 0 gives one value for all
             ' segments. Otherwise it comes per segment from _weightValues, and segments past
-            ' _endIndex reuse the entry at _startIndex.
+            ' _endIndex reuse the entry at _endIndex, the last sigma entered.
             If _buildPass = 1 Then
                 If _sortOrder = 0 Then
                     _sectionGridB(Row, 0) = 0.0
@@ -638,7 +638,7 @@ Partial Friend NotInheritable Class ChartLimitCalculator
                 ElseIf Row <= _endIndex Then
                     _sectionGridB(Row, 0) = _weightValues(Row)
                 Else
-                    _sectionGridB(Row, 0) = _weightValues(_startIndex)
+                    _sectionGridB(Row, 0) = _weightValues(_endIndex)
                 End If
             End If
 
