@@ -331,17 +331,16 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                 IterationLimit = 1
                             End If
                         Next
-                        ' A subgroup whose values are all equal adds nothing to Residuals,
-                        ' Gradients or Vector. It is still counted in Count, so it pulls the
-                        ' average SD (Vector / Count) down.
+                        ' A subgroup whose values are all equal adds its degrees of freedom to
+                        ' Gradients and nothing to Residuals or Vector. It is still counted in
+                        ' Count, so it pulls the average SD (Vector / Count) down.
+                        If _rowIndex > 0 Then Gradients(_rowIndex) += ColumnCount - 1 'sum of degrees of freedom
                         If XbarPoints(_segmentIndex).SD > 0 Then
                             XbarPoints(_segmentIndex).SD = Sqrt(XbarPoints(_segmentIndex).SD / (ColumnCount - 1))
                             ' SD squared times (n-1) gives back the subgroup's sum of squares.
                             ' Residuals / Gradients is then the pooled variance used for
                             ' CenterMatrix column 1.
                             If _rowIndex > 0 Then Residuals(_rowIndex) += XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
-
-                            If _rowIndex > 0 Then Gradients(_rowIndex) += ColumnCount - 1 'sum of degrees of freedom
 
                             MathHelper.WidenRange(XbarPoints(_segmentIndex).SD, Norm, Residual)
                             If _rowIndex > 0 Then
@@ -529,10 +528,10 @@ Partial Friend NotInheritable Class XbarChartCalculator
                                         IterationLimit = 1
                                     End If
                                 Next
+                                If _rowIndex > 0 Then Gradients(_rowIndex) = Gradients(_rowIndex) + (ColumnCount - 1)
                                 If XbarPoints(_segmentIndex).SD > 0 Then
                                     XbarPoints(_segmentIndex).SD = Sqrt(XbarPoints(_segmentIndex).SD / (ColumnCount - 1))
                                     If _rowIndex > 0 Then Residuals(_rowIndex) = Residuals(_rowIndex) + XbarPoints(_segmentIndex).SD * XbarPoints(_segmentIndex).SD * (ColumnCount - 1)
-                                    If _rowIndex > 0 Then Gradients(_rowIndex) = Gradients(_rowIndex) + (ColumnCount - 1)
                                     MathHelper.WidenRange(XbarPoints(_segmentIndex).SD, Norm, Residual)
                                     If _rowIndex > 0 Then
                                         Vector(_rowIndex) = Vector(_rowIndex) + XbarPoints(_segmentIndex).SD

@@ -106,6 +106,27 @@ Public Class ControlChartJobTests
     End Sub
 
     <Fact>
+    Public Sub XbarChartCalculatorPoolsAConstantSubgroup()
+        ' The calculator that no menu item runs, on 326's panel, sigma 1: the second subgroup
+        ' 10 10 10 (s 0) keeps its 2 degrees of freedom in the pooled s, sqrt(0.66 / 12) 0.234521
+        ' as 326 shows, not sqrt(0.66 / 10) 0.256905.
+        ReportRun.TypeRows(Subgroups.Select(Function(r, i) If(i = 1, {"10.0", "10.0", "10.0"}, r)).ToArray())
+        MenuSetup.ShowPassForm()
+        AppContext.ActiveDocument.PassWindow.P_326_CUSUMChart1.PerformClick()
+        Dim panel As FENBEFEN.PanelFrm = ReportSettings.PanelForms(326)
+        panel.Textbox1(1).Text = "1 2 3"
+        panel.Textbox1(15).Text = "1"
+        ReportPrinter.ConfigureOutputForm(ReportSettings.EditorHost)
+        Using closer As New Timer With {.Interval = 500}
+            AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(f) f.Modal).ToList().ForEach(Sub(f) f.Close())
+            closer.Start()
+            Call New XbarChartCalculator().BuildXbarChart(326, panel.ControlDefs, panel)
+        End Using
+        panel.Close()
+        ReportRun.AssertShows(ReportRun.ReportText(), 0.234521, 0.00001)
+    End Sub
+
+    <Fact>
     Public Sub ControlChart327ListsTheHighSubgroup()
         Dim report = RunSubgroups(Function(n) n.P_327_MoveAveChart1, 327, "15", "1")
         ReportRun.AssertShows(report, 10.327778, 0.00001)
