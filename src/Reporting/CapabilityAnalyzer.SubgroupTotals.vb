@@ -791,7 +791,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
             _chartParams.d3mc = Damping
             Eccentricity = Slope
 
-            ' A segment past MaxCount takes Weights(MinCount). StepCount = 0 leaves the given
+            ' A segment past MaxCount takes Weights(MaxCount). StepCount = 0 leaves the given
             ' sigma at 0.
             If ItemCount = 1 Then
                 If StepCount = 0 Then
@@ -801,7 +801,7 @@ Partial Friend NotInheritable Class CapabilityAnalyzer
                 ElseIf Columns <= MaxCount Then
                     Compliance(Columns, 0) = Weights(Columns)
                 Else
-                    Compliance(Columns, 0) = Weights(MinCount)
+                    Compliance(Columns, 0) = Weights(MaxCount)
                 End If
             End If
 

@@ -733,7 +733,7 @@ Namespace Reporting
                 Density = Velocity
                 If Sequence = 1 Then
                     ' A SectionCount of 0 means no fixed sigma. Segments past Remaining reuse the
-                    ' entry at Total.
+                    ' entry at Remaining, the last sigma entered.
                     If SectionCount = 0 Then
                         Surface(SampleIndex, 0) = 0.0#
                     ElseIf ChartParams.StageType = 0 Then
@@ -741,7 +741,7 @@ Namespace Reporting
                     ElseIf SampleIndex <= Remaining Then
                         Surface(SampleIndex, 0) = Readings(SampleIndex)
                     Else
-                        Surface(SampleIndex, 0) = Readings(Total)
+                        Surface(SampleIndex, 0) = Readings(Remaining)
                     End If
                 End If
 

@@ -649,7 +649,7 @@ Namespace Reporting
 
                 ' Column 0 sigma is 0 when MemberIndex is 0, and Parameters.FixedSigma for
                 ' StageType 0. Otherwise it comes from Ycoordinates per segment, and segments past
-                ' FooterRows reuse Ycoordinates(HeaderRows).
+                ' FooterRows reuse Ycoordinates(FooterRows), the last sigma entered.
                 If CombinationCount = 1 Then
                     If MemberIndex = 0 Then
                         GridWeights(LayoutRows, 0) = 0.0#
@@ -658,7 +658,7 @@ Namespace Reporting
                     ElseIf LayoutRows <= FooterRows Then
                         GridWeights(LayoutRows, 0) = Ycoordinates(LayoutRows)
                     Else
-                        GridWeights(LayoutRows, 0) = Ycoordinates(HeaderRows)
+                        GridWeights(LayoutRows, 0) = Ycoordinates(FooterRows)
                     End If
                 End If
 

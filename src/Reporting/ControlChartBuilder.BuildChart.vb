@@ -643,7 +643,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 
 			' Fixed sigma is zero when _passCount is 0 and FixedSigma when StageType is 0.
 			' Otherwise each segment takes its own _lowerBounds entry, and segments past
-			' _outputIndex take the entry at _sampleCount.
+			' _outputIndex take the entry at _outputIndex, the last sigma entered.
 			If _iterationCount = 1 Then
 				If _passCount = 0 Then
 					_momentMatrix(CurrentSubgroup, 0) = 0.0#
@@ -652,7 +652,7 @@ Partial Friend NotInheritable Class ControlChartBuilder
 				ElseIf CurrentSubgroup <= _outputIndex Then
 					_momentMatrix(CurrentSubgroup, 0) = _lowerBounds(CurrentSubgroup)
 				Else
-					_momentMatrix(CurrentSubgroup, 0) = _lowerBounds(_sampleCount)
+					_momentMatrix(CurrentSubgroup, 0) = _lowerBounds(_outputIndex)
 				End If
 			End If
 			' Column 0 holds the fixed sigma. Its expected range is sigma times d2. Its expected

@@ -646,7 +646,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
             Beta = Delta
             ' Column 0 holds the fixed or staged sigma. When EndIndex = 0 it is 0. StageType 0
             ' uses FixedSigma. Otherwise each segment takes its own UpperBounds entry, and
-            ' segments after ColumnIndex reuse UpperBounds(RowIndex).
+            ' segments after ColumnIndex reuse UpperBounds(ColumnIndex), the last sigma entered.
             If Precision = 1 Then
                 If EndIndex = 0 Then
                     GridH(Phase, 0) = 0
@@ -658,7 +658,7 @@ Partial Friend NotInheritable Class ControlChartBuilder2
                             If Phase <= ColumnIndex Then
                                 GridH(Phase, 0) = UpperBounds(Phase)
                             Else
-                                GridH(Phase, 0) = UpperBounds(RowIndex)
+                                GridH(Phase, 0) = UpperBounds(ColumnIndex)
                             End If
                     End Select
                 End If

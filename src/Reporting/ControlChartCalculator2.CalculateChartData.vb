@@ -612,7 +612,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
          _baselineEstimate = _combinedEstimate
          If _bayCount = 1 Then
             ' Column 0 sigma is 0 when there are no load cases, FixedSigma when StageType is 0,
-            ' and otherwise the per-segment _storyHeights entry, with the entry at _storyCount
+            ' and otherwise the per-segment _storyHeights entry, with the entry at _jointCount
             ' used past the end.
             If _loadCaseCount = 0 Then
                _strainTable(_currentSubgroup, 0) = 0.0#
@@ -622,7 +622,7 @@ Partial Friend NotInheritable Class ControlChartCalculator2
                If _currentSubgroup <= _jointCount Then
                   _strainTable(_currentSubgroup, 0) = _storyHeights(_currentSubgroup)
                Else
-                  _strainTable(_currentSubgroup, 0) = _storyHeights(_storyCount)
+                  _strainTable(_currentSubgroup, 0) = _storyHeights(_jointCount)
                End If
             End If
          End If

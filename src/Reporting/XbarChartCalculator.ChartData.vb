@@ -722,7 +722,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
             FirstStageBase = Capacity
             ' Column 0 is the fixed sigma. Precision 0 gives 0, StageType 0 uses one FixedSigma
             ' for all segments, and otherwise each segment takes its own Period. Segments past
-            ' NodeTotal reuse Period(Iterations).
+            ' NodeTotal reuse Period(NodeTotal).
             If Priority = 1 Then
                 If Precision = 0 Then
                     CenterMatrix(_rowIndex, 0) = 0.0#
@@ -731,7 +731,7 @@ Partial Friend NotInheritable Class XbarChartCalculator
                 ElseIf _rowIndex <= NodeTotal Then
                     CenterMatrix(_rowIndex, 0) = Period(_rowIndex)
                 Else
-                    CenterMatrix(_rowIndex, 0) = Period(Iterations)
+                    CenterMatrix(_rowIndex, 0) = Period(NodeTotal)
                 End If
             End If
 
